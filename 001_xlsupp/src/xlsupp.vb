@@ -156,7 +156,9 @@ Module xlsupp
                     ' A new Bitmap starts transparent; the white fill keeps uncovered areas from
                     ' staying transparent in the PNG.
                     BmpGfx.FillRectangle(Brushes.White, 0, 0, BmpImg.Width, BmpImg.Height)
-                    BmpGfx.DrawImage(WmfImg, New Rectangle(0, 0, BmpImg.Width, BmpImg.Height), 0, 0, WmfImg.Width, WmfImg.Height, GraphicsUnit.Pixel)
+                    ' The whole picture into the whole bitmap. libgdiplus (Mono) draws a metafile only
+                    ' through this overload; the one with a source rectangle returns NotImplemented.
+                    BmpGfx.DrawImage(WmfImg, New Rectangle(0, 0, BmpImg.Width, BmpImg.Height))
                     BmpImg.Save(BmpFil, ImageFormat.Png)
                     ReturnClip = True
                 End Using

@@ -9,6 +9,19 @@ Public Class AppCommands
     Private DocLst As New List(Of String)
 
 <CommandMethod("XLCUI")> Public Shared Sub XLCUI()
+    Dim MnuNam As String = My.Application.Info.ProductName
+    Dim MnuGrp As Object = Nothing
+    For Each AutMnu As Object In Bricscad.ApplicationServices.Application.AcadApplication.MenuGroups
+        If AutMnu.Name.ToUpper = MnuNam.ToUpper Then
+            MnuGrp = AutMnu
+            Exit For
+        End If
+    Next
+    If Not MnuGrp Is Nothing Then MnuGrp.Unload()
+    MnuGrp = Bricscad.ApplicationServices.Application.AcadApplication.MenuGroups.Load(My.Application.Info.DirectoryPath & "\" & MnuNam & ".cui")
+    For Each AutMnu As Object In MnuGrp.Menus
+        AutMnu.InsertInMenuBar(99)
+    Next
 End Sub
 
 ''' <summary>

@@ -155,7 +155,7 @@ Public Class PriAuditLinks
             'LOOP THOUGH SELECTED FILES
             For Each SelFil In DncWnd.FileNames
                 'VERIFY ACAD VERSION
-                If DwgVersInt(SelFil) <= DwgVersMax() Then
+                If DwgVersInt(SelFil) > DwgVersMax() Then
                     'PROMPT USER
                     EchoString(ActEdt, "[" & Path.GetFileName(SelFil) & "] Incompatible Drawing!", True)
                 Else

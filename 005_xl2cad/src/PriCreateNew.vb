@@ -167,7 +167,7 @@ Public Class PriCreateNew
                         datPth = GetRelativeRev(ActEdt.FullName, corPth)
                     End If
                     'Standard insertion XDATA for the block reference
-                    '0  "ALVOVEX_XL2CAD"               Application name
+                    '0  "DSTP_XL2CAD"                  Application name
                     '1  "V.V.R.S"                   XL2CAD version
                     '2  pthDwg                      Full path
                     '3  "0"                         Update status ("0" or "1")
@@ -184,7 +184,7 @@ Public Class PriCreateNew
                     ' codes are strings, so their order and positions must match what the update
                     ' code reads.
                     xdtCod(0) = 1001
-                    xdtVal(0) = "ALVOVEX_XL2CAD"
+                    xdtVal(0) = AppNam
                     xdtCod(1) = 1000
                     xdtVal(1) = "6.00"
                     xdtCod(2) = 1000

@@ -1022,7 +1022,7 @@ Module PriSupport
                             Dim CurIns As BlockReference = CurOid.GetObject(OpenMode.ForRead)
                             ' Only inserts with this application's xdata and an existing source
                             ' file are processed. The rest are skipped without a message.
-                            If SupExtEntity.XdataGet(CurIns, "ALVOVEX_XL2CAD", AttMod, AttVal) Then
+                            If SupExtEntity.XdataGet(CurIns, AppNam, AttMod, AttVal) Then
                                 Dim LnkDat As AppSupport.LinkDataType = AppSupport.LinkDataEval(AttVal)
                                 If File.Exists(LnkDat.FilAct) Then
                                     LnkDat.InsOid = CurOid
@@ -1093,7 +1093,7 @@ Module PriSupport
                                                 If Not SucFlg Then
                                                     Dim AttMod(7) As Short
                                                     Dim AttVal(7) As Object
-                                                    If SupExtEntity.XdataGet(XENRef, "ALVOVEX_XL2CAD", AttMod, AttVal) Then
+                                                    If SupExtEntity.XdataGet(XENRef, AppNam, AttMod, AttVal) Then
                                                         ' Group code 1000 is the xdata string type. The
                                                         ' workbook's write time is stored as text, which the
                                                         ' DelTim check in UpdateDrawing reads back.
@@ -1143,7 +1143,7 @@ Module PriSupport
                             Dim CurIns As BlockReference = CurOid.GetObject(OpenMode.ForWrite)
                             Dim BTRRec As BlockTableRecord = CurIns.BlockTableRecord.GetObject(OpenMode.ForWrite)
 
-                            If SupExtEntity.XdataGet(CurIns, "ALVOVEX_XL2CAD", AttMod, AttVal) Then
+                            If SupExtEntity.XdataGet(CurIns, AppNam, AttMod, AttVal) Then
 
                                 ' A value other than "0" in slot 3 marks the link as locked. It is
                                 ' reported and left untouched.
@@ -1223,7 +1223,7 @@ Module PriSupport
         ' DXF group 0 selects block references, and group 1001 keeps only those carrying this
         ' application's xdata.
         AppFilTyp.Add(New TypedValue(0, "INSERT"))
-        AppFilTyp.Add(New TypedValue(1001, "ALVOVEX_XL2CAD"))
+        AppFilTyp.Add(New TypedValue(1001, AppNam))
 
         Dim MyFilTab As New SelectionFilter(AppFilTyp.ToArray)
 
@@ -1249,7 +1249,7 @@ Module PriSupport
             Using CurTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
                 For Each WrkOid As ObjectId In WrkOidLst
                     Dim InsRef As BlockReference = WrkOid.GetObject(OpenMode.ForWrite)
-                    If SupExtEntity.XdataGet(InsRef, "ALVOVEX_XL2CAD", AttMod, AttVal) Then
+                    If SupExtEntity.XdataGet(InsRef, AppNam, AttMod, AttVal) Then
                         Dim DatPck As AppSupport.LinkDataType = AppSupport.LinkDataEval(AttVal)
                         ' Only links whose option value is "0" are considered. Others are skipped
                         ' silently.

@@ -3,7 +3,7 @@ Imports Bricscad.EditorInput
 Imports Teigha.DatabaseServices
 
 ''' <summary>
-''' Unlinks, selects and refreshes drawing annotations that carry Xdata under the ALVOVEX_XLIMPORT
+''' Unlinks, selects and refreshes drawing annotations that carry Xdata under the DSTP_XLIMPORT
 ''' application name.
 ''' </summary>
 Public Module SecAnnoLinkSupp
@@ -11,7 +11,7 @@ Public Module SecAnnoLinkSupp
     Public Sub Remove()
         Dim XdNamLst As New List(Of TypedValue)
         EchoString(ActEdt, "DS> Select Annotations to Unlink ...", True)
-        XdNamLst.Add(New TypedValue(1001, "ALVOVEX_XLIMPORT"))
+        XdNamLst.Add(New TypedValue(1001, "DSTP_XLIMPORT"))
         ' The 1001 filter only lets entities with Xdata under this application name be selected.
         Dim SelFil As New SelectionFilter(XdNamLst.ToArray)
         Dim SelRes As PromptSelectionResult = ActEdt.GetSelection(SelFil)
@@ -23,7 +23,7 @@ Public Module SecAnnoLinkSupp
         Dim XdPrmSrc(0) As Short
         Dim XdNamSrc(0) As String
         XdPrmSrc(0) = 1001
-        XdNamSrc(0) = "ALVOVEX_XLIMPORT"
+        XdNamSrc(0) = "DSTP_XLIMPORT"
 
         Using Trn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim Ent As Entity
@@ -39,7 +39,7 @@ Public Module SecAnnoLinkSupp
     Public Sub Update()
         Dim XdNamLst As New List(Of TypedValue)
         EchoString(ActEdt, "DS> Select Annotations to Update ...", True)
-        XdNamLst.Add(New TypedValue(1001, "ALVOVEX_XLIMPORT"))
+        XdNamLst.Add(New TypedValue(1001, "DSTP_XLIMPORT"))
         Dim SelFil As New SelectionFilter(XdNamLst.ToArray)
         Dim SelRes As PromptSelectionResult = ActEdt.GetSelection(SelFil)
         If Not SelRes.Status = PromptStatus.OK Then Exit Sub
@@ -49,7 +49,7 @@ Public Module SecAnnoLinkSupp
 
     Public Sub UpdateAll()
         Dim XdNamLst As New List(Of TypedValue)
-        XdNamLst.Add(New TypedValue(1001, "ALVOVEX_XLIMPORT"))
+        XdNamLst.Add(New TypedValue(1001, "DSTP_XLIMPORT"))
         Dim SelFil As New SelectionFilter(XdNamLst.ToArray)
         Dim SelRes As PromptSelectionResult = ActEdt.SelectAll(SelFil)
         If Not SelRes.Status = PromptStatus.OK Then Exit Sub
@@ -74,7 +74,7 @@ Public Module SecAnnoLinkSupp
                     Blk = Ent
                     For Each Oic As ObjectId In Blk.AttributeCollection
                         Atr = Oic.GetObject(OpenMode.ForRead)
-                        If XdataNames(Atr).Contains("ALVOVEX_XLIMPORT") Then OidLstSub.Add(Oic)
+                        If XdataNames(Atr).Contains("DSTP_XLIMPORT") Then OidLstSub.Add(Oic)
                     Next
                     OidLstBlk.Add(Oid)
                 End If
@@ -106,7 +106,7 @@ Public Module SecAnnoLinkSupp
             Dim DtmDif As Integer
             For Each Oid As ObjectId In OidLst
                 Ent = Oid.GetObject(OpenMode.ForRead)
-                If XdataGet(Ent, "ALVOVEX_XLIMPORT", Xvi, Xvo) Then
+                If XdataGet(Ent, "DSTP_XLIMPORT", Xvi, Xvo) Then
                     XfPth = Xvo(2)
                     ' Each file is checked once. The timestamp stored on the first entity found
                     ' for it decides for all of its entities.
@@ -180,7 +180,7 @@ Public Module SecAnnoLinkSupp
                     Dim Ent As Entity
                     For Each Oid As ObjectId In OidLst
                         Ent = Oid.GetObject(OpenMode.ForWrite)
-                        If XdataGet(Ent, "ALVOVEX_XLIMPORT", Xvi, Xvo) Then
+                        If XdataGet(Ent, "DSTP_XLIMPORT", Xvi, Xvo) Then
                             If Not Xvo(2).ToString.ToUpper = XlsFil.ToUpper Then Continue For
                             XfRng = Xvo(4)
                             Try
