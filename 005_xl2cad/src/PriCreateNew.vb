@@ -135,7 +135,7 @@ Public Class PriCreateNew
                     Dim brfIns As BlockReference = AddInsert(ActSpc, blkRec, insPnt,
                                                              1.0, 0.0, Nothing)
                     'Assign block reference to insertion layer
-                    If StySet.HasValidKey("InsLayer") Then
+                    If HasValidKey(StySet, "InsLayer") Then
                         brfIns.LayerId = LayerAdd(ActDbs, StySet("InsLayer"), -1)
                     End If
                     ' Colour index 256 is ByLayer, so the reference takes its colour from the

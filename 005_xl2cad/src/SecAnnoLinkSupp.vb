@@ -123,7 +123,7 @@ Public Module SecAnnoLinkSupp
                         If DtmDif >= NamSrcDel Then UpdDwg.Add(XfPth)
                     Else
                         ' Locked files are reported but do not stop the other files from updating.
-                        CheckAdd(ListPrb, XfPth)
+                        SupExtStrings.CheckAdd(ListPrb, XfPth)
                     End If
                 End If
             Next

@@ -148,7 +148,7 @@ Public Class SecLayerImport
                                         intTmp = 7
                                     Case Else
                                         If IsNumeric(strTmp) Then
-                                            intTmp = ToInteger(strTmp)
+                                            intTmp = SupExtStrings.ToInteger(strTmp)
                                         End If
                                 End Select
                                 acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, intTmp)

@@ -286,7 +286,7 @@ Public Class SecPropLinkUpd
 
         WrkCol.Clear()
 
-        DocDbs = Application.DocumentManager.MdiActiveDocument.Database
+        DocDbs = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
         Using DocDbs
             DbsTrn = DocDbs.TransactionManager.StartTransaction
             Using DbsTrn

@@ -1,0 +1,1335 @@
+' Stand-in for the CAD host's .NET API (Teigha.Geometry); not the real product.
+' Points, vectors, matrices, planes and the few analytic curves the plug-in evaluates.
+
+Imports System.Globalization
+
+Namespace Teigha.Geometry
+
+    ' Equality tolerances used by IsEqualTo and the curve code.
+    Public NotInheritable Class Tolerance
+
+        Private ReadOnly mEqualVector As Double
+        Private ReadOnly mEqualPoint As Double
+
+        Public Sub New(equalVector As Double, equalPoint As Double)
+            mEqualVector = equalVector
+            mEqualPoint = equalPoint
+        End Sub
+
+        Public Shared ReadOnly Property [Global] As Tolerance
+            Get
+                Return New Tolerance(0.000000000001, 0.0000000001)
+            End Get
+        End Property
+
+        Public ReadOnly Property EqualVector As Double
+            Get
+                Return mEqualVector
+            End Get
+        End Property
+
+        Public ReadOnly Property EqualPoint As Double
+            Get
+                Return mEqualPoint
+            End Get
+        End Property
+    End Class
+
+    ' Formats numbers for ToString, invariant culture.
+    Friend Module GeFormat
+        Friend Function Num(value As Double) As String
+            Return value.ToString("R", CultureInfo.InvariantCulture)
+        End Function
+    End Module
+
+    Public Structure Point2d
+
+        Private ReadOnly mX As Double
+        Private ReadOnly mY As Double
+
+        Public Sub New(x As Double, y As Double)
+            mX = x
+            mY = y
+        End Sub
+
+        Public Shared ReadOnly Property Origin As Point2d
+            Get
+                Return New Point2d(0, 0)
+            End Get
+        End Property
+
+        Public ReadOnly Property X As Double
+            Get
+                Return mX
+            End Get
+        End Property
+
+        Public ReadOnly Property Y As Double
+            Get
+                Return mY
+            End Get
+        End Property
+
+        Public Function GetDistanceTo(point As Point2d) As Double
+            Return Math.Sqrt((point.mX - mX) ^ 2 + (point.mY - mY) ^ 2)
+        End Function
+
+        Public Function GetVectorTo(point As Point2d) As Vector2d
+            Return New Vector2d(point.mX - mX, point.mY - mY)
+        End Function
+
+        Public Function Add(vector As Vector2d) As Point2d
+            Return New Point2d(mX + vector.X, mY + vector.Y)
+        End Function
+
+        Public Function Subtract(vector As Vector2d) As Point2d
+            Return New Point2d(mX - vector.X, mY - vector.Y)
+        End Function
+
+        Public Function IsEqualTo(point As Point2d) As Boolean
+            Return IsEqualTo(point, Tolerance.Global)
+        End Function
+
+        Public Function IsEqualTo(point As Point2d, tolerance As Tolerance) As Boolean
+            Return GetDistanceTo(point) <= tolerance.EqualPoint
+        End Function
+
+        Public Overloads Function Equals(point As Point2d) As Boolean
+            Return mX = point.mX AndAlso mY = point.mY
+        End Function
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is Point2d AndAlso Equals(DirectCast(obj, Point2d))
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return mX.GetHashCode() Xor (mY.GetHashCode() << 1)
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return "(" & Num(mX) & "," & Num(mY) & ")"
+        End Function
+
+        Public Shared Operator +(point As Point2d, vector As Vector2d) As Point2d
+            Return point.Add(vector)
+        End Operator
+
+        Public Shared Operator -(point As Point2d, vector As Vector2d) As Point2d
+            Return point.Subtract(vector)
+        End Operator
+
+        Public Shared Operator -(a As Point2d, b As Point2d) As Vector2d
+            Return b.GetVectorTo(a)
+        End Operator
+
+        Public Shared Operator =(a As Point2d, b As Point2d) As Boolean
+            Return a.Equals(b)
+        End Operator
+
+        Public Shared Operator <>(a As Point2d, b As Point2d) As Boolean
+            Return Not a.Equals(b)
+        End Operator
+    End Structure
+
+    Public Structure Vector2d
+
+        Private ReadOnly mX As Double
+        Private ReadOnly mY As Double
+
+        Public Sub New(x As Double, y As Double)
+            mX = x
+            mY = y
+        End Sub
+
+        Public Shared ReadOnly Property XAxis As Vector2d
+            Get
+                Return New Vector2d(1, 0)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property YAxis As Vector2d
+            Get
+                Return New Vector2d(0, 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property X As Double
+            Get
+                Return mX
+            End Get
+        End Property
+
+        Public ReadOnly Property Y As Double
+            Get
+                Return mY
+            End Get
+        End Property
+
+        ' Angle from the X axis, counter-clockwise, 0..2pi.
+        Public ReadOnly Property Angle As Double
+            Get
+                Dim Ang As Double = Math.Atan2(mY, mX)
+                If Ang < 0 Then Ang += 2 * Math.PI
+                Return Ang
+            End Get
+        End Property
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return Math.Sqrt(mX * mX + mY * mY)
+            End Get
+        End Property
+
+        Public Function GetNormal() As Vector2d
+            Dim Len As Double = Length
+            If Len = 0 Then Return Me
+            Return New Vector2d(mX / Len, mY / Len)
+        End Function
+
+        Public Function DotProduct(vector As Vector2d) As Double
+            Return mX * vector.mX + mY * vector.mY
+        End Function
+
+        ' Smallest angle between the two vectors, 0..pi.
+        Public Function GetAngleTo(vector As Vector2d) As Double
+            Return Math.Abs(Math.Atan2(mX * vector.mY - mY * vector.mX, DotProduct(vector)))
+        End Function
+
+        Public Function Negate() As Vector2d
+            Return New Vector2d(-mX, -mY)
+        End Function
+
+        Public Overloads Function Equals(vector As Vector2d) As Boolean
+            Return mX = vector.mX AndAlso mY = vector.mY
+        End Function
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is Vector2d AndAlso Equals(DirectCast(obj, Vector2d))
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return mX.GetHashCode() Xor (mY.GetHashCode() << 1)
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return "(" & Num(mX) & "," & Num(mY) & ")"
+        End Function
+
+        Public Shared Operator +(a As Vector2d, b As Vector2d) As Vector2d
+            Return New Vector2d(a.mX + b.mX, a.mY + b.mY)
+        End Operator
+
+        Public Shared Operator -(a As Vector2d, b As Vector2d) As Vector2d
+            Return New Vector2d(a.mX - b.mX, a.mY - b.mY)
+        End Operator
+
+        Public Shared Operator -(a As Vector2d) As Vector2d
+            Return a.Negate()
+        End Operator
+
+        Public Shared Operator *(a As Vector2d, factor As Double) As Vector2d
+            Return New Vector2d(a.mX * factor, a.mY * factor)
+        End Operator
+
+        Public Shared Operator *(factor As Double, a As Vector2d) As Vector2d
+            Return New Vector2d(a.mX * factor, a.mY * factor)
+        End Operator
+
+        Public Shared Operator /(a As Vector2d, divisor As Double) As Vector2d
+            Return New Vector2d(a.mX / divisor, a.mY / divisor)
+        End Operator
+    End Structure
+
+    Public Structure Point3d
+
+        Private ReadOnly mX As Double
+        Private ReadOnly mY As Double
+        Private ReadOnly mZ As Double
+
+        Public Sub New(x As Double, y As Double, z As Double)
+            mX = x
+            mY = y
+            mZ = z
+        End Sub
+
+        Public Sub New(xyz() As Double)
+            mX = xyz(0)
+            mY = xyz(1)
+            mZ = If(xyz.Length > 2, xyz(2), 0.0)
+        End Sub
+
+        Public Shared ReadOnly Property Origin As Point3d
+            Get
+                Return New Point3d(0, 0, 0)
+            End Get
+        End Property
+
+        Public ReadOnly Property X As Double
+            Get
+                Return mX
+            End Get
+        End Property
+
+        Public ReadOnly Property Y As Double
+            Get
+                Return mY
+            End Get
+        End Property
+
+        Public ReadOnly Property Z As Double
+            Get
+                Return mZ
+            End Get
+        End Property
+
+        Public Function Add(vector As Vector3d) As Point3d
+            Return New Point3d(mX + vector.X, mY + vector.Y, mZ + vector.Z)
+        End Function
+
+        Public Function Subtract(vector As Vector3d) As Point3d
+            Return New Point3d(mX - vector.X, mY - vector.Y, mZ - vector.Z)
+        End Function
+
+        Public Function GetVectorTo(point As Point3d) As Vector3d
+            Return New Vector3d(point.mX - mX, point.mY - mY, point.mZ - mZ)
+        End Function
+
+        Public Function DistanceTo(point As Point3d) As Double
+            Return GetVectorTo(point).Length
+        End Function
+
+        Public Function GetAsVector() As Vector3d
+            Return New Vector3d(mX, mY, mZ)
+        End Function
+
+        Public Function TransformBy(matrix As Matrix3d) As Point3d
+            Return matrix.Apply(Me)
+        End Function
+
+        Public Function IsEqualTo(point As Point3d) As Boolean
+            Return IsEqualTo(point, Tolerance.Global)
+        End Function
+
+        Public Function IsEqualTo(point As Point3d, tolerance As Tolerance) As Boolean
+            Return DistanceTo(point) <= tolerance.EqualPoint
+        End Function
+
+        Public Function ToArray() As Double()
+            Return New Double() {mX, mY, mZ}
+        End Function
+
+        Public Overloads Function Equals(point As Point3d) As Boolean
+            Return mX = point.mX AndAlso mY = point.mY AndAlso mZ = point.mZ
+        End Function
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is Point3d AndAlso Equals(DirectCast(obj, Point3d))
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return mX.GetHashCode() Xor (mY.GetHashCode() << 1) Xor (mZ.GetHashCode() << 2)
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return "(" & Num(mX) & "," & Num(mY) & "," & Num(mZ) & ")"
+        End Function
+
+        Public Shared Operator +(point As Point3d, vector As Vector3d) As Point3d
+            Return point.Add(vector)
+        End Operator
+
+        Public Shared Operator -(point As Point3d, vector As Vector3d) As Point3d
+            Return point.Subtract(vector)
+        End Operator
+
+        Public Shared Operator -(a As Point3d, b As Point3d) As Vector3d
+            Return b.GetVectorTo(a)
+        End Operator
+
+        Public Shared Operator *(matrix As Matrix3d, point As Point3d) As Point3d
+            Return matrix.Apply(point)
+        End Operator
+
+        Public Shared Operator =(a As Point3d, b As Point3d) As Boolean
+            Return a.Equals(b)
+        End Operator
+
+        Public Shared Operator <>(a As Point3d, b As Point3d) As Boolean
+            Return Not a.Equals(b)
+        End Operator
+    End Structure
+
+    Public Structure Vector3d
+
+        Private ReadOnly mX As Double
+        Private ReadOnly mY As Double
+        Private ReadOnly mZ As Double
+
+        Public Sub New(x As Double, y As Double, z As Double)
+            mX = x
+            mY = y
+            mZ = z
+        End Sub
+
+        Public Shared ReadOnly Property XAxis As Vector3d
+            Get
+                Return New Vector3d(1, 0, 0)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property YAxis As Vector3d
+            Get
+                Return New Vector3d(0, 1, 0)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ZAxis As Vector3d
+            Get
+                Return New Vector3d(0, 0, 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property X As Double
+            Get
+                Return mX
+            End Get
+        End Property
+
+        Public ReadOnly Property Y As Double
+            Get
+                Return mY
+            End Get
+        End Property
+
+        Public ReadOnly Property Z As Double
+            Get
+                Return mZ
+            End Get
+        End Property
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return Math.Sqrt(mX * mX + mY * mY + mZ * mZ)
+            End Get
+        End Property
+
+        Public Function IsZeroLength() As Boolean
+            Return Length <= Tolerance.Global.EqualVector
+        End Function
+
+        ' Unit vector; a zero vector stays zero.
+        Public Function GetNormal() As Vector3d
+            Dim Len As Double = Length
+            If Len = 0 Then Return Me
+            Return New Vector3d(mX / Len, mY / Len, mZ / Len)
+        End Function
+
+        Public Function CrossProduct(vector As Vector3d) As Vector3d
+            Return New Vector3d(mY * vector.mZ - mZ * vector.mY,
+                                mZ * vector.mX - mX * vector.mZ,
+                                mX * vector.mY - mY * vector.mX)
+        End Function
+
+        Public Function DotProduct(vector As Vector3d) As Double
+            Return mX * vector.mX + mY * vector.mY + mZ * vector.mZ
+        End Function
+
+        Public Function Negate() As Vector3d
+            Return New Vector3d(-mX, -mY, -mZ)
+        End Function
+
+        Public Function MultiplyBy(factor As Double) As Vector3d
+            Return New Vector3d(mX * factor, mY * factor, mZ * factor)
+        End Function
+
+        Public Function DivideBy(divisor As Double) As Vector3d
+            Return New Vector3d(mX / divisor, mY / divisor, mZ / divisor)
+        End Function
+
+        ' Smallest angle between the two vectors, 0..pi.
+        Public Function GetAngleTo(vector As Vector3d) As Double
+            Return Math.Atan2(CrossProduct(vector).Length, DotProduct(vector))
+        End Function
+
+        ' Angle from this vector to the other, counter-clockwise about reference, 0..2pi.
+        Public Function GetAngleTo(vector As Vector3d, reference As Vector3d) As Double
+            Dim Ang As Double = Math.Atan2(reference.GetNormal().DotProduct(CrossProduct(vector)), DotProduct(vector))
+            If Ang < 0 Then Ang += 2 * Math.PI
+            Return Ang
+        End Function
+
+        ' Angle of the projection onto the plane, measured from the plane's X axis
+        ' (arbitrary-axis rule) counter-clockwise about its normal, 0..2pi.
+        Public Function AngleOnPlane(plane As Plane) As Double
+            Dim Cs As CoordinateSystem3d = plane.GetCoordinateSystem()
+            Dim Ang As Double = Math.Atan2(DotProduct(Cs.Yaxis), DotProduct(Cs.Xaxis))
+            If Ang < 0 Then Ang += 2 * Math.PI
+            Return Ang
+        End Function
+
+        ' Rotation about axis by angle (right-hand rule).
+        Public Function RotateBy(angle As Double, axis As Vector3d) As Vector3d
+            Return TransformBy(Matrix3d.Rotation(angle, axis, Point3d.Origin))
+        End Function
+
+        Public Function IsParallelTo(vector As Vector3d) As Boolean
+            Return CrossProduct(vector).Length <= Tolerance.Global.EqualVector * Math.Max(1.0, Length * vector.Length)
+        End Function
+
+        Public Function IsPerpendicularTo(vector As Vector3d) As Boolean
+            Return Math.Abs(DotProduct(vector)) <= Tolerance.Global.EqualVector * Math.Max(1.0, Length * vector.Length)
+        End Function
+
+        ' A unit vector perpendicular to this one.
+        Public Function GetPerpendicularVector() As Vector3d
+            Return Plane.ArbitraryXAxis(GetNormal())
+        End Function
+
+        ' Transforms as a direction: the translation part is ignored.
+        Public Function TransformBy(matrix As Matrix3d) As Vector3d
+            Return matrix.ApplyVector(Me)
+        End Function
+
+        Public Function IsEqualTo(vector As Vector3d) As Boolean
+            Return IsEqualTo(vector, Tolerance.Global)
+        End Function
+
+        Public Function IsEqualTo(vector As Vector3d, tolerance As Tolerance) As Boolean
+            Return (Me - vector).Length <= tolerance.EqualVector
+        End Function
+
+        Public Function ToArray() As Double()
+            Return New Double() {mX, mY, mZ}
+        End Function
+
+        Public Overloads Function Equals(vector As Vector3d) As Boolean
+            Return mX = vector.mX AndAlso mY = vector.mY AndAlso mZ = vector.mZ
+        End Function
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is Vector3d AndAlso Equals(DirectCast(obj, Vector3d))
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return mX.GetHashCode() Xor (mY.GetHashCode() << 1) Xor (mZ.GetHashCode() << 2)
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return "(" & Num(mX) & "," & Num(mY) & "," & Num(mZ) & ")"
+        End Function
+
+        Public Shared Operator +(a As Vector3d, b As Vector3d) As Vector3d
+            Return New Vector3d(a.mX + b.mX, a.mY + b.mY, a.mZ + b.mZ)
+        End Operator
+
+        Public Shared Operator -(a As Vector3d, b As Vector3d) As Vector3d
+            Return New Vector3d(a.mX - b.mX, a.mY - b.mY, a.mZ - b.mZ)
+        End Operator
+
+        Public Shared Operator -(a As Vector3d) As Vector3d
+            Return a.Negate()
+        End Operator
+
+        Public Shared Operator *(a As Vector3d, factor As Double) As Vector3d
+            Return a.MultiplyBy(factor)
+        End Operator
+
+        Public Shared Operator *(factor As Double, a As Vector3d) As Vector3d
+            Return a.MultiplyBy(factor)
+        End Operator
+
+        Public Shared Operator *(matrix As Matrix3d, vector As Vector3d) As Vector3d
+            Return matrix.ApplyVector(vector)
+        End Operator
+
+        Public Shared Operator /(a As Vector3d, divisor As Double) As Vector3d
+            Return a.DivideBy(divisor)
+        End Operator
+
+        Public Shared Operator =(a As Vector3d, b As Vector3d) As Boolean
+            Return a.Equals(b)
+        End Operator
+
+        Public Shared Operator <>(a As Vector3d, b As Vector3d) As Boolean
+            Return Not a.Equals(b)
+        End Operator
+    End Structure
+
+    ' Non-uniform scale factors (block references).
+    Public Structure Scale3d
+
+        Private ReadOnly mX As Double
+        Private ReadOnly mY As Double
+        Private ReadOnly mZ As Double
+        Private ReadOnly mSet As Boolean
+
+        Public Sub New(factor As Double)
+            Me.New(factor, factor, factor)
+        End Sub
+
+        Public Sub New(x As Double, y As Double, z As Double)
+            mX = x
+            mY = y
+            mZ = z
+            mSet = True
+        End Sub
+
+        ' A default Scale3d is 1,1,1 as in the real API.
+        Public ReadOnly Property X As Double
+            Get
+                Return If(mSet, mX, 1.0)
+            End Get
+        End Property
+
+        Public ReadOnly Property Y As Double
+            Get
+                Return If(mSet, mY, 1.0)
+            End Get
+        End Property
+
+        Public ReadOnly Property Z As Double
+            Get
+                Return If(mSet, mZ, 1.0)
+            End Get
+        End Property
+
+        ' The matrix that scales about the origin by these factors.
+        Public Function GetMatrix() As Matrix3d
+            Return New Matrix3d(New Double() {X, 0, 0, 0, 0, Y, 0, 0, 0, 0, Z, 0, 0, 0, 0, 1})
+        End Function
+
+        Public Function IsEqualTo(scale As Scale3d) As Boolean
+            Return Math.Abs(X - scale.X) <= Tolerance.Global.EqualPoint AndAlso
+                Math.Abs(Y - scale.Y) <= Tolerance.Global.EqualPoint AndAlso
+                Math.Abs(Z - scale.Z) <= Tolerance.Global.EqualPoint
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return "(" & Num(X) & "," & Num(Y) & "," & Num(Z) & ")"
+        End Function
+    End Structure
+
+    ' An origin with three axes.
+    Public Structure CoordinateSystem3d
+
+        Private ReadOnly mOrigin As Point3d
+        Private ReadOnly mXaxis As Vector3d
+        Private ReadOnly mYaxis As Vector3d
+
+        Public Sub New(origin As Point3d, xAxis As Vector3d, yAxis As Vector3d)
+            mOrigin = origin
+            mXaxis = xAxis
+            mYaxis = yAxis
+        End Sub
+
+        Public ReadOnly Property Origin As Point3d
+            Get
+                Return mOrigin
+            End Get
+        End Property
+
+        Public ReadOnly Property Xaxis As Vector3d
+            Get
+                Return mXaxis
+            End Get
+        End Property
+
+        Public ReadOnly Property Yaxis As Vector3d
+            Get
+                Return mYaxis
+            End Get
+        End Property
+
+        Public ReadOnly Property Zaxis As Vector3d
+            Get
+                Return mXaxis.CrossProduct(mYaxis).GetNormal()
+            End Get
+        End Property
+    End Structure
+
+    ' A 4x4 transformation matrix (row-major; points are column vectors).
+    Public Structure Matrix3d
+
+        Private ReadOnly mData() As Double
+
+        ' 16 values, row by row.
+        Public Sub New(data() As Double)
+            If data Is Nothing OrElse data.Length <> 16 Then
+                Throw New ArgumentException("Matrix3d needs 16 values.")
+            End If
+            mData = CType(data.Clone(), Double())
+        End Sub
+
+        ' A default Matrix3d behaves as the identity.
+        Private ReadOnly Property Data As Double()
+            Get
+                If mData Is Nothing Then Return IdentityData()
+                Return mData
+            End Get
+        End Property
+
+        Private Shared Function IdentityData() As Double()
+            Return New Double() {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1}
+        End Function
+
+        Public Shared ReadOnly Property Identity As Matrix3d
+            Get
+                Return New Matrix3d(IdentityData())
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(row As Integer, column As Integer) As Double
+            Get
+                Return Data(row * 4 + column)
+            End Get
+        End Property
+
+        Public Function ToArray() As Double()
+            Return CType(Data.Clone(), Double())
+        End Function
+
+        Public Shared Function Displacement(vector As Vector3d) As Matrix3d
+            Return New Matrix3d(New Double() {1, 0, 0, vector.X, 0, 1, 0, vector.Y, 0, 0, 1, vector.Z, 0, 0, 0, 1})
+        End Function
+
+        ' Uniform scaling about a base point.
+        Public Shared Function Scaling(scaleAll As Double, center As Point3d) As Matrix3d
+            Dim S As Double = scaleAll
+            Return New Matrix3d(New Double() {S, 0, 0, center.X * (1 - S),
+                                              0, S, 0, center.Y * (1 - S),
+                                              0, 0, S, center.Z * (1 - S),
+                                              0, 0, 0, 1})
+        End Function
+
+        ' Rotation by angle (radians, right-hand rule) about an axis through center.
+        Public Shared Function Rotation(angle As Double, axis As Vector3d, center As Point3d) As Matrix3d
+            Dim U As Vector3d = axis.GetNormal()
+            Dim C As Double = Math.Cos(angle)
+            Dim S As Double = Math.Sin(angle)
+            Dim T As Double = 1 - C
+            Dim R As New Matrix3d(New Double() {
+                T * U.X * U.X + C, T * U.X * U.Y - S * U.Z, T * U.X * U.Z + S * U.Y, 0,
+                T * U.X * U.Y + S * U.Z, T * U.Y * U.Y + C, T * U.Y * U.Z - S * U.X, 0,
+                T * U.X * U.Z - S * U.Y, T * U.Y * U.Z + S * U.X, T * U.Z * U.Z + C, 0,
+                0, 0, 0, 1})
+            Dim ToCenter As Vector3d = center.GetAsVector()
+            Return Displacement(ToCenter) * R * Displacement(ToCenter.Negate())
+        End Function
+
+        ' Mirror in a plane.
+        Public Shared Function Mirroring(plane As Plane) As Matrix3d
+            Dim N As Vector3d = plane.Normal
+            Dim D As Double = plane.PointOnPlane.GetAsVector().DotProduct(N)
+            Return New Matrix3d(New Double() {
+                1 - 2 * N.X * N.X, -2 * N.X * N.Y, -2 * N.X * N.Z, 2 * D * N.X,
+                -2 * N.X * N.Y, 1 - 2 * N.Y * N.Y, -2 * N.Y * N.Z, 2 * D * N.Y,
+                -2 * N.X * N.Z, -2 * N.Y * N.Z, 1 - 2 * N.Z * N.Z, 2 * D * N.Z,
+                0, 0, 0, 1})
+        End Function
+
+        ' Maps plane coordinates (arbitrary-axis rule for the normal) to world coordinates.
+        Public Shared Function PlaneToWorld(normal As Vector3d) As Matrix3d
+            Return PlaneToWorld(New Plane(Point3d.Origin, normal))
+        End Function
+
+        Public Shared Function PlaneToWorld(plane As Plane) As Matrix3d
+            Dim Cs As CoordinateSystem3d = plane.GetCoordinateSystem()
+            Return FromAxes(Cs.Origin, Cs.Xaxis, Cs.Yaxis, Cs.Zaxis)
+        End Function
+
+        Public Shared Function WorldToPlane(normal As Vector3d) As Matrix3d
+            Return PlaneToWorld(normal).Inverse()
+        End Function
+
+        Public Shared Function WorldToPlane(plane As Plane) As Matrix3d
+            Return PlaneToWorld(plane).Inverse()
+        End Function
+
+        ' Maps the "from" system onto the "to" system.
+        Public Shared Function AlignCoordinateSystem(fromOrigin As Point3d, fromXAxis As Vector3d, fromYAxis As Vector3d, fromZAxis As Vector3d,
+                                                     toOrigin As Point3d, toXAxis As Vector3d, toYAxis As Vector3d, toZAxis As Vector3d) As Matrix3d
+            Return FromAxes(toOrigin, toXAxis, toYAxis, toZAxis) * FromAxes(fromOrigin, fromXAxis, fromYAxis, fromZAxis).Inverse()
+        End Function
+
+        Private Shared Function FromAxes(origin As Point3d, xAxis As Vector3d, yAxis As Vector3d, zAxis As Vector3d) As Matrix3d
+            Return New Matrix3d(New Double() {xAxis.X, yAxis.X, zAxis.X, origin.X,
+                                              xAxis.Y, yAxis.Y, zAxis.Y, origin.Y,
+                                              xAxis.Z, yAxis.Z, zAxis.Z, origin.Z,
+                                              0, 0, 0, 1})
+        End Function
+
+        ' The system this matrix maps the world axes to.
+        Public ReadOnly Property CoordinateSystem3d As CoordinateSystem3d
+            Get
+                Return New CoordinateSystem3d(New Point3d(Item(0, 3), Item(1, 3), Item(2, 3)),
+                                              New Vector3d(Item(0, 0), Item(1, 0), Item(2, 0)),
+                                              New Vector3d(Item(0, 1), Item(1, 1), Item(2, 1)))
+            End Get
+        End Property
+
+        ' Product a*b: b is applied first.
+        Public Shared Operator *(a As Matrix3d, b As Matrix3d) As Matrix3d
+            Dim A1() As Double = a.Data
+            Dim B1() As Double = b.Data
+            Dim Res(15) As Double
+            For Row As Integer = 0 To 3
+                For Col As Integer = 0 To 3
+                    Dim Sum As Double = 0
+                    For K As Integer = 0 To 3
+                        Sum += A1(Row * 4 + K) * B1(K * 4 + Col)
+                    Next
+                    Res(Row * 4 + Col) = Sum
+                Next
+            Next
+            Return New Matrix3d(Res)
+        End Operator
+
+        Public Function PreMultiplyBy(leftSide As Matrix3d) As Matrix3d
+            Return leftSide * Me
+        End Function
+
+        Public Function PostMultiplyBy(rightSide As Matrix3d) As Matrix3d
+            Return Me * rightSide
+        End Function
+
+        Public Function Transpose() As Matrix3d
+            Dim Res(15) As Double
+            For Row As Integer = 0 To 3
+                For Col As Integer = 0 To 3
+                    Res(Col * 4 + Row) = Data(Row * 4 + Col)
+                Next
+            Next
+            Return New Matrix3d(Res)
+        End Function
+
+        ' Gauss-Jordan inverse; a singular matrix throws.
+        Public Function Inverse() As Matrix3d
+            Dim M(3, 7) As Double
+            For Row As Integer = 0 To 3
+                For Col As Integer = 0 To 3
+                    M(Row, Col) = Data(Row * 4 + Col)
+                Next
+                M(Row, Row + 4) = 1
+            Next
+            For Col As Integer = 0 To 3
+                Dim Pivot As Integer = Col
+                For Row As Integer = Col + 1 To 3
+                    If Math.Abs(M(Row, Col)) > Math.Abs(M(Pivot, Col)) Then Pivot = Row
+                Next
+                If Math.Abs(M(Pivot, Col)) < 1.0E-300 Then
+                    Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.DegenerateGeometry, "Matrix is singular.")
+                End If
+                If Pivot <> Col Then
+                    For K As Integer = 0 To 7
+                        Dim Tmp As Double = M(Col, K)
+                        M(Col, K) = M(Pivot, K)
+                        M(Pivot, K) = Tmp
+                    Next
+                End If
+                Dim Div As Double = M(Col, Col)
+                For K As Integer = 0 To 7
+                    M(Col, K) /= Div
+                Next
+                For Row As Integer = 0 To 3
+                    If Row <> Col AndAlso M(Row, Col) <> 0 Then
+                        Dim Fac As Double = M(Row, Col)
+                        For K As Integer = 0 To 7
+                            M(Row, K) -= Fac * M(Col, K)
+                        Next
+                    End If
+                Next
+            Next
+            Dim Res(15) As Double
+            For Row As Integer = 0 To 3
+                For Col As Integer = 0 To 3
+                    Res(Row * 4 + Col) = M(Row, Col + 4)
+                Next
+            Next
+            Return New Matrix3d(Res)
+        End Function
+
+        ' Uniform scale factor of the linear part (length of the transformed X axis).
+        Public Function GetScale() As Double
+            Return ApplyVector(Vector3d.XAxis).Length
+        End Function
+
+        Friend Function Apply(point As Point3d) As Point3d
+            Dim D() As Double = Data
+            Return New Point3d(D(0) * point.X + D(1) * point.Y + D(2) * point.Z + D(3),
+                               D(4) * point.X + D(5) * point.Y + D(6) * point.Z + D(7),
+                               D(8) * point.X + D(9) * point.Y + D(10) * point.Z + D(11))
+        End Function
+
+        Friend Function ApplyVector(vector As Vector3d) As Vector3d
+            Dim D() As Double = Data
+            Return New Vector3d(D(0) * vector.X + D(1) * vector.Y + D(2) * vector.Z,
+                                D(4) * vector.X + D(5) * vector.Y + D(6) * vector.Z,
+                                D(8) * vector.X + D(9) * vector.Y + D(10) * vector.Z)
+        End Function
+
+        Public Function IsEqualTo(matrix As Matrix3d) As Boolean
+            For Idx As Integer = 0 To 15
+                If Math.Abs(Data(Idx) - matrix.Data(Idx)) > Tolerance.Global.EqualPoint Then Return False
+            Next
+            Return True
+        End Function
+
+        Public Overrides Function ToString() As String
+            Dim Parts As New List(Of String)
+            For Row As Integer = 0 To 3
+                Parts.Add("(" & Num(Item(Row, 0)) & "," & Num(Item(Row, 1)) & "," & Num(Item(Row, 2)) & "," & Num(Item(Row, 3)) & ")")
+            Next
+            Return "(" & String.Join(",", Parts) & ")"
+        End Function
+    End Structure
+
+    ' Base of the geometric (non-database) objects; disposing does nothing.
+    Public MustInherit Class Entity3d
+        Implements IDisposable
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public MustInherit Class Entity2d
+        Implements IDisposable
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    ' An infinite plane through a point with a normal.
+    Public Class Plane
+        Inherits Entity3d
+
+        Private mOrigin As Point3d
+        Private mNormal As Vector3d
+
+        ' The XY plane.
+        Public Sub New()
+            Me.New(Point3d.Origin, Vector3d.ZAxis)
+        End Sub
+
+        Public Sub New(origin As Point3d, normal As Vector3d)
+            If normal.Length = 0 Then
+                Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.DegenerateGeometry, "Plane normal is zero.")
+            End If
+            mOrigin = origin
+            mNormal = normal.GetNormal()
+        End Sub
+
+        Public ReadOnly Property Normal As Vector3d
+            Get
+                Return mNormal
+            End Get
+        End Property
+
+        Public ReadOnly Property PointOnPlane As Point3d
+            Get
+                Return mOrigin
+            End Get
+        End Property
+
+        ' Axes by the arbitrary-axis rule (the rule drawings use for object coordinate systems).
+        Public Function GetCoordinateSystem() As CoordinateSystem3d
+            Dim Xax As Vector3d = ArbitraryXAxis(mNormal)
+            Return New CoordinateSystem3d(mOrigin, Xax, mNormal.CrossProduct(Xax).GetNormal())
+        End Function
+
+        Public Function DistanceTo(point As Point3d) As Double
+            Return Math.Abs(mOrigin.GetVectorTo(point).DotProduct(mNormal))
+        End Function
+
+        Friend Shared Function ArbitraryXAxis(normal As Vector3d) As Vector3d
+            Dim N As Vector3d = normal.GetNormal()
+            If Math.Abs(N.X) < 1.0 / 64 AndAlso Math.Abs(N.Y) < 1.0 / 64 Then
+                Return Vector3d.YAxis.CrossProduct(N).GetNormal()
+            End If
+            Return Vector3d.ZAxis.CrossProduct(N).GetNormal()
+        End Function
+    End Class
+
+    ' A parametric curve in space.
+    Public MustInherit Class Curve3d
+        Inherits Entity3d
+
+        Public MustOverride ReadOnly Property StartPoint As Point3d
+        Public MustOverride ReadOnly Property EndPoint As Point3d
+        Public MustOverride Function EvaluatePoint(param As Double) As Point3d
+        Public MustOverride Function GetParameterOf(point As Point3d) As Double
+        Public MustOverride Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
+
+        Public Function GetLength(fromParameter As Double, toParameter As Double) As Double
+            Return GetLength(fromParameter, toParameter, Geometry.Tolerance.Global.EqualPoint)
+        End Function
+    End Class
+
+    ' A parametric curve in the plane.
+    Public MustInherit Class Curve2d
+        Inherits Entity2d
+
+        Public MustOverride ReadOnly Property StartPoint As Point2d
+        Public MustOverride ReadOnly Property EndPoint As Point2d
+        Public MustOverride Function EvaluatePoint(param As Double) As Point2d
+        Public MustOverride Function GetParameterOf(point As Point2d) As Double
+        Public MustOverride Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
+
+        Public Function GetLength(fromParameter As Double, toParameter As Double) As Double
+            Return GetLength(fromParameter, toParameter, Geometry.Tolerance.Global.EqualPoint)
+        End Function
+    End Class
+
+    ' Straight segment; parameter 0 at the start, 1 at the end.
+    Public Class LineSegment3d
+        Inherits Curve3d
+
+        Private ReadOnly mStart As Point3d
+        Private ReadOnly mEnd As Point3d
+
+        Public Sub New(startPoint As Point3d, endPoint As Point3d)
+            mStart = startPoint
+            mEnd = endPoint
+        End Sub
+
+        Public Overrides ReadOnly Property StartPoint As Point3d
+            Get
+                Return mStart
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property EndPoint As Point3d
+            Get
+                Return mEnd
+            End Get
+        End Property
+
+        Public ReadOnly Property MidPoint As Point3d
+            Get
+                Return EvaluatePoint(0.5)
+            End Get
+        End Property
+
+        Public ReadOnly Property Direction As Vector3d
+            Get
+                Return mStart.GetVectorTo(mEnd).GetNormal()
+            End Get
+        End Property
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return mStart.DistanceTo(mEnd)
+            End Get
+        End Property
+
+        Public Overrides Function EvaluatePoint(param As Double) As Point3d
+            Return mStart + mStart.GetVectorTo(mEnd) * param
+        End Function
+
+        Public Overrides Function GetParameterOf(point As Point3d) As Double
+            Dim Seg As Vector3d = mStart.GetVectorTo(mEnd)
+            Dim Len2 As Double = Seg.DotProduct(Seg)
+            If Len2 = 0 Then Return 0
+            Return mStart.GetVectorTo(point).DotProduct(Seg) / Len2
+        End Function
+
+        Public Overrides Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
+            Return Math.Abs(toParameter - fromParameter) * Length
+        End Function
+    End Class
+
+    Public Class LineSegment2d
+        Inherits Curve2d
+
+        Private ReadOnly mStart As Point2d
+        Private ReadOnly mEnd As Point2d
+
+        Public Sub New(startPoint As Point2d, endPoint As Point2d)
+            mStart = startPoint
+            mEnd = endPoint
+        End Sub
+
+        Public Overrides ReadOnly Property StartPoint As Point2d
+            Get
+                Return mStart
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property EndPoint As Point2d
+            Get
+                Return mEnd
+            End Get
+        End Property
+
+        Public ReadOnly Property MidPoint As Point2d
+            Get
+                Return EvaluatePoint(0.5)
+            End Get
+        End Property
+
+        Public ReadOnly Property Direction As Vector2d
+            Get
+                Return mStart.GetVectorTo(mEnd).GetNormal()
+            End Get
+        End Property
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return mStart.GetDistanceTo(mEnd)
+            End Get
+        End Property
+
+        Public Overrides Function EvaluatePoint(param As Double) As Point2d
+            Return mStart + mStart.GetVectorTo(mEnd) * param
+        End Function
+
+        Public Overrides Function GetParameterOf(point As Point2d) As Double
+            Dim Seg As Vector2d = mStart.GetVectorTo(mEnd)
+            Dim Len2 As Double = Seg.DotProduct(Seg)
+            If Len2 = 0 Then Return 0
+            Return mStart.GetVectorTo(point).DotProduct(Seg) / Len2
+        End Function
+
+        Public Overrides Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
+            Return Math.Abs(toParameter - fromParameter) * Length
+        End Function
+    End Class
+
+    ' Circular arc in space. The parameter is the angle (radians) from ReferenceVector,
+    ' counter-clockwise about Normal; the arc runs from StartAngle to EndAngle.
+    Public Class CircularArc3d
+        Inherits Curve3d
+
+        Private mCenter As Point3d
+        Private mNormal As Vector3d
+        Private mRefVec As Vector3d
+        Private mRadius As Double
+        Private mStartAngle As Double
+        Private mEndAngle As Double
+
+        ' Arc through three points: StartAngle 0 at the first point, EndAngle at the third.
+        Public Sub New(startPoint As Point3d, pointOnArc As Point3d, endPoint As Point3d)
+            Dim Ab As Vector3d = startPoint.GetVectorTo(pointOnArc)
+            Dim Ac As Vector3d = startPoint.GetVectorTo(endPoint)
+            Dim Nrm As Vector3d = Ab.CrossProduct(Ac)
+            Dim Nrm2 As Double = Nrm.DotProduct(Nrm)
+            If Nrm.Length <= Tolerance.Global.EqualVector * Math.Max(1.0, Ab.Length * Ac.Length) Then
+                Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.DegenerateGeometry, "The three points are collinear.")
+            End If
+            Dim ToCen As Vector3d = (Nrm.CrossProduct(Ab) * Ac.DotProduct(Ac) + Ac.CrossProduct(Nrm) * Ab.DotProduct(Ab)) / (2 * Nrm2)
+            mCenter = startPoint + ToCen
+            mRadius = ToCen.Length
+            mNormal = Nrm.GetNormal()
+            mRefVec = mCenter.GetVectorTo(startPoint).GetNormal()
+            mStartAngle = 0
+            mEndAngle = AngleOf(endPoint)
+        End Sub
+
+        ' Full circle.
+        Public Sub New(center As Point3d, normal As Vector3d, radius As Double)
+            Me.New(center, normal, Plane.ArbitraryXAxis(normal), radius, 0, 2 * Math.PI)
+        End Sub
+
+        Public Sub New(center As Point3d, normal As Vector3d, referenceVector As Vector3d, radius As Double, startAngle As Double, endAngle As Double)
+            mCenter = center
+            mNormal = normal.GetNormal()
+            ' Keep the reference vector in the arc's plane.
+            Dim Ref As Vector3d = referenceVector - mNormal * referenceVector.DotProduct(mNormal)
+            mRefVec = If(Ref.Length = 0, Plane.ArbitraryXAxis(mNormal), Ref.GetNormal())
+            mRadius = radius
+            mStartAngle = startAngle
+            mEndAngle = endAngle
+        End Sub
+
+        Public ReadOnly Property Center As Point3d
+            Get
+                Return mCenter
+            End Get
+        End Property
+
+        Public ReadOnly Property Radius As Double
+            Get
+                Return mRadius
+            End Get
+        End Property
+
+        Public ReadOnly Property Normal As Vector3d
+            Get
+                Return mNormal
+            End Get
+        End Property
+
+        Public ReadOnly Property ReferenceVector As Vector3d
+            Get
+                Return mRefVec
+            End Get
+        End Property
+
+        Public ReadOnly Property StartAngle As Double
+            Get
+                Return mStartAngle
+            End Get
+        End Property
+
+        Public ReadOnly Property EndAngle As Double
+            Get
+                Return mEndAngle
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property StartPoint As Point3d
+            Get
+                Return EvaluatePoint(mStartAngle)
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property EndPoint As Point3d
+            Get
+                Return EvaluatePoint(mEndAngle)
+            End Get
+        End Property
+
+        Public Overrides Function EvaluatePoint(param As Double) As Point3d
+            Dim Perp As Vector3d = mNormal.CrossProduct(mRefVec)
+            Return mCenter + (mRefVec * Math.Cos(param) + Perp * Math.Sin(param)) * mRadius
+        End Function
+
+        ' Angle of the point about the center, taken into the arc's range where possible.
+        Public Overrides Function GetParameterOf(point As Point3d) As Double
+            Dim Ang As Double = AngleOf(point)
+            If Ang < mStartAngle Then Ang += 2 * Math.PI * Math.Ceiling((mStartAngle - Ang) / (2 * Math.PI))
+            ' A point at the start of a closed arc reads as the start.
+            If Ang - mStartAngle >= 2 * Math.PI - 0.000000001 Then Ang -= 2 * Math.PI
+            Return Ang
+        End Function
+
+        Public Overrides Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
+            Return Math.Abs(toParameter - fromParameter) * mRadius
+        End Function
+
+        ' Angle 0..2pi of a point from ReferenceVector about Normal.
+        Private Function AngleOf(point As Point3d) As Double
+            Dim V As Vector3d = mCenter.GetVectorTo(point)
+            Dim Ang As Double = Math.Atan2(mNormal.DotProduct(mRefVec.CrossProduct(V)), mRefVec.DotProduct(V))
+            If Ang < 0 Then Ang += 2 * Math.PI
+            Return Ang
+        End Function
+    End Class
+
+    ' Circular arc in the plane. The parameter is the angle (radians) from ReferenceVector,
+    ' counter-clockwise, or clockwise when IsClockWise; the arc runs from StartAngle to EndAngle.
+    Public Class CircularArc2d
+        Inherits Curve2d
+
+        Private mCenter As Point2d
+        Private mRefVec As Vector2d
+        Private mRadius As Double
+        Private mStartAngle As Double
+        Private mEndAngle As Double
+        Private mClockWise As Boolean
+
+        ' Arc through three points: StartAngle 0 at the first point, EndAngle at the third.
+        Public Sub New(startPoint As Point2d, pointOnArc As Point2d, endPoint As Point2d)
+            Dim Ax As Double = startPoint.X, Ay As Double = startPoint.Y
+            Dim Bx As Double = pointOnArc.X, By As Double = pointOnArc.Y
+            Dim Cx As Double = endPoint.X, Cy As Double = endPoint.Y
+            Dim D As Double = 2 * (Ax * (By - Cy) + Bx * (Cy - Ay) + Cx * (Ay - By))
+            If Math.Abs(D) <= 1.0E-20 Then
+                Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.DegenerateGeometry, "The three points are collinear.")
+            End If
+            Dim A2 As Double = Ax * Ax + Ay * Ay
+            Dim B2 As Double = Bx * Bx + By * By
+            Dim C2 As Double = Cx * Cx + Cy * Cy
+            mCenter = New Point2d((A2 * (By - Cy) + B2 * (Cy - Ay) + C2 * (Ay - By)) / D,
+                                  (A2 * (Cx - Bx) + B2 * (Ax - Cx) + C2 * (Bx - Ax)) / D)
+            mRadius = mCenter.GetDistanceTo(startPoint)
+            mRefVec = mCenter.GetVectorTo(startPoint).GetNormal()
+            ' D < 0 means the points turn clockwise.
+            mClockWise = D < 0
+            mStartAngle = 0
+            mEndAngle = AngleOf(endPoint)
+        End Sub
+
+        Public Sub New(center As Point2d, radius As Double)
+            mCenter = center
+            mRadius = radius
+            mRefVec = Vector2d.XAxis
+            mStartAngle = 0
+            mEndAngle = 2 * Math.PI
+        End Sub
+
+        Public ReadOnly Property Center As Point2d
+            Get
+                Return mCenter
+            End Get
+        End Property
+
+        Public ReadOnly Property Radius As Double
+            Get
+                Return mRadius
+            End Get
+        End Property
+
+        Public ReadOnly Property ReferenceVector As Vector2d
+            Get
+                Return mRefVec
+            End Get
+        End Property
+
+        Public ReadOnly Property StartAngle As Double
+            Get
+                Return mStartAngle
+            End Get
+        End Property
+
+        Public ReadOnly Property EndAngle As Double
+            Get
+                Return mEndAngle
+            End Get
+        End Property
+
+        Public ReadOnly Property IsClockWise As Boolean
+            Get
+                Return mClockWise
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property StartPoint As Point2d
+            Get
+                Return EvaluatePoint(mStartAngle)
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property EndPoint As Point2d
+            Get
+                Return EvaluatePoint(mEndAngle)
+            End Get
+        End Property
+
+        Public Overrides Function EvaluatePoint(param As Double) As Point2d
+            Dim Sgn As Double = If(mClockWise, -1.0, 1.0)
+            Dim Perp As New Vector2d(-mRefVec.Y * Sgn, mRefVec.X * Sgn)
+            Return mCenter + (mRefVec * Math.Cos(param) + Perp * Math.Sin(param)) * mRadius
+        End Function
+
+        Public Overrides Function GetParameterOf(point As Point2d) As Double
+            Dim Ang As Double = AngleOf(point)
+            If Ang < mStartAngle Then Ang += 2 * Math.PI * Math.Ceiling((mStartAngle - Ang) / (2 * Math.PI))
+            If Ang - mStartAngle >= 2 * Math.PI - 0.000000001 Then Ang -= 2 * Math.PI
+            Return Ang
+        End Function
+
+        Public Overrides Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
+            Return Math.Abs(toParameter - fromParameter) * mRadius
+        End Function
+
+        ' Angle 0..2pi of a point from ReferenceVector in the arc's direction.
+        Private Function AngleOf(point As Point2d) As Double
+            Dim V As Vector2d = mCenter.GetVectorTo(point)
+            Dim Ang As Double = Math.Atan2(mRefVec.X * V.Y - mRefVec.Y * V.X, mRefVec.DotProduct(V))
+            If mClockWise Then Ang = -Ang
+            If Ang < 0 Then Ang += 2 * Math.PI
+            Return Ang
+        End Function
+    End Class
+
+End Namespace
