@@ -105,8 +105,12 @@ Public Module SupGenSystem
         Dim BasLst As List(Of String) = SplitPath(BasFil)
         BasLst.RemoveAt(BasLst.Count - 1) ' the folder of the base file
         Dim TrgLst As List(Of String) = SplitPath(TrgFil)
-        If BasLst.Count = 0 OrElse TrgLst.Count = 0 OrElse
-           Not String.Equals(BasLst(0), TrgLst(0), StringComparison.OrdinalIgnoreCase) Then Return ""
+        ' A UNC root is the server and share: "\\srv\share".
+        Dim RootNum As Integer = If(BasFil.StartsWith("\\") OrElse TrgFil.StartsWith("\\"), 3, 1)
+        If BasLst.Count < RootNum OrElse TrgLst.Count <= RootNum Then Return ""
+        For RootIdx As Integer = 0 To RootNum - 1
+            If Not String.Equals(BasLst(RootIdx), TrgLst(RootIdx), StringComparison.OrdinalIgnoreCase) Then Return ""
+        Next
         Dim CmnNum As Integer = 0
         While CmnNum < BasLst.Count AndAlso CmnNum < TrgLst.Count - 1 AndAlso
               String.Equals(BasLst(CmnNum), TrgLst(CmnNum), StringComparison.OrdinalIgnoreCase)
@@ -167,5 +171,15 @@ Public Module SupGenSystem
         Next
         Return PrtLst
     End Function
+
+    ' Opens a file or address with the program the desktop associates with it. Mono looks up
+    ' xdg-open for Process.Start(file) but never runs it, so off Windows it is started directly.
+    Public Sub ShellOpen(Target As String)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(Target) With {.UseShellExecute = True})
+        Else
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("xdg-open", """" & Target.Replace("\", "/") & """") With {.UseShellExecute = False})
+        End If
+    End Sub
 
 End Module

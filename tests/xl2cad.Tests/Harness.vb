@@ -49,7 +49,7 @@ Public Class Harness
 
     Public Function Run(psi As ProcessStartInfo, lines As String()) As String
         Dim sb As New StringBuilder
-        Using p As New Process
+        Using p As New System.Diagnostics.Process
             p.StartInfo = psi
             AddHandler p.OutputDataReceived, Sub(s, e) If e.Data IsNot Nothing Then SyncLock sb : sb.AppendLine(e.Data) : End SyncLock
             AddHandler p.ErrorDataReceived, Sub(s, e) If e.Data IsNot Nothing Then SyncLock sb : sb.AppendLine(e.Data) : End SyncLock
