@@ -147,10 +147,10 @@ End Sub
         ' folder with its trailing slash. For "C:\Plug\Bin" the position is 8 and the result is
         ' "C:\Plug\". With no backslash it returns 0, the folder part becomes empty, and the help
         ' path is relative.
-        Dim AppDotDir As String = AppDllDir.Substring(0, InStrRev(AppDllDir, "\"))
+        Dim AppDotDir As String = AppDllDir.Substring(0, InStrRev(AppDllDir, IO.Path.DirectorySeparatorChar))
         Dim HlpFle As String = AppDotDir & "Help\" & My.Application.Info.ProductName & ".htm"
         ' Process.Start opens the file with whatever program the shell associates with .htm.
-        System.Diagnostics.Process.Start(HlpFle)
+        Process.Start(HlpFle)
     End If
 End Sub
 

@@ -451,7 +451,7 @@ Module ExcelXmlDriver
 				Dim WrkBok As New Dictionary(Of String, String)
 
 				'' get list of matching nodes
-				XmlLst = XmlDoc.DocumentElement.GetElementsByTagName("sheet")
+				XmlLst = XmlDoc.DocumentElement.GetElementsByTagName("sheet", "*")
 
 				'' interrogate nodes
 				For Each FndNod As Xml.XmlNode In XmlLst
@@ -1965,7 +1965,7 @@ Module ExcelXmlDriver
 		Using WrkXls As Object = New XLWorkbook
 
 			'' add worksheet
-			Using WrkSht As Object = WrkXls.Worksheets.Add(ShtNam)
+			Dim WrkSht As Object = WrkXls.Worksheets.Add(ShtNam)
 
 				'' initialize counters
 				Dim RowCtr As Integer
@@ -2007,8 +2007,6 @@ Module ExcelXmlDriver
 
 				'' adjust columns
 				WrkSht.Columns.AdjustToContents()
-
-			End Using
 
 			'' save and dispose of workbook
 			WrkXls.SaveAs(XlsFil)

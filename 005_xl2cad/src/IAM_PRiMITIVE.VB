@@ -51,7 +51,7 @@ Public Module PriLaunch
 
                                 End Using
                             Case "Direct"
-                                System.Diagnostics.Process.Start(Link.FilAct)
+                                Process.Start(Link.FilAct)
                         End Select
                     End If
                 End If

@@ -356,7 +356,7 @@ Public Class PriManager
             xlsApp.ExcelOpened = False
           End Using
         ElseIf AppMod = "Direct" Then
-          System.Diagnostics.Process.Start(DocFul)
+          Process.Start(DocFul)
         End If
       End If
     Else

@@ -150,8 +150,8 @@ Partial Public Class PriStyleMan
     End Sub
 
     Private Sub StyKillExt_Click(sender As System.Object, e As System.EventArgs) Handles StyDel.Click
-        ' The comparison ignores case, so "!Defaults" or "!DEFAULTS" is also protected.
-        If StyLst.Text.ToLower <> "!defaults" Then
+        ' The comparison ignores case, so "!Default" or "!DEFAULT" is also protected.
+        If StyLst.Text.ToLower <> "!default" Then
             Dim Fil As String = My.Application.Info.DirectoryPath & "\Data\" & StyLst.Text & ".XSF"
             ' Only a file in the Data folder is deleted. If none is there, the list entry and the
             ' controls stay as they are.

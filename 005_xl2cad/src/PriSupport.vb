@@ -1055,7 +1055,7 @@ Module PriSupport
 
                                 For Each PthNam As KeyValuePair(Of String, List(Of AppSupport.LinkDataType)) In LnkDbs
 
-                                    If XLApp.FileOpen(PthNam.Key) Then
+                                    If XLApp.FileOpen(PthNam.Value(0).FilAct) Then
 
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing File (" & PthNam.Key & ") ...", True)
 

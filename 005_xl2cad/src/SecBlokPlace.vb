@@ -131,6 +131,7 @@ Partial Public Class SecBlokPlace
               WrkBlkRec = SupExtDatabase.BlockRecByName(ActDbs, WrkBlkNam, OpenMode.ForWrite)
               WrkIns = SupExtBlockRec.AddInsert(ActSpc, WrkBlkRec, WrkBlkPos, WrkSclNum, WrkDblRot, WrkAttDct)
               WrkIns.ColorIndex = WrkBlkCol
+              WrkIns.Layer = WrkBlkLay
             End If
           End If
         Next

@@ -109,6 +109,7 @@ Public Class SecBlokScan
                                                         sbnmlst.Add(blkNam)
                                                     Else
                                                         dwgObj = objExc.ActiveWorkbook.WorkSheets(blkNam)
+                                                        dwgObj.Activate()
                                                     End If
 
                                                     ' The output row is always Excel's active cell row.

@@ -1,6 +1,8 @@
 Option Explicit On
 Option Infer Off
 
+Imports System.Runtime.InteropServices
+
 ''' <summary>
 ''' Lists picked drawings (name in grid column 0, folder in column 1). On OK it writes a heading row
 ''' and one row per drawing into the active Excel sheet, starting at the selected cell. Options
@@ -510,8 +512,8 @@ Public Class SecDwgCatalog
         ' Release The Object
         RelObj.UserControl = True
         ' UserControl = True keeps Excel open for the user once this last reference is released.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(RelObj)
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(RelObj)
+        Marshal.ReleaseComObject(RelObj)
+        Marshal.FinalReleaseComObject(RelObj)
         RelObj = Nothing
 
         ' Try To Free As Much As Possible

@@ -157,6 +157,6 @@ Public Module SecLinkReport
         ' same file is overwritten on every run.
         File.WriteAllText(Path.GetTempPath + "tempfile.htm", myHtml.ToString)
         ' The page opens in whatever program the shell associates with .htm files.
-        System.Diagnostics.Process.Start(Path.GetTempPath + "tempfile.htm")
+        Process.Start(Path.GetTempPath + "tempfile.htm")
     End Sub
 End Module

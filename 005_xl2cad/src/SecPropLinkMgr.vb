@@ -474,7 +474,7 @@ Public Class SecPropLinkMgr
               Dim Obj As Entity = DirectCast(ObjID.GetObject(OpenMode.ForRead), Entity) 'Entity
               ' When the entity already carries xdata, its second value is reused as the key, so
               ' picking the same object again keeps the same rule key.
-              Dim RSLT As Boolean = SupExtEntity.XdataGet(Obj, "DSTP_XL2CAD", DXCD, DXVL) 'Get XDATA
+              Dim RSLT As Boolean = SupExtEntity.XdataGet(Obj, "DSAC_SRCKEY", DXCD, DXVL) 'Get XDATA
               If RSLT = True Then 'Check for existing key
                 ObjKey = CStr(DXVL(1)) 'Set key
               Else

@@ -244,7 +244,7 @@ Public Class SecPropLinkUpd
                     ReDim xDatVal(7)
                     AcdObj = ObjId.GetObject(OpenMode.ForRead)
                     ' The second xdata value is taken as the object key.
-                    If SupExtEntity.XdataGet(AcdObj, "DSTP_XL2CAD", xDatTyp, xDatVal) Then
+                    If SupExtEntity.XdataGet(AcdObj, "DSAC_SRCKEY", xDatTyp, xDatVal) Then
                         ObjKey = xDatVal(1)
                         WrkCtr = 0
                         For Each TmpRec In WrkCol

@@ -172,14 +172,4 @@ Public Module SupGenSystem
         Return PrtLst
     End Function
 
-    ' Opens a file or address with the program the desktop associates with it. Mono looks up
-    ' xdg-open for Process.Start(file) but never runs it, so off Windows it is started directly.
-    Public Sub ShellOpen(Target As String)
-        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
-            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(Target) With {.UseShellExecute = True})
-        Else
-            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("xdg-open", """" & Target.Replace("\", "/") & """") With {.UseShellExecute = False})
-        End If
-    End Sub
-
 End Module

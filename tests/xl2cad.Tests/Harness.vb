@@ -51,8 +51,9 @@ Public Class Harness
         Dim sb As New StringBuilder
         Using p As New System.Diagnostics.Process
             p.StartInfo = psi
-            AddHandler p.OutputDataReceived, Sub(s, e) If e.Data IsNot Nothing Then SyncLock sb : sb.AppendLine(e.Data) : End SyncLock
-            AddHandler p.ErrorDataReceived, Sub(s, e) If e.Data IsNot Nothing Then SyncLock sb : sb.AppendLine(e.Data) : End SyncLock
+            Dim outEnd As New Threading.ManualResetEvent(False), errEnd As New Threading.ManualResetEvent(False)
+            AddHandler p.OutputDataReceived, Sub(s, e) Collect(sb, e.Data, outEnd)
+            AddHandler p.ErrorDataReceived, Sub(s, e) Collect(sb, e.Data, errEnd)
             p.Start()
             p.BeginOutputReadLine()
             p.BeginErrorReadLine()
@@ -60,11 +61,79 @@ Public Class Harness
                 p.StandardInput.WriteLine(l)
             Next
             p.StandardInput.Close()
-            If Not p.WaitForExit(180000) Then p.Kill()
-            p.WaitForExit()
+            ' A program the host started (Excel) may hold the output pipes open after the host has
+            ' ended, so the end of the output is waited for only a little after the host's exit.
+            Dim watch As Stopwatch = Stopwatch.StartNew
+            Do Until p.HasExited OrElse watch.ElapsedMilliseconds > 180000
+                Threading.Thread.Sleep(50)
+            Loop
+            If Not p.HasExited Then p.Kill()
+            Threading.WaitHandle.WaitAll({outEnd, errEnd}, 3000)
         End Using
         SyncLock sb
             Return sb.ToString
         End SyncLock
     End Function
+
+    Private Shared Sub Collect(sb As StringBuilder, line As String, ended As Threading.ManualResetEvent)
+        If line Is Nothing Then ended.Set() : Return
+        SyncLock sb
+            sb.AppendLine(line)
+        End SyncLock
+    End Sub
+
+    ''' <summary>The host's start info with the plug-in, as RunHost starts it.</summary>
+    Public Function HostInfo(drawing As String) As ProcessStartInfo
+        Return StartInfo(Path.Combine(PlugDir, "CadHost.exe"), """" & drawing & """ """ & Path.Combine(PlugDir, "xl2cad.dll") & """")
+    End Function
+
+    ''' <summary>
+    ''' Puts a recording "xdg-open" first on the program's PATH, so each file or address handed to
+    ''' the desktop shell is printed as "[opened] target" instead of opened.
+    ''' </summary>
+    Public Function WithShellRecorder(psi As ProcessStartInfo) As ProcessStartInfo
+        Dim script As String = WriteFile("shell/xdg-open", "#!/bin/sh" & vbLf & "echo ""[opened] $1""" & vbLf)
+        Using p As System.Diagnostics.Process = System.Diagnostics.Process.Start(New ProcessStartInfo("chmod", "+x """ & script & """") With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        psi.EnvironmentVariables("PATH") = Path.GetDirectoryName(script) & ":" & Environment.GetEnvironmentVariable("PATH")
+        Return psi
+    End Function
+
+    ''' <summary>Starts the EXCEL stand-in (this HOME) on a workbook with a selection; returns once it answers.</summary>
+    Public Function StartExcel(book As String, selection As String) As System.Diagnostics.Process
+        Dim psi As ProcessStartInfo = StartInfo(Path.Combine(OutDir, "excel", "Excel.exe"), """" & book & """ """ & selection & """")
+        psi.FileName = Path.Combine(OutDir, "excel", "EXCEL")
+        psi.RedirectStandardInput = False : psi.RedirectStandardOutput = False : psi.RedirectStandardError = False
+        Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+        ExcelClient.ExcelConnector.Connect(p.Id, 60000)
+        Return p
+    End Function
+
+    ''' <summary>The Application of the running EXCEL of this id, late-bound as the plug-in sees it.</summary>
+    Public Shared Function ExcelApp(p As System.Diagnostics.Process) As Object
+        Return New ExcelClient.ExcelApplicationClass(ExcelClient.ExcelConnector.Connect(p.Id, 30000))
+    End Function
+
+    ''' <summary>The EXCEL stand-ins running under this HOME (started by the test or by the programs).</summary>
+    Public Function ExcelProcesses() As List(Of System.Diagnostics.Process)
+        Dim found As New List(Of System.Diagnostics.Process)
+        For Each p As System.Diagnostics.Process In System.Diagnostics.Process.GetProcessesByName("EXCEL")
+            Try
+                If (ChrW(0) & File.ReadAllText("/proc/" & p.Id & "/environ")).Contains(ChrW(0) & "HOME=" & Home & ChrW(0)) Then found.Add(p)
+            Catch
+            End Try
+        Next
+        Return found
+    End Function
+
+    ''' <summary>Ends every EXCEL stand-in running under this HOME.</summary>
+    Public Sub StopExcel()
+        For Each p As System.Diagnostics.Process In ExcelProcesses()
+            Try
+                p.Kill() : p.WaitForExit()
+            Catch
+            End Try
+        Next
+    End Sub
 End Class

@@ -58,7 +58,8 @@ Namespace Bricscad.ApplicationServices
                     If doc Is Nothing Then Return ""
                     Return System.IO.Path.GetFileName(doc.Name)
                 Case "_VERNUM"
-                    Return "21.2.07"
+                    ' CADHOST_VERNUM lets a run pose as another host release.
+                    Return If(Environment.GetEnvironmentVariable("CADHOST_VERNUM"), "21.2.07")
                 Case "ACADVER"
                     Return "21.2 BricsCAD"
                 Case "COLORTHEME"
@@ -66,8 +67,8 @@ Namespace Bricscad.ApplicationServices
                     Return CShort(1)
                 Case "SRCHPATH"
                     If SysVars.ContainsKey(name) Then Return SysVars(name)
-                    If doc Is Nothing Then Return Environment.CurrentDirectory
-                    Return doc.Prefix.TrimEnd("\"c)
+                    ' The user's support folder (the drawing's folder is searched apart from it).
+                    Return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Bricsys", "BricsCAD", "V21x64", "en_US", "Support")
                 Case "CTAB"
                     Return "Model"
                 Case "CLAYER"

@@ -379,8 +379,13 @@ Namespace Teigha.DatabaseServices
         Public Function GetObject(mode As OpenMode, openErased As Boolean, forceOpenOnLockedLayers As Boolean) As DBObject
             If IsNull Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.NullObjectId)
             Dim tr = Db.TransactionManager.TopTransaction
-            If tr Is Nothing Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.NoActiveTransactions)
-            Return tr.GetObject(Me, mode, openErased, forceOpenOnLockedLayers)
+            If tr IsNot Nothing Then Return tr.GetObject(Me, mode, openErased, forceOpenOnLockedLayers)
+            ' No transaction: Teigha opens the object directly (open/close model; Dispose closes it).
+            Dim obj = Db.FindObject(HandleValue)
+            If obj Is Nothing Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.KeyNotFound, "eUnknownHandle")
+            If obj.mErased AndAlso Not openErased Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.WasErased)
+            If mode = OpenMode.ForWrite Then obj.mWriteEnabled = True
+            Return obj
         End Function
 
         Public Overrides Function Equals(obj As Object) As Boolean
@@ -1813,7 +1818,20 @@ Namespace Teigha.DatabaseServices
 
         Public Property RetainOriginalThumbnailBitmap As Boolean
 
+        ' A saved drawing carries a preview; here it is drawn from model space when none was set.
+        Private mThumbnail As System.Drawing.Bitmap
         Public Property ThumbnailBitmap As System.Drawing.Bitmap
+            Get
+                If mThumbnail Is Nothing AndAlso Not mModelSpace.IsNull Then
+                    Dim ms = TryCast(GetObjectById(mModelSpace), BlockTableRecord)
+                    If ms IsNot Nothing Then Return ms.PreviewIcon
+                End If
+                Return mThumbnail
+            End Get
+            Set(value As System.Drawing.Bitmap)
+                mThumbnail = value
+            End Set
+        End Property
 
         ' Extents of model space, from its entities.
         Public ReadOnly Property Extmin As Point3d
@@ -1865,11 +1883,20 @@ Namespace Teigha.DatabaseServices
         End Sub
 
         Public Sub SaveAs(fileName As String, version As DwgVersion)
+            SetSaveVersion(version)
             DwgFile.Write(Me, fileName)
         End Sub
 
         Public Sub SaveAs(fileName As String, bBakAndRename As Boolean, version As DwgVersion, security As Object)
+            SetSaveVersion(version)
             DwgFile.Write(Me, fileName)
+        End Sub
+
+        ' The file takes the format it is saved in ("AC1032" for Current).
+        Private Sub SetSaveVersion(version As DwgVersion)
+            For Each n As String In [Enum].GetNames(GetType(DwgVersion))
+                If n.StartsWith("AC") AndAlso CType([Enum].Parse(GetType(DwgVersion), n), DwgVersion) = version Then mVersion = n : Exit Sub
+            Next
         End Sub
     End Class
 

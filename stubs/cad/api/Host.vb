@@ -9,7 +9,8 @@
 '     applications registered for autoload under
 '     HKCU\Software\Bricsys\Bricscad\V21x64\en_US\Applications\* (LOADER, LOADCTRLS 2, MANAGED 1) and
 '     each plug-in named on the command line, calls IExtensionApplication.Initialize and collects the
-'     <CommandMethod> names. Then it reads standard input.
+'     <CommandMethod> names. Then it reads standard input. The host reports _VERNUM 21.2.07, or the
+'     value of the environment variable CADHOST_VERNUM when set.
 '
 '   Commands (any case; a leading "_" or "." is ignored; empty lines are skipped):
 '     <NAME>            runs the plug-in command NAME
@@ -334,6 +335,8 @@ Namespace CadHostStandIn
         ''' <summary>Runs queued work on the UI thread: commands when idle, "!" lines when a dialog waits.</summary>
         Private Shared Sub OnTick(sender As Object, e As EventArgs)
             If Pending OrElse Quitting Then Return
+            ' A user acts once the window is idle, not while one of its handlers runs DoEvents.
+            If InDoEvents() Then Return
             HostDialogs.DetectWindows()
             Dim line As String = Nothing
             If ActionBaselines.Count > 0 Then
@@ -366,6 +369,14 @@ Namespace CadHostStandIn
                 Quit()
             End If
         End Sub
+
+        Private Shared Function InDoEvents() As Boolean
+            For Each f As System.Diagnostics.StackFrame In New System.Diagnostics.StackTrace(False).GetFrames()
+                Dim m As MethodBase = f.GetMethod()
+                If m IsNot Nothing AndAlso m.Name = "DoEvents" AndAlso m.DeclaringType Is GetType(System.Windows.Forms.Application) Then Return True
+            Next
+            Return False
+        End Function
 
         ''' <summary>Runs an action through the message queue (so the timer is free to tick in nested loops).</summary>
         Private Shared Sub Dispatch(action As Action)

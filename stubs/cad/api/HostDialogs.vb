@@ -146,7 +146,11 @@ Namespace CadHostStandIn
         Private Function FindControl(root As Control, key As String) As Control
             Dim byName As Control = FindBy(root, Function(c) String.Equals(c.Name, key, StringComparison.OrdinalIgnoreCase))
             If byName IsNot Nothing Then Return byName
-            Return FindBy(root, Function(c) String.Equals(Plain(c.Text), Plain(key), StringComparison.OrdinalIgnoreCase))
+            Dim byText As Control = FindBy(root, Function(c) String.Equals(Plain(c.Text), Plain(key), StringComparison.OrdinalIgnoreCase))
+            If byText IsNot Nothing OrElse TypeOf root IsNot Form Then Return byText
+            ' A ToolStripComboBox / ToolStripTextBox is reached through the control it hosts.
+            Dim host As ToolStripControlHost = TryCast(FindMenuItem(CType(root, Form), key), ToolStripControlHost)
+            Return If(host IsNot Nothing, host.Control, Nothing)
         End Function
 
         Private Function FindBy(root As Control, test As Func(Of Control, Boolean)) As Control

@@ -57,7 +57,9 @@ Public Module ExcelConnector
         Dim Exe As String = Path.Combine(Dir, "Excel.exe")
         Dim Host As String = Path.Combine(Dir, "EXCEL")
         If Not File.Exists(Host) Then Host = "mono"
-        Dim Psi As New ProcessStartInfo(Host, """" & Exe & """ /automation") With {.UseShellExecute = False}
+        ' Started apart from the caller's console, as COM starts Excel: its output goes nowhere, so it
+        ' holds no pipe of the caller open after the caller has ended.
+        Dim Psi As New ProcessStartInfo("/bin/sh", "-c 'exec """ & Host & """ """ & Exe & """ /automation >/dev/null 2>&1 </dev/null'") With {.UseShellExecute = False}
         Dim Proc As Process = Process.Start(Psi)
         Dim App As ExlApplication = Connect(Proc.Id, 60000)
         If App Is Nothing Then Throw New Exception("Cannot create ActiveX component.")

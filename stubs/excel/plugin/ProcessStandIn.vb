@@ -1,7 +1,8 @@
 ' Stand-in for the System.Diagnostics.Process members the plug-in calls; not the real product.
 ' Mono reports no main window (title or handle) for a process on Linux, so for an EXCEL stand-in the
 ' title is asked from that process (its window's caption while it is visible, else empty) and
-' CloseMainWindow asks it to close. Linked into the plug-in (root namespace, no Namespace line) so the
+' CloseMainWindow asks it to close. Mono's shell start finds no program for a document, so a file or
+' address handed to the shell goes to the desktop's opener, xdg-open. Linked into the plug-in (root namespace, no Namespace line) so the
 ' code's unqualified Process calls bind here before its Imports; everything else is passed on.
 
 ''' <summary>A process as the plug-in sees it: System.Diagnostics.Process, with Excel's window.</summary>
@@ -12,19 +13,48 @@ Friend Class Process
         _Proc = Proc
     End Sub
 
+    ' As in one Windows session, only the processes of this user (the same HOME) are listed.
     Public Shared Function GetProcessesByName(ProcessName As String) As Process()
-        Return Array.ConvertAll(System.Diagnostics.Process.GetProcessesByName(ProcessName), Function(P) New Process(P))
+        Dim Lst As New List(Of Process)
+        For Each P As System.Diagnostics.Process In System.Diagnostics.Process.GetProcessesByName(ProcessName)
+            If SameUser(P) Then Lst.Add(New Process(P))
+        Next
+        Return Lst.ToArray
+    End Function
+
+    Private Shared Function SameUser(P As System.Diagnostics.Process) As Boolean
+        Try
+            For Each Entry As String In IO.File.ReadAllText("/proc/" & P.Id & "/environ").Split(ChrW(0))
+                If Entry.StartsWith("HOME=") Then Return Entry.Substring(5) = Environment.GetEnvironmentVariable("HOME")
+            Next
+        Catch
+        End Try
+        ' No environment: a process that has ended (a zombie), no session of this user.
+        Return False
     End Function
 
     Public Shared Function GetProcessById(ProcessId As Integer) As Process
         Return New Process(System.Diagnostics.Process.GetProcessById(ProcessId))
     End Function
 
+    ' The shell opens a workbook in Excel: here a visible EXCEL stand-in with that book.
     Public Shared Function Start(FileName As String) As System.Diagnostics.Process
-        Return System.Diagnostics.Process.Start(FileName)
+        Select Case IO.Path.GetExtension(FileName).ToLowerInvariant
+            Case ".xlsx", ".xlsm", ".xls"
+                Dim Dir As String = ExcelClient.ExcelConnector.ExcelFolder()
+                ' Apart from the caller's console, so it holds no pipe of the caller open.
+                Dim Psi As New System.Diagnostics.ProcessStartInfo("/bin/sh", "-c 'exec """ & IO.Path.Combine(Dir, "EXCEL") & """ """ & IO.Path.Combine(Dir, "Excel.exe") & """ """ & FileName & """ >/dev/null 2>&1 </dev/null'")
+                Psi.UseShellExecute = False
+                Return System.Diagnostics.Process.Start(Psi)
+        End Select
+        Return Start(New System.Diagnostics.ProcessStartInfo(FileName))
     End Function
 
     Public Shared Function Start(StartInfo As System.Diagnostics.ProcessStartInfo) As System.Diagnostics.Process
+        Dim Target As String = StartInfo.FileName
+        If StartInfo.UseShellExecute AndAlso Environment.OSVersion.Platform = PlatformID.Unix AndAlso Not Target.EndsWith(".exe", StringComparison.OrdinalIgnoreCase) Then
+            StartInfo = New System.Diagnostics.ProcessStartInfo("xdg-open", """" & Target.Replace("\", "/") & """") With {.UseShellExecute = False}
+        End If
         Return System.Diagnostics.Process.Start(StartInfo)
     End Function
 
