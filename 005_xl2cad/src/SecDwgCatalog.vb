@@ -1,8 +1,6 @@
 Option Explicit On
 Option Infer Off
 
-Imports System.Runtime.InteropServices
-
 ''' <summary>
 ''' Lists picked drawings (name in grid column 0, folder in column 1). On OK it writes a heading row
 ''' and one row per drawing into the active Excel sheet, starting at the selected cell. Options

@@ -438,7 +438,7 @@ Namespace CadHostStandIn
                 arg = text.Substring(sp + 1).Trim()
             End If
             name = name.TrimStart("_"c, "."c, "'"c)
-            Out("Command: " & text & vbLf)
+            Out(If(AtLineStart, "", vbLf) & "Command: " & text & vbLf)
             Try
                 Select Case name.ToUpperInvariant()
                     Case "QUIT", "EXIT"

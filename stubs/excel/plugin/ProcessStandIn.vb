@@ -1,4 +1,4 @@
-' Stand-in for the System.Diagnostics.Process members the plug-in calls; not the real product.
+' Stand-in for the System.Diagnostics.Process members the plug-in calls, and VB's AppActivate; not the real product.
 ' Mono reports no main window (title or handle) for a process on Linux, so for an EXCEL stand-in the
 ' title is asked from that process (its window's caption while it is visible, else empty) and
 ' CloseMainWindow asks it to close. Mono's shell start finds no program for a document, so a file or
@@ -13,13 +13,27 @@ Friend Class Process
         _Proc = Proc
     End Sub
 
-    ' As in one Windows session, only the processes of this user (the same HOME) are listed.
+    ' As in one Windows session, only the processes of this user (the same HOME) are listed. The name
+    ' is the kernel's: Mono names a child it started after the program it ran (/bin/sh for an EXCEL
+    ' started through the shell).
     Public Shared Function GetProcessesByName(ProcessName As String) As Process()
         Dim Lst As New List(Of Process)
-        For Each P As System.Diagnostics.Process In System.Diagnostics.Process.GetProcessesByName(ProcessName)
-            If SameUser(P) Then Lst.Add(New Process(P))
+        For Each P As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses()
+            If String.Equals(KernelName(P), ProcessName, StringComparison.OrdinalIgnoreCase) AndAlso SameUser(P) Then Lst.Add(New Process(P))
         Next
         Return Lst.ToArray
+    End Function
+
+    Private Shared Function KernelName(P As System.Diagnostics.Process) As String
+        Try
+            Return IO.File.ReadAllText("/proc/" & P.Id & "/comm").Trim()
+        Catch
+        End Try
+        Try
+            Return P.ProcessName
+        Catch
+            Return ""
+        End Try
     End Function
 
     Private Shared Function SameUser(P As System.Diagnostics.Process) As Boolean
@@ -83,9 +97,38 @@ Friend Class Process
         _Proc.Kill()
     End Sub
 
+    ' Brings the EXCEL stand-in's window to the front (showing it again activates it).
+    Friend Sub ActivateWindow()
+        Dim App As ExcelStub.ExlApplication = ExcelApp()
+        If App IsNot Nothing Then App.Visible = True
+    End Sub
+
     ' The Excel stand-in's Application when this process is one, else Nothing.
     Private Function ExcelApp() As ExcelStub.ExlApplication
-        If Not String.Equals(_Proc.ProcessName, "EXCEL", StringComparison.OrdinalIgnoreCase) Then Return Nothing
+        If Not String.Equals(KernelName(_Proc), "EXCEL", StringComparison.OrdinalIgnoreCase) Then Return Nothing
         Return ExcelClient.ExcelConnector.Connect(_Proc.Id, 5000)
     End Function
 End Class
+
+''' <summary>
+''' AppActivate(Title): Mono's looks only among this process's forms, so a title not found there is
+''' looked for among the EXCEL stand-ins' windows (exact title first, then one starting with it).
+''' </summary>
+Friend Module AppActivateStandIn
+    Public Sub AppActivate(Title As String)
+        Try
+            Microsoft.VisualBasic.Interaction.AppActivate(Title)
+            Exit Sub
+        Catch Ex As ArgumentException
+        End Try
+        Dim Found As Process = Nothing
+        For Each P As Process In Process.GetProcessesByName("EXCEL")
+            Dim Caption As String = P.MainWindowTitle
+            If Caption.Length = 0 Then Continue For
+            If String.Equals(Caption, Title, StringComparison.OrdinalIgnoreCase) Then Found = P : Exit For
+            If Found Is Nothing AndAlso Caption.StartsWith(Title, StringComparison.OrdinalIgnoreCase) Then Found = P
+        Next
+        If Found Is Nothing Then Throw New ArgumentException("Process '" & Title & "' was not found.")
+        Found.ActivateWindow()
+    End Sub
+End Module
