@@ -21,6 +21,14 @@ Public Class StartupTests
     End Sub
 
     <Fact>
+    Public Sub MenuCommandUnloadsTheGroupAndLoadsItsMenuFileAgain()
+        Dim h As New Harness
+        Dim output As String = h.RunHost(h.WriteFile("a.dwg", Drawing), "XLCUI", "QUIT")
+        Dim reload As String = output.Substring(output.IndexOf("Command: XLCUI"))
+        Assert.Contains("Menu group XL2CAD unloaded." & vbLf & "Menu group XL2CAD loaded.", reload.Replace(vbCrLf, vbLf))
+    End Sub
+
+    <Fact>
     Public Sub AboutShowsTheAssemblysDescription()
         Dim h As New Harness
         Dim output As String = h.RunHost(h.WriteFile("a.dwg", Drawing), "XL2CADVER", "!dump", "!click OK", "QUIT")
