@@ -223,28 +223,6 @@ Namespace Bricscad.EditorInput
         Public Property UseDashedLine As Boolean
     End Class
 
-    Public Class PromptDoubleOptions
-        Inherits PromptNumericalOptions
-
-        Public Sub New(message As String)
-            MyBase.New(message)
-        End Sub
-
-        Public Property DefaultValue As Double
-    End Class
-
-    Public Class PromptIntegerOptions
-        Inherits PromptNumericalOptions
-
-        Public Sub New(message As String)
-            MyBase.New(message)
-        End Sub
-
-        Public Property DefaultValue As Integer
-        Public Property LowerLimit As Integer = Integer.MinValue
-        Public Property UpperLimit As Integer = Integer.MaxValue
-    End Class
-
     Public Class PromptEntityOptions
         Inherits PromptEditorOptions
 
@@ -447,22 +425,6 @@ Namespace Bricscad.EditorInput
         End Property
     End Class
 
-    Public Class PromptIntegerResult
-        Inherits PromptResult
-
-        Friend Number As Integer
-
-        Friend Sub New(status As PromptStatus, text As String)
-            MyBase.New(status, text)
-        End Sub
-
-        Public ReadOnly Property Value As Integer
-            Get
-                Return Number
-            End Get
-        End Property
-    End Class
-
     Public Class PromptSelectionResult
         Private ReadOnly St As PromptStatus
         Private ReadOnly Ss As SelectionSet
@@ -622,14 +584,6 @@ Namespace Bricscad.EditorInput
             Return ReadPoint(options, options.AllowNone)
         End Function
 
-        Public Function GetCorner(message As String, basePoint As Point3d) As PromptPointResult
-            Return GetCorner(New PromptCornerOptions(message, basePoint))
-        End Function
-
-        Public Function GetCorner(options As PromptCornerOptions) As PromptPointResult
-            Return ReadPoint(options, options.AllowNone)
-        End Function
-
         Private Function ReadPoint(options As PromptOptions, allowNone As Boolean) As PromptPointResult
             Do
                 Dim line As String = Host.ReadAnswer(options.PromptText())
@@ -689,78 +643,6 @@ Namespace Bricscad.EditorInput
                     End If
                 Else
                     Host.Out("Requires a distance or two points." & vbLf)
-                End If
-            Loop
-        End Function
-
-        Public Function GetDouble(message As String) As PromptDoubleResult
-            Return GetDouble(New PromptDoubleOptions(message))
-        End Function
-
-        Public Function GetDouble(options As PromptDoubleOptions) As PromptDoubleResult
-            Do
-                Dim line As String = Host.ReadAnswer(options.PromptText())
-                If line Is Nothing Then Return New PromptDoubleResult(PromptStatus.Cancel, "")
-                If line.Trim().Length = 0 Then
-                    If options.UseDefaultValue Then
-                        Dim d As New PromptDoubleResult(PromptStatus.OK, "")
-                        d.Number = options.DefaultValue
-                        Return d
-                    End If
-                    Return New PromptDoubleResult(PromptStatus.None, "")
-                End If
-                Dim kw As String = options.Keywords.Match(line)
-                If kw IsNot Nothing Then Return New PromptDoubleResult(PromptStatus.Keyword, kw)
-                Dim value As Double
-                If Double.TryParse(line.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, value) Then
-                    If value < 0 AndAlso Not options.AllowNegative Then
-                        Host.Out("Value must be positive." & vbLf)
-                    ElseIf value = 0 AndAlso Not options.AllowZero Then
-                        Host.Out("Value must not be zero." & vbLf)
-                    Else
-                        Dim r As New PromptDoubleResult(PromptStatus.OK, "")
-                        r.Number = value
-                        Return r
-                    End If
-                Else
-                    Host.Out("Requires a number." & vbLf)
-                End If
-            Loop
-        End Function
-
-        Public Function GetInteger(message As String) As PromptIntegerResult
-            Return GetInteger(New PromptIntegerOptions(message))
-        End Function
-
-        Public Function GetInteger(options As PromptIntegerOptions) As PromptIntegerResult
-            Do
-                Dim line As String = Host.ReadAnswer(options.PromptText())
-                If line Is Nothing Then Return New PromptIntegerResult(PromptStatus.Cancel, "")
-                If line.Trim().Length = 0 Then
-                    If options.UseDefaultValue Then
-                        Dim d As New PromptIntegerResult(PromptStatus.OK, "")
-                        d.Number = options.DefaultValue
-                        Return d
-                    End If
-                    Return New PromptIntegerResult(PromptStatus.None, "")
-                End If
-                Dim kw As String = options.Keywords.Match(line)
-                If kw IsNot Nothing Then Return New PromptIntegerResult(PromptStatus.Keyword, kw)
-                Dim value As Integer
-                If Integer.TryParse(line.Trim(), NumberStyles.Integer, CultureInfo.InvariantCulture, value) Then
-                    If value < 0 AndAlso Not options.AllowNegative Then
-                        Host.Out("Value must be positive." & vbLf)
-                    ElseIf value = 0 AndAlso Not options.AllowZero Then
-                        Host.Out("Value must not be zero." & vbLf)
-                    ElseIf value < options.LowerLimit OrElse value > options.UpperLimit Then
-                        Host.Out("Value out of range." & vbLf)
-                    Else
-                        Dim r As New PromptIntegerResult(PromptStatus.OK, "")
-                        r.Number = value
-                        Return r
-                    End If
-                Else
-                    Host.Out("Requires an integer value." & vbLf)
                 End If
             Loop
         End Function

@@ -32,7 +32,7 @@
 '                 definitions and attributes)
 '     selection   handles separated by spaces or commas, or ALL (the SelectionFilter applies)
 '     keyword     a keyword, case-insensitive, or a unique prefix; empty = Keywords.Default
-'     string      the line as is; integer / double: a number
+'     string      the line as is
 '     An empty line answers None (or the default where one exists); the end of input answers Cancel.
 '     Any prompt also accepts its keywords.
 '

@@ -82,14 +82,16 @@ Public Module ExcelConnector
         Return Nothing
     End Function
 
-    Private Function SameUser(Proc As Process) As Boolean
+    ''' <summary>True for a running process of this user (the same HOME).</summary>
+    Public Function SameUser(Proc As Process) As Boolean
         Try
             For Each Entry As String In File.ReadAllText("/proc/" & Proc.Id & "/environ").Split(ChrW(0))
                 If Entry.StartsWith("HOME=") Then Return Entry.Substring(5) = Environment.GetEnvironmentVariable("HOME")
             Next
         Catch
         End Try
-        Return True
+        ' No environment: a process that has ended (a zombie), or another user's.
+        Return False
     End Function
 
     Private Function StartOf(Proc As Process) As Date

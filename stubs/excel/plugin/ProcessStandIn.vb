@@ -19,7 +19,7 @@ Friend Class Process
     Public Shared Function GetProcessesByName(ProcessName As String) As Process()
         Dim Lst As New List(Of Process)
         For Each P As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses()
-            If String.Equals(KernelName(P), ProcessName, StringComparison.OrdinalIgnoreCase) AndAlso SameUser(P) Then Lst.Add(New Process(P))
+            If String.Equals(KernelName(P), ProcessName, StringComparison.OrdinalIgnoreCase) AndAlso ExcelClient.ExcelConnector.SameUser(P) Then Lst.Add(New Process(P))
         Next
         Return Lst.ToArray
     End Function
@@ -34,17 +34,6 @@ Friend Class Process
         Catch
             Return ""
         End Try
-    End Function
-
-    Private Shared Function SameUser(P As System.Diagnostics.Process) As Boolean
-        Try
-            For Each Entry As String In IO.File.ReadAllText("/proc/" & P.Id & "/environ").Split(ChrW(0))
-                If Entry.StartsWith("HOME=") Then Return Entry.Substring(5) = Environment.GetEnvironmentVariable("HOME")
-            Next
-        Catch
-        End Try
-        ' No environment: a process that has ended (a zombie), no session of this user.
-        Return False
     End Function
 
     Public Shared Function GetProcessById(ProcessId As Integer) As Process
