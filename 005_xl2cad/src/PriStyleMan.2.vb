@@ -176,9 +176,9 @@ Partial Public Class PriStyleMan
         Dim Res As String = InputWindow(Msg, Ttl, Def, Center(WindowsRect(ActEdt))).Trim
         If Res <> "" Then
             Dim Writeable As Boolean = True
-            ' LCase gives ".xsf". Windows file names ignore case, so this is the same file that
-            ' Delete and the selection handler look for as ".XSF".
-            Dim Fil As String = My.Application.Info.DirectoryPath & "\Data\" & Res & "." & LCase("XSF")
+            ' Written as ".XSF", the case that Delete and the style search look for, so that file
+            ' systems which match names by case find it too.
+            Dim Fil As String = My.Application.Info.DirectoryPath & "\Data\" & Res & ".XSF"
             If File.Exists(Fil) = True Then
                 ' An existing read-only file is reported and left untouched. Nothing is written.
                 If (GetAttr(Fil) And FileAttribute.ReadOnly) = FileAttribute.ReadOnly Then

@@ -86,7 +86,7 @@ Public Class JobsSetupTests
         File.WriteAllText(Path.Combine(Directory.CreateDirectory(Path.Combine(h.Home, ".config/Bricsys/BricsCAD/V21x64/en_US/Support")).FullName, "Shared.XSF"), shipped)
         Dim name As String = "test" & Path.GetFileName(h.Work)
         Dim old As String = Path.Combine(data, name & ".XSF")
-        Dim saved As String = Path.Combine(data, name & "new.xsf")
+        Dim saved As String = Path.Combine(data, name & "new.XSF")
         File.WriteAllText(old, shipped)
         Try
             Dim output As String = h.RunHost(dwg, "XL2CADSM", "!dump", "!select StyLst " & name,
@@ -107,6 +107,10 @@ Public Class JobsSetupTests
             Assert.False(File.Exists(old))
             Assert.Contains("[msgbox] Style Manager: Cannot Delete Default Style", output)
             Assert.True(File.Exists(Path.Combine(data, "!default.XSF")))
+            ' The next session finds the saved style and deletes it.
+            output = h.RunHost(dwg, "XL2CADSM", "!dump", "!select StyLst " & name & "new", "!click StyDel", "!close", "QUIT")
+            Assert.Matches("item \d+ " & name & "new", output)
+            Assert.False(File.Exists(saved))
         Finally
             If File.Exists(old) Then File.Delete(old)
             If File.Exists(saved) Then File.Delete(saved)
