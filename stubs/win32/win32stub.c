@@ -10,8 +10,7 @@
  *   CF_ENHMETAFILE (14)   CF_ENHMETAFILE.emf   an enhanced metafile, as a .emf file holds it
  * Put a picture on the clipboard:  mkdir -p ~/.win32-clipboard && cp drawing.emf ~/.win32-clipboard/CF_ENHMETAFILE.emf
  * Empty the clipboard:             rm -f ~/.win32-clipboard/CF_ENHMETAFILE.emf
- * (Bitmaps for xlsupp /SAP go through System.Windows.Forms.Clipboard, i.e. Mono's X11 clipboard,
- * not through this library; Mono 6.8 reads no bitmap that another process puts there.)
+ * (Bitmaps for xlsupp /SAP, CF_BITMAP.bmp in the same folder, are read by Clipboard.vb beside this.)
  *
  * Handles. xlsupp gives the clipboard's HENHMETAFILE to System.Drawing (New Metafile(hEmf, True)),
  * and libgdiplus takes an HENHMETAFILE to be one of its own GpMetafile pointers (it clones it, and

@@ -1,4 +1,6 @@
 Imports System.Diagnostics
+Imports System.Drawing
+Imports System.Drawing.Imaging
 Imports System.Xml.Linq
 Imports Xunit
 
@@ -154,24 +156,27 @@ Public Class XlsuppTests
         AssertSucceeded()
     End Sub
 
-    ' /SAP reads System.Windows.Forms.Clipboard (Mono: the X11 clipboard). Mono 6.8 cannot read a
-    ' bitmap another process puts there, so only the case without a bitmap is tested: an EMF on the
-    ' stand-in clipboard is not a bitmap.
     <Fact>
-    Public Sub SapWithoutABitmapWritesNothing()
-        PutEmfOnClipboard(MakeEmf())
+    Public Sub SapWritesTheClipboardBitmap()
+        Using bmp As New Bitmap(5, 3, PixelFormat.Format24bppRgb)
+            For i = 0 To 14 : bmp.SetPixel(i Mod 5, i \ 5, Color.FromArgb(i * 17, 255 - i * 17, i * 5)) : Next
+            bmp.Save(Path.Combine(ClipDir, "CF_BITMAP.bmp"), ImageFormat.Bmp)
+        End Using
         Dim outFile = Path.Combine(WorkDir, "o.png")
         RunXlsupp("/SAP", outFile)
-        Assert.False(File.Exists(outFile))
-        Dim values = ShellValues()
-        Assert.False(values.ContainsKey("Success"))
-        Assert.Equal("0", values("Active"))
+        Using png As New Bitmap(outFile)
+            Assert.Equal(ImageFormat.Png, png.RawFormat)
+            Assert.Equal(New Size(5, 3), png.Size)
+            For i = 0 To 14 : Assert.Equal(Color.FromArgb(i * 17, 255 - i * 17, i * 5), png.GetPixel(i Mod 5, i \ 5)) : Next
+        End Using
+        AssertSucceeded()
     End Sub
 
     <Theory>
     <InlineData("/SAE")>
     <InlineData("/SAM")>
     <InlineData("/MAI")>
+    <InlineData("/SAP")>
     Public Sub EmptyClipboardWritesNothing(switchName As String)
         Dim outFile = Path.Combine(WorkDir, "o.out")
         RunXlsupp(switchName, outFile)
