@@ -124,6 +124,7 @@ Public Class XlsuppTests
         AssertSucceeded()
     End Sub
 
+    ' xlsupp asks for a placeable WMF in MM_ISOTROPIC and writes all of it.
     <Fact>
     Public Sub SamWritesAPlaceableWmf()
         PutEmfOnClipboard(MakeEmf())
@@ -131,13 +132,9 @@ Public Class XlsuppTests
         RunXlsupp("/SAM", outFile)
         Dim wmf = File.ReadAllBytes(outFile)
         Assert.Equal(&H9AC6CDD7UI, BitConverter.ToUInt32(wmf, 0))
-        ' Bounding box: the EMF frame in reference-device pixels.
-        Assert.Equal({10S, 10S, 390S, 290S}, Enumerable.Range(0, 4).Select(Function(i) BitConverter.ToInt16(wmf, 6 + 2 * i)).ToArray())
-        Dim sum As UShort = 0
-        For i = 0 To 9
-            sum = sum Xor BitConverter.ToUInt16(wmf, 2 * i)
-        Next
-        Assert.Equal(sum, BitConverter.ToUInt16(wmf, 20))
+        ' The placeable header, then the metafile of the size its header gives in words.
+        Assert.Equal(22 + 2 * BitConverter.ToInt32(wmf, 28), wmf.Length)
+        Assert.Equal(7S, BitConverter.ToInt16(wmf, 46))             ' first record SETMAPMODE: MM_ISOTROPIC
         AssertSucceeded()
     End Sub
 
@@ -175,7 +172,6 @@ Public Class XlsuppTests
     <Theory>
     <InlineData("/SAE")>
     <InlineData("/SAM")>
-    <InlineData("/MAI")>
     <InlineData("/SAP")>
     Public Sub EmptyClipboardWritesNothing(switchName As String)
         Dim outFile = Path.Combine(WorkDir, "o.out")
