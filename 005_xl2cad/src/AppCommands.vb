@@ -143,9 +143,9 @@ End Sub
 <CommandMethod("XL2CADHLP")> Public Shared Sub XL2CADHLP()
     If AppSupport.VersionSupported() Then
         Dim AppDllDir As String = My.Application.Info.DirectoryPath
-        ' InStrRev gives the 1-based position of the last backslash, so the result is the parent
-        ' folder with its trailing slash. For "C:\Plug\Bin" the position is 8 and the result is
-        ' "C:\Plug\". With no backslash it returns 0, the folder part becomes empty, and the help
+        ' InStrRev gives the 1-based position of the last directory separator, so the result is the
+        ' parent folder with its trailing separator. For "C:\Plug\Bin" the position is 8 and the result
+        ' is "C:\Plug\". With no separator it returns 0, the folder part becomes empty, and the help
         ' path is relative.
         Dim AppDotDir As String = AppDllDir.Substring(0, InStrRev(AppDllDir, IO.Path.DirectorySeparatorChar))
         Dim HlpFle As String = AppDotDir & "Help\" & My.Application.Info.ProductName & ".htm"

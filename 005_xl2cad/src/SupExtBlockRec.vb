@@ -49,9 +49,7 @@ Public Module SupExtBlockRec
         BlkRef.SetDatabaseDefaults(BlkRec.Database)
         BlkRef.ScaleFactors = New Scale3d(Scale, Scale, Scale)
         BlkRef.Rotation = Rotation
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = SupExtDatabase.TopOrOwn(BlkRec.Database, Own)
-        Try
+        SupExtDatabase.InTrn(BlkRec.Database, Sub(Trn)
             AppendIn(Trn, BlkRec, BlkRef)
             For Each EntOid As ObjectId In BlkDef
                 Dim AttDef As AttributeDefinition = TryCast(Trn.GetObject(EntOid, OpenMode.ForRead), AttributeDefinition)
@@ -69,10 +67,7 @@ Public Module SupExtBlockRec
                 BlkRef.AttributeCollection.AppendAttribute(AttRef)
                 Trn.AddNewlyCreatedDBObject(AttRef, True)
             Next
-            If Own IsNot Nothing Then Own.Commit()
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Sub)
         Return BlkRef
     End Function
 
@@ -153,7 +148,7 @@ Public Module SupExtBlockRec
                     Mtx.SetDatabaseDefaults(BlkRec.Database)
                     Mtx.Attachment = CType(CInt(Num(Prt(2))), AttachmentPoint)
                     Mtx.TextHeight = Num(Prt(3))
-                    Mtx.Rotation = Num(Prt(4)) * Math.PI / 180
+                    Mtx.Rotation = SupGenDouble.ToRadians(Num(Prt(4)))
                     Mtx.Width = Num(Prt(5))
                     Mtx.Location = New Point3d(Num(Prt(6)), Num(Prt(7)), 0)
                     ' The text is the rest of the string and may hold commas itself.
@@ -176,9 +171,7 @@ Public Module SupExtBlockRec
     ''' <summary>Erases every entity of the block definition.</summary>
     <Extension()>
     Public Sub EmptyContents(ByVal BlkRec As BlockTableRecord, Optional ByVal Keep As Object = Nothing)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = SupExtDatabase.TopOrOwn(BlkRec.Database, Own)
-        Try
+        SupExtDatabase.InTrn(BlkRec.Database, Sub(Trn)
             Dim OidLst As New List(Of ObjectId)
             For Each EntOid As ObjectId In BlkRec
                 If Not EntOid.IsErased Then OidLst.Add(EntOid)
@@ -187,43 +180,30 @@ Public Module SupExtBlockRec
                 Dim Obj As DBObject = Trn.GetObject(EntOid, OpenMode.ForWrite)
                 Obj.Erase()
             Next
-            If Own IsNot Nothing Then Own.Commit()
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Sub)
     End Sub
 
     ''' <summary>Moves entity EntOid to the bottom of the block's draw order.</summary>
     <Extension()>
     Public Sub MoveToBottom(ByVal BlkRec As BlockTableRecord, ByVal EntOid As ObjectId)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = SupExtDatabase.TopOrOwn(BlkRec.Database, Own)
-        Try
+        SupExtDatabase.InTrn(BlkRec.Database, Sub(Trn)
             Dim DrwOrd As DrawOrderTable = Trn.GetObject(BlkRec.DrawOrderTableId, OpenMode.ForWrite)
             Dim OidCol As New ObjectIdCollection
             OidCol.Add(EntOid)
             DrwOrd.MoveToBottom(OidCol)
-            If Own IsNot Nothing Then Own.Commit()
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Sub)
     End Sub
 
     ''' <summary>Tags of the (non-constant) attribute definitions, in definition order.</summary>
     Public Function TagList(ByVal BlkRec As BlockTableRecord) As List(Of String)
         Dim Res As New List(Of String)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = SupExtDatabase.TopOrOwn(BlkRec.Database, Own)
-        Try
+        SupExtDatabase.InTrn(BlkRec.Database, Sub(Trn)
             For Each EntOid As ObjectId In BlkRec
                 Dim AttDef As AttributeDefinition = TryCast(Trn.GetObject(EntOid, OpenMode.ForRead), AttributeDefinition)
                 If AttDef Is Nothing OrElse AttDef.Constant Then Continue For
                 If Not Res.Contains(AttDef.Tag) Then Res.Add(AttDef.Tag)
             Next
-            If Own IsNot Nothing Then Own.Commit()
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Sub)
         Return Res
     End Function
 
@@ -272,15 +252,7 @@ Public Module SupExtBlockRec
 
     ' Appends Ent to BlkRec in the top transaction (or an own one) and returns its id.
     Private Function Append(ByVal BlkRec As BlockTableRecord, ByVal Ent As Entity) As ObjectId
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = SupExtDatabase.TopOrOwn(BlkRec.Database, Own)
-        Try
-            Dim Res As ObjectId = AppendIn(Trn, BlkRec, Ent)
-            If Own IsNot Nothing Then Own.Commit()
-            Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        Return SupExtDatabase.InTrn(BlkRec.Database, Function(Trn) AppendIn(Trn, BlkRec, Ent))
     End Function
 
     Private Function AppendIn(ByVal Trn As Transaction, ByVal BlkRec As BlockTableRecord, ByVal Ent As Entity) As ObjectId

@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.Windows.Forms
 
-' Form and control helpers: dark theme, a small input box, progress bar updates.
+' Form and control helpers: dark theme, small dialogs, progress bar updates.
 Public Module SupExtControls
 
     ' Dark theme colours (close to the CAD host's dark interface).
@@ -62,34 +62,36 @@ Public Module SupExtControls
         GrdCtl.RowHeadersDefaultCellStyle.ForeColor = DrkTxt
     End Sub
 
+    ' Makes DlgFrm a fixed dialog titled TtlStr with a client area of DlgSiz holding the controls
+    ' CtlArr, then OK and Cancel buttons at its bottom right as its accept and cancel buttons.
+    Public Sub MakeDialog(DlgFrm As Form, TtlStr As String, DlgSiz As Size, ParamArray CtlArr As Control())
+        Dim OkBtn As New Button With {.Name = "OkBtn", .Text = "OK", .DialogResult = DialogResult.OK}
+        Dim CanBtn As New Button With {.Name = "CanBtn", .Text = "Cancel", .DialogResult = DialogResult.Cancel}
+        DlgFrm.Text = TtlStr
+        DlgFrm.FormBorderStyle = FormBorderStyle.FixedDialog
+        DlgFrm.MinimizeBox = False
+        DlgFrm.MaximizeBox = False
+        DlgFrm.ShowInTaskbar = False
+        DlgFrm.ClientSize = DlgSiz
+        OkBtn.SetBounds(DlgSiz.Width - 166, DlgSiz.Height - 36, 75, 26)
+        CanBtn.SetBounds(DlgSiz.Width - 85, DlgSiz.Height - 36, 75, 26)
+        DlgFrm.Controls.AddRange(CtlArr)
+        DlgFrm.Controls.AddRange(New Control() {OkBtn, CanBtn})
+        DlgFrm.AcceptButton = OkBtn
+        DlgFrm.CancelButton = CanBtn
+    End Sub
+
     ' A small modal input box centred on CenPnt (screen coordinates). Returns the text entered, or
     ' "" when cancelled.
     Public Function InputWindow(PrmStr As String, TtlStr As String, DefStr As String, CenPnt As Point) As String
-        Using InpFrm As New Form, PrmLbl As New Label, InpTxt As New TextBox,
-              OkBtn As New Button, CanBtn As New Button
-            InpFrm.Text = TtlStr
-            InpFrm.FormBorderStyle = FormBorderStyle.FixedDialog
-            InpFrm.MinimizeBox = False
-            InpFrm.MaximizeBox = False
-            InpFrm.ShowInTaskbar = False
-            InpFrm.ClientSize = New Size(360, 130)
+        Using InpFrm As New Form, PrmLbl As New Label, InpTxt As New TextBox
             PrmLbl.Name = "PrmLbl"
             PrmLbl.Text = PrmStr
             PrmLbl.SetBounds(10, 8, 340, 48)
             InpTxt.Name = "InpTxt"
             InpTxt.Text = DefStr
             InpTxt.SetBounds(10, 60, 340, 22)
-            OkBtn.Name = "OkBtn"
-            OkBtn.Text = "OK"
-            OkBtn.DialogResult = DialogResult.OK
-            OkBtn.SetBounds(194, 94, 75, 26)
-            CanBtn.Name = "CanBtn"
-            CanBtn.Text = "Cancel"
-            CanBtn.DialogResult = DialogResult.Cancel
-            CanBtn.SetBounds(275, 94, 75, 26)
-            InpFrm.Controls.AddRange(New Control() {PrmLbl, InpTxt, OkBtn, CanBtn})
-            InpFrm.AcceptButton = OkBtn
-            InpFrm.CancelButton = CanBtn
+            MakeDialog(InpFrm, TtlStr, New Size(360, 130), PrmLbl, InpTxt)
             InpFrm.StartPosition = FormStartPosition.Manual
             InpFrm.Location = New Point(Math.Max(0, CenPnt.X - InpFrm.Width \ 2), Math.Max(0, CenPnt.Y - InpFrm.Height \ 2))
             If InpFrm.ShowDialog() = DialogResult.OK Then Return InpTxt.Text

@@ -16,41 +16,26 @@ Public Module SupExtDatabase
 
     ''' <summary>Returns the block definition Name, creating it when missing.</summary>
     Public Function BlockAdd(ByVal Dbs As Database, ByVal Name As String) As ObjectId
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
+        Return InTrn(Dbs, Function(Trn)
             Dim BlkTbl As BlockTable = Trn.GetObject(Dbs.BlockTableId, OpenMode.ForRead)
-            Dim Res As ObjectId
-            If BlkTbl.Has(Name) Then
-                Res = BlkTbl(Name)
-            Else
-                BlkTbl.UpgradeOpen()
-                Dim BlkRec As New BlockTableRecord
-                BlkRec.Name = Name
-                BlkRec.Origin = Point3d.Origin
-                Res = BlkTbl.Add(BlkRec)
-                Trn.AddNewlyCreatedDBObject(BlkRec, True)
-            End If
-            If Own IsNot Nothing Then Own.Commit()
+            If BlkTbl.Has(Name) Then Return BlkTbl(Name)
+            BlkTbl.UpgradeOpen()
+            Dim BlkRec As New BlockTableRecord
+            BlkRec.Name = Name
+            BlkRec.Origin = Point3d.Origin
+            Dim Res As ObjectId = BlkTbl.Add(BlkRec)
+            Trn.AddNewlyCreatedDBObject(BlkRec, True)
             Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Function)
     End Function
 
     ''' <summary>Attribute-definition tags of the block definition BlockName.</summary>
     Public Function BlockAttrTags(ByVal Dbs As Database, ByVal BlockName As String) As List(Of String)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
-            Dim Res As New List(Of String)
+        Return InTrn(Dbs, Function(Trn)
             Dim BlkRec As BlockTableRecord = BlockRecByName(Dbs, BlockName, OpenMode.ForRead)
-            If BlkRec IsNot Nothing Then Res = SupExtBlockRec.TagList(BlkRec)
-            If Own IsNot Nothing Then Own.Commit()
-            Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+            If BlkRec Is Nothing Then Return New List(Of String)
+            Return SupExtBlockRec.TagList(BlkRec)
+        End Function)
     End Function
 
     ''' <summary>
@@ -58,24 +43,11 @@ Public Module SupExtDatabase
     ''' xref-dependent blocks only when the flags ask for them.
     ''' </summary>
     Public Function BlockList(ByVal Dbs As Database, ByVal WithXrefs As Boolean, ByVal WithDependent As Boolean) As List(Of String)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
-            Dim Res As New List(Of String)
-            Dim BlkTbl As BlockTable = Trn.GetObject(Dbs.BlockTableId, OpenMode.ForRead)
-            For Each BlkOid As ObjectId In BlkTbl
-                Dim BlkRec As BlockTableRecord = Trn.GetObject(BlkOid, OpenMode.ForRead)
-                If BlkRec.IsLayout OrElse BlkRec.IsAnonymous OrElse BlkRec.Name.StartsWith("*") Then Continue For
-                If BlkRec.IsFromExternalReference AndAlso Not WithXrefs Then Continue For
-                If BlkRec.Name.Contains("|") AndAlso Not WithDependent Then Continue For
-                Res.Add(BlkRec.Name)
-            Next
-            Res.Sort(StringComparer.OrdinalIgnoreCase)
-            If Own IsNot Nothing Then Own.Commit()
-            Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        Return RecordNames(Dbs, Dbs.BlockTableId, WithDependent, Function(Rec)
+            Dim BlkRec As BlockTableRecord = Rec
+            Return BlkRec.IsLayout OrElse BlkRec.IsAnonymous OrElse BlkRec.Name.StartsWith("*") OrElse
+                   (BlkRec.IsFromExternalReference AndAlso Not WithXrefs)
+        End Function)
     End Function
 
     ''' <summary>Opens block definition Name in Mode (Nothing when absent).</summary>
@@ -92,9 +64,7 @@ Public Module SupExtDatabase
     ''' the file is not yet defined.
     ''' </summary>
     Public Function ImageLoad(ByVal Dbs As Database, ByVal FileName As String) As RasterImageDef
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
+        Return InTrn(Dbs, Function(Trn)
             Dim DicOid As ObjectId = RasterImageDef.GetImageDictionary(Dbs)
             If DicOid.IsNull Then DicOid = RasterImageDef.CreateImageDictionary(Dbs)
             Dim ImgDic As DBDictionary = Trn.GetObject(DicOid, OpenMode.ForRead)
@@ -120,20 +90,15 @@ Public Module SupExtDatabase
                 Trn.AddNewlyCreatedDBObject(Res, True)
             End If
             Res.Load()
-            If Own IsNot Nothing Then Own.Commit()
             Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Function)
     End Function
 
     ''' <summary>Layer Name, created when missing; Aci >= 0 sets its colour, -1 leaves it.</summary>
     <Extension()>
     Public Function LayerAdd(ByVal Dbs As Database, ByVal Name As String, ByVal Aci As Integer) As ObjectId
         If String.IsNullOrEmpty(Name) OrElse Name.Trim.Length = 0 Then Return Dbs.LayerZero
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
+        Return InTrn(Dbs, Function(Trn)
             Dim LayTbl As LayerTable = Trn.GetObject(Dbs.LayerTableId, OpenMode.ForRead)
             Dim Res As ObjectId
             Dim LayRec As LayerTableRecord
@@ -151,31 +116,13 @@ Public Module SupExtDatabase
                 Res = LayTbl.Add(LayRec)
                 Trn.AddNewlyCreatedDBObject(LayRec, True)
             End If
-            If Own IsNot Nothing Then Own.Commit()
             Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Function)
     End Function
 
     ''' <summary>Names of the layers; xref-dependent ones only when WithDependent is True.</summary>
     Public Function LayerList(ByVal Dbs As Database, ByVal WithDependent As Boolean) As List(Of String)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
-            Dim Res As New List(Of String)
-            Dim LayTbl As LayerTable = Trn.GetObject(Dbs.LayerTableId, OpenMode.ForRead)
-            For Each LayOid As ObjectId In LayTbl
-                Dim LayRec As LayerTableRecord = Trn.GetObject(LayOid, OpenMode.ForRead)
-                If LayRec.Name.Contains("|") AndAlso Not WithDependent Then Continue For
-                Res.Add(LayRec.Name)
-            Next
-            Res.Sort(StringComparer.OrdinalIgnoreCase)
-            If Own IsNot Nothing Then Own.Commit()
-            Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        Return RecordNames(Dbs, Dbs.LayerTableId, WithDependent, Function(Rec) False)
     End Function
 
     ''' <summary>Linetype Name; loaded from acad.lin, or made plain, when missing.</summary>
@@ -187,9 +134,7 @@ Public Module SupExtDatabase
             Case "BYBLOCK" : Return Dbs.ByBlockLinetype
             Case "CONTINUOUS" : Return Dbs.ContinuousLinetype
         End Select
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
+        Return InTrn(Dbs, Function(Trn)
             Dim LtpTbl As LinetypeTable = Trn.GetObject(Dbs.LinetypeTableId, OpenMode.ForRead)
             If Not LtpTbl.Has(Name) Then
                 ' Late bound: the host may or may not offer LoadLineTypeFile.
@@ -210,11 +155,8 @@ Public Module SupExtDatabase
                 Res = LtpTbl.Add(LtpRec)
                 Trn.AddNewlyCreatedDBObject(LtpRec, True)
             End If
-            If Own IsNot Nothing Then Own.Commit()
             Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Function)
     End Function
 
     ''' <summary>Model space opened in Mode through the top transaction.</summary>
@@ -228,23 +170,13 @@ Public Module SupExtDatabase
     ''' <summary>Erases one object.</summary>
     Public Sub ObjectErase(ByVal Dbs As Database, ByVal Oid As ObjectId)
         If Oid.IsNull OrElse Oid.IsErased Then Return
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
-            Dim Obj As DBObject = Trn.GetObject(Oid, OpenMode.ForWrite)
-            Obj.Erase()
-            If Own IsNot Nothing Then Own.Commit()
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        InTrn(Dbs, Sub(Trn) Trn.GetObject(Oid, OpenMode.ForWrite).Erase())
     End Sub
 
     ''' <summary>Text styles, name to id; xref-dependent ones only when WithDependent is True.</summary>
     Public Function StyleDictionary(ByVal Dbs As Database, Optional ByVal WithDependent As Boolean = False) As Dictionary(Of String, ObjectId)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = TopOrOwn(Dbs, Own)
-        Try
-            Dim Res As New Dictionary(Of String, ObjectId)(StringComparer.OrdinalIgnoreCase)
+        Dim Res As New Dictionary(Of String, ObjectId)(StringComparer.OrdinalIgnoreCase)
+        InTrn(Dbs, Sub(Trn)
             Dim StyTbl As TextStyleTable = Trn.GetObject(Dbs.TextStyleTableId, OpenMode.ForRead)
             For Each StyOid As ObjectId In StyTbl
                 Dim StyRec As TextStyleTableRecord = Trn.GetObject(StyOid, OpenMode.ForRead)
@@ -253,11 +185,8 @@ Public Module SupExtDatabase
                 If StyRec.Name.Contains("|") AndAlso Not WithDependent Then Continue For
                 If Not Res.ContainsKey(StyRec.Name) Then Res.Add(StyRec.Name, StyOid)
             Next
-            If Own IsNot Nothing Then Own.Commit()
-            Return Res
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Sub)
+        Return Res
     End Function
 
     ''' <summary>Names of the text styles.</summary>
@@ -267,15 +196,39 @@ Public Module SupExtDatabase
         Return Res
     End Function
 
-    ' The top transaction of Dbs, or a new one handed back in Own for the caller to commit.
-    Friend Function TopOrOwn(ByVal Dbs As Database, ByRef Own As Transaction) As Transaction
-        Own = Nothing
-        Dim Trn As Transaction = Dbs.TransactionManager.TopTransaction
-        If Trn Is Nothing Then
-            Own = Dbs.TransactionManager.StartTransaction()
-            Trn = Own
-        End If
-        Return Trn
+    ' Sorted names of the records of a symbol table but those Skip is True for; xref-dependent ones
+    ' only when WithDependent is True.
+    Private Function RecordNames(ByVal Dbs As Database, ByVal TblOid As ObjectId, ByVal WithDependent As Boolean,
+                                 ByVal Skip As Func(Of SymbolTableRecord, Boolean)) As List(Of String)
+        Dim Res As New List(Of String)
+        InTrn(Dbs, Sub(Trn)
+            For Each RecOid As ObjectId In CType(Trn.GetObject(TblOid, OpenMode.ForRead), SymbolTable)
+                Dim Rec As SymbolTableRecord = Trn.GetObject(RecOid, OpenMode.ForRead)
+                If Skip(Rec) OrElse (Rec.Name.Contains("|") AndAlso Not WithDependent) Then Continue For
+                Res.Add(Rec.Name)
+            Next
+        End Sub)
+        Res.Sort(StringComparer.OrdinalIgnoreCase)
+        Return Res
     End Function
+
+    ' Runs Work in the top transaction of Dbs, or in one of its own that it commits, and returns
+    ' what Work returns.
+    Friend Function InTrn(Of T)(ByVal Dbs As Database, ByVal Work As Func(Of Transaction, T)) As T
+        Dim Trn As Transaction = Dbs.TransactionManager.TopTransaction
+        If Trn IsNot Nothing Then Return Work(Trn)
+        Using Own As Transaction = Dbs.TransactionManager.StartTransaction()
+            InTrn = Work(Own)
+            Own.Commit()
+        End Using
+    End Function
+
+    ' The same for work that returns nothing.
+    Friend Sub InTrn(ByVal Dbs As Database, ByVal Work As Action(Of Transaction))
+        InTrn(Of Object)(Dbs, Function(Trn)
+            Work(Trn)
+            Return Nothing
+        End Function)
+    End Sub
 
 End Module

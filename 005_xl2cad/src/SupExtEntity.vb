@@ -19,19 +19,14 @@ Public Module SupExtEntity
                 Res.Add(Pli.GetPoint3dAt(Idx))
             Next
         ElseIf TypeOf Ent Is Polyline2d OrElse TypeOf Ent Is Polyline3d Then
-            Dim Own As Transaction = Nothing
-            Dim Trn As Transaction = SupExtDatabase.TopOrOwn(Ent.Database, Own)
-            Try
+            SupExtDatabase.InTrn(Ent.Database, Sub(Trn)
                 For Each VtxOid As ObjectId In CType(Ent, IEnumerable)
                     If VtxOid.IsErased Then Continue For
                     Dim VtxObj As DBObject = Trn.GetObject(VtxOid, OpenMode.ForRead)
                     If TypeOf VtxObj Is Vertex2d Then Res.Add(CType(VtxObj, Vertex2d).Position)
                     If TypeOf VtxObj Is PolylineVertex3d Then Res.Add(CType(VtxObj, PolylineVertex3d).Position)
                 Next
-                If Own IsNot Nothing Then Own.Commit()
-            Finally
-                If Own IsNot Nothing Then Own.Dispose()
-            End Try
+            End Sub)
         ElseIf TypeOf Ent Is Circle Then
             Res.Add(CType(Ent, Circle).Center)
         ElseIf TypeOf Ent Is Arc Then
@@ -196,9 +191,7 @@ Public Module SupExtEntity
 
     ' Registers an application name in the RegApp table when missing.
     Private Sub RegAppAdd(ByVal Dbs As Database, ByVal AppName As String)
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = SupExtDatabase.TopOrOwn(Dbs, Own)
-        Try
+        SupExtDatabase.InTrn(Dbs, Sub(Trn)
             Dim RegTbl As RegAppTable = Trn.GetObject(Dbs.RegAppTableId, OpenMode.ForRead)
             If Not RegTbl.Has(AppName) Then
                 RegTbl.UpgradeOpen()
@@ -207,10 +200,7 @@ Public Module SupExtEntity
                 RegTbl.Add(RegRec)
                 Trn.AddNewlyCreatedDBObject(RegRec, True)
             End If
-            If Own IsNot Nothing Then Own.Commit()
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        End Sub)
     End Sub
 
 End Module

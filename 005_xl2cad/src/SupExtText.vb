@@ -23,21 +23,9 @@ Public Module SupExtText
     Public Function Array2Table(ByVal Ids As List(Of ObjectId), ByVal UseLines As Boolean, ByVal Flag As Boolean) As DataGridView
         If Ids Is Nothing OrElse Ids.Count = 0 Then Return Nothing
         Dim Dbs As Database = Ids(0).Database
-        Dim Own As Transaction = Nothing
-        Dim Trn As Transaction = SupExtDatabase.TopOrOwn(Dbs, Own)
-        Try
-            Dim Cells(,) As TextItem
-            If UseLines Then
-                Cells = FromLines(Trn, Ids)
-            Else
-                Cells = FromText(Trn, Ids)
-            End If
-            If Own IsNot Nothing Then Own.Commit()
-            If Cells Is Nothing Then Return Nothing
-            Return ToGrid(Cells)
-        Finally
-            If Own IsNot Nothing Then Own.Dispose()
-        End Try
+        Dim Cells(,) As TextItem = SupExtDatabase.InTrn(Dbs, Function(Trn) If(UseLines, FromLines(Trn, Ids), FromText(Trn, Ids)))
+        If Cells Is Nothing Then Return Nothing
+        Return ToGrid(Cells)
     End Function
 
     ' Free text: rows by Y (top first) and columns by X, within half the mean text height.
@@ -143,7 +131,7 @@ Public Module SupExtText
         Catch
             Itm.Center = SupExtEntity.Points(Ent, 0)(0)
         End Try
-        Itm.Rotation = Itm.Rotation * 180 / Math.PI
+        Itm.Rotation = SupGenDouble.ToDegrees(Itm.Rotation)
         Return Itm
     End Function
 

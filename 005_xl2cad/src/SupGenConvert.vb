@@ -2,7 +2,7 @@
 Public Module SupGenConvert
 
     Public Function Rad2Deg(RadVal As Double) As Double
-        Return RadVal * 180.0 / Math.PI
+        Return SupGenDouble.ToDegrees(RadVal)
     End Function
 
 End Module

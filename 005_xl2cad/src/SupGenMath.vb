@@ -31,13 +31,13 @@ Public Module SupGenMath
 
     ' Azimuth Pnt1 -> Pnt2 in degrees clockwise from North (0..360).
     Public Function Azimuth(Pnt1 As Point3d, Pnt2 As Point3d) As Double
-        Dim AzmVal As Double = Math.Atan2(Pnt2.X - Pnt1.X, Pnt2.Y - Pnt1.Y) * 180.0 / Math.PI
+        Dim AzmVal As Double = SupGenDouble.ToDegrees(Math.Atan2(Pnt2.X - Pnt1.X, Pnt2.Y - Pnt1.Y))
         If AzmVal < 0 Then AzmVal += 360.0
         Return AzmVal
     End Function
 
     Public Function Deg2Rad(DegVal As Double) As Double
-        Return DegVal * Math.PI / 180.0
+        Return SupGenDouble.ToRadians(DegVal)
     End Function
 
     ' Distance between two points, planar (XY) unless Use3D is True.
@@ -84,7 +84,7 @@ Public Module SupGenMath
     ' sets the Z of the result; Double.MinValue keeps the Z of the start point.
     Public Function PntPolar(BasPnt As Point3d, AzmDeg As Double, DisVal As Double,
                              Optional NewElv As Double = Double.MinValue) As Point3d
-        Dim AzmRad As Double = AzmDeg * Math.PI / 180.0
+        Dim AzmRad As Double = Deg2Rad(AzmDeg)
         Dim NewZ As Double = If(NewElv = Double.MinValue, BasPnt.Z, NewElv)
         Return New Point3d(BasPnt.X + DisVal * Math.Sin(AzmRad), BasPnt.Y + DisVal * Math.Cos(AzmRad), NewZ)
     End Function

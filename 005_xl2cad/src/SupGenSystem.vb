@@ -1,5 +1,4 @@
 Imports System.IO
-Imports Teigha.DatabaseServices
 
 ' File, path and message-loop helpers. Paths may use "\" or "/" separators.
 Public Module SupGenSystem
@@ -23,46 +22,21 @@ Public Module SupGenSystem
         System.Windows.Forms.Application.DoEvents()
     End Sub
 
-    ' Release name of a drawing's file format ("2018" for AC1032), "" when unreadable. A real DWG
-    ' is read from its header bytes; other drawings are opened to ask for their version.
+    ' Release name of a drawing's file format ("2018" for AC1032), "" when unreadable.
     Public Function DwgVersStr(DwgFil As String) As String
-        If String.IsNullOrEmpty(DwgFil) OrElse Not File.Exists(DwgFil) Then Return ""
-        Dim VerCod As String = ""
-        Try
-            Dim HdrByt(5) As Byte
-            Using FilStr As New FileStream(DwgFil, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                If FilStr.Read(HdrByt, 0, 6) = 6 Then VerCod = System.Text.Encoding.ASCII.GetString(HdrByt)
-            End Using
-            If Not VerCod.StartsWith("AC10") AndAlso Not VerCod.StartsWith("AC2") Then
-                Using SidDbs As New Database(False, True)
-                    SidDbs.ReadDwgFile(DwgFil, FileShare.ReadWrite, True, "")
-                    Select Case SidDbs.OriginalFileVersion
-                        Case DwgVersion.AC1009 : VerCod = "AC1009"
-                        Case DwgVersion.AC1014 : VerCod = "AC1014"
-                        Case DwgVersion.AC1015 : VerCod = "AC1015"
-                        Case DwgVersion.AC1018 : VerCod = "AC1018"
-                        Case DwgVersion.AC1021 : VerCod = "AC1021"
-                        Case DwgVersion.AC1024 : VerCod = "AC1024"
-                        Case DwgVersion.AC1027 : VerCod = "AC1027"
-                        Case DwgVersion.AC1032 : VerCod = "AC1032"
-                        Case Else : VerCod = ""
-                    End Select
-                End Using
-            End If
-        Catch ex As Exception
-            Return ""
-        End Try
-        Select Case VerCod
-            Case "AC1009" : Return "R12"
-            Case "AC1012" : Return "R13"
-            Case "AC1014" : Return "R14"
-            Case "AC1015" : Return "2000"
-            Case "AC1018" : Return "2004"
-            Case "AC1021" : Return "2007"
-            Case "AC1024" : Return "2010"
-            Case "AC1027" : Return "2013"
-            Case "AC1032" : Return "2018"
-            Case Else : Return VerCod
+        Dim VerNum As Integer = SupExtEditor.DwgVersInt(DwgFil)
+        Select Case VerNum
+            Case Integer.MaxValue : Return ""
+            Case 1009 : Return "R12"
+            Case 1012 : Return "R13"
+            Case 1014 : Return "R14"
+            Case 1015 : Return "2000"
+            Case 1018 : Return "2004"
+            Case 1021 : Return "2007"
+            Case 1024 : Return "2010"
+            Case 1027 : Return "2013"
+            Case 1032 : Return "2018"
+            Case Else : Return "AC" & VerNum
         End Select
     End Function
 
