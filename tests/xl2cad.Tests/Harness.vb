@@ -43,8 +43,7 @@ Public Class Harness
     ''' Starts the host on a drawing with the plug-in, types the lines, and returns all it printed.
     ''' </summary>
     Public Function RunHost(drawing As String, ParamArray lines As String()) As String
-        Dim args As String = If(drawing Is Nothing, "", """" & drawing & """ ") & """" & Path.Combine(PlugDir, "xl2cad.dll") & """"
-        Return Run(StartInfo(Path.Combine(PlugDir, "CadHost.exe"), args), lines)
+        Return Run(HostInfo(drawing), lines)
     End Function
 
     Public Function Run(psi As ProcessStartInfo, lines As String()) As String
@@ -82,9 +81,22 @@ Public Class Harness
         End SyncLock
     End Sub
 
-    ''' <summary>The host's start info with the plug-in, as RunHost starts it.</summary>
-    Public Function HostInfo(drawing As String) As ProcessStartInfo
-        Return StartInfo(Path.Combine(PlugDir, "CadHost.exe"), """" & drawing & """ """ & Path.Combine(PlugDir, "xl2cad.dll") & """")
+    ''' <summary>The host's start info with the plug-in of the folder plug (the build's by default), as RunHost starts it.</summary>
+    Public Function HostInfo(drawing As String, Optional plug As String = Nothing) As ProcessStartInfo
+        plug = If(plug, PlugDir)
+        Dim args As String = If(drawing Is Nothing, "", """" & drawing & """ ") & """" & Path.Combine(plug, "xl2cad.dll") & """"
+        Return StartInfo(Path.Combine(plug, "CadHost.exe"), args)
+    End Function
+
+    ''' <summary>A copy of the plug-in folder (with its Data) under the test's folder.</summary>
+    Public Function CopyPlugIn() As String
+        Dim plug As String = Path.Combine(Work, "plug")
+        For Each f In Directory.GetFiles(PlugDir, "*", SearchOption.AllDirectories)
+            Dim copy As String = Path.Combine(plug, f.Substring(PlugDir.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(copy))
+            File.Copy(f, copy)
+        Next
+        Return plug
     End Function
 
     ''' <summary>

@@ -32,12 +32,8 @@ Public Class JobsSetupTests
     Public Sub LoadFromAnotherFolderUpdatesTheRegistration()
         Dim h As New Harness
         Dim dwg As String = h.WriteFile("a.dwg", Drawing)
-        Dim moved As String = Path.Combine(h.Work, "plug")
-        Directory.CreateDirectory(moved)
-        For Each f In Directory.GetFiles(Harness.PlugDir)
-            File.Copy(f, Path.Combine(moved, Path.GetFileName(f)))
-        Next
-        Assert.Contains("Registered for Autoloading", h.Run(h.StartInfo(Path.Combine(moved, "CadHost.exe"), """" & dwg & """ """ & Path.Combine(moved, "xl2cad.dll") & """"), {"QUIT"}))
+        Dim moved As String = h.CopyPlugIn()
+        Assert.Contains("Registered for Autoloading", h.Run(h.HostInfo(dwg, moved), {"QUIT"}))
         Directory.Delete(moved, True)
 
         Dim output As String = h.RunHost(dwg, "QUIT")
@@ -80,41 +76,37 @@ Public Class JobsSetupTests
     Public Sub StyleManagerListsEditsSavesAndDeletesAStyle()
         Dim h As New Harness
         Dim dwg As String = h.WriteFile("a.dwg", Drawing)
-        Dim data As String = Path.Combine(Harness.PlugDir, "Data")
+        Dim plug As String = h.CopyPlugIn()
+        Dim data As String = Path.Combine(plug, "Data")
         Dim shipped As String = File.ReadAllText(Path.Combine(data, "!default.XSF"))
         h.WriteFile("Local.XSF", shipped)
         File.WriteAllText(Path.Combine(Directory.CreateDirectory(Path.Combine(h.Home, ".config/Bricsys/BricsCAD/V21x64/en_US/Support")).FullName, "Shared.XSF"), shipped)
-        Dim name As String = "test" & Path.GetFileName(h.Work)
+        Dim name As String = "Mine"
         Dim old As String = Path.Combine(data, name & ".XSF")
         Dim saved As String = Path.Combine(data, name & "new.XSF")
         File.WriteAllText(old, shipped)
-        Try
-            Dim output As String = h.RunHost(dwg, "XL2CADSM", "!dump", "!select StyLst " & name,
-                                             "!click InsSelect", "!select ItmBox Tables", "!click OK",
-                                             "!check WrapCols 1", "!click WrapDistPick", "2.5", "!click WrapGapPick", "0,0 0,0.75",
-                                             "!click StySav", "!set InpTxt " & name & "new", "!click OK", "!dump",
-                                             "!select StyLst " & name, "!click StyDel",
-                                             "!select StyLst !default", "!click StyDel", "!click OK", "!close", "QUIT")
-            Assert.Matches("item \d+ Local[\s\S]*item \d+ " & name & "[\s\S]*item \d+ Shared", output)
-            Assert.Matches("item \d+ " & name & "new \(selected\)", output)
-            Dim lines As String() = File.ReadAllLines(saved)
-            Assert.Equal({"Version", "1.0", "InsLayer", "Tables"}, lines.Take(4).ToArray)
-            Dim key = Function(k As String) lines(Array.IndexOf(lines, k) + 1)
-            Assert.Equal("True", key("WrapCols"))
-            Assert.Equal((2.5).ToString("0.0000"), key("WrapDist"))
-            Assert.Equal((0.75).ToString("0.0000"), key("WrapGap"))
-            ' A style in Data can be deleted, the shipped default cannot.
-            Assert.False(File.Exists(old))
-            Assert.Contains("[msgbox] Style Manager: Cannot Delete Default Style", output)
-            Assert.True(File.Exists(Path.Combine(data, "!default.XSF")))
-            ' The next session finds the saved style and deletes it.
-            output = h.RunHost(dwg, "XL2CADSM", "!dump", "!select StyLst " & name & "new", "!click StyDel", "!close", "QUIT")
-            Assert.Matches("item \d+ " & name & "new", output)
-            Assert.False(File.Exists(saved))
-        Finally
-            If File.Exists(old) Then File.Delete(old)
-            If File.Exists(saved) Then File.Delete(saved)
-        End Try
+        Dim output As String = h.Run(h.HostInfo(dwg, plug), {"XL2CADSM", "!dump", "!select StyLst " & name,
+                                         "!click InsSelect", "!select ItmBox Tables", "!click OK",
+                                         "!check WrapCols 1", "!click WrapDistPick", "2.5", "!click WrapGapPick", "0,0 0,0.75",
+                                         "!click StySav", "!set InpTxt " & name & "new", "!click OK", "!dump",
+                                         "!select StyLst " & name, "!click StyDel",
+                                         "!select StyLst !default", "!click StyDel", "!click OK", "!close", "QUIT"})
+        Assert.Matches("item \d+ Local[\s\S]*item \d+ " & name & "[\s\S]*item \d+ Shared", output)
+        Assert.Matches("item \d+ " & name & "new \(selected\)", output)
+        Dim lines As String() = File.ReadAllLines(saved)
+        Assert.Equal({"Version", "1.0", "InsLayer", "Tables"}, lines.Take(4).ToArray)
+        Dim key = Function(k As String) lines(Array.IndexOf(lines, k) + 1)
+        Assert.Equal("True", key("WrapCols"))
+        Assert.Equal((2.5).ToString("0.0000"), key("WrapDist"))
+        Assert.Equal((0.75).ToString("0.0000"), key("WrapGap"))
+        ' A style in Data can be deleted, the shipped default cannot.
+        Assert.False(File.Exists(old))
+        Assert.Contains("[msgbox] Style Manager: Cannot Delete Default Style", output)
+        Assert.True(File.Exists(Path.Combine(data, "!default.XSF")))
+        ' The next session finds the saved style and deletes it.
+        output = h.Run(h.HostInfo(dwg, plug), {"XL2CADSM", "!dump", "!select StyLst " & name & "new", "!click StyDel", "!close", "QUIT"})
+        Assert.Matches("item \d+ " & name & "new", output)
+        Assert.False(File.Exists(saved))
     End Sub
 
     <Fact>

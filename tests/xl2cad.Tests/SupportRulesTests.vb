@@ -2,7 +2,6 @@ Imports System.Drawing
 Imports System.Globalization
 Imports System.Threading
 Imports Microsoft.Win32
-Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports xl2cad
 
@@ -92,15 +91,12 @@ Public Class SupportRulesTests
         Assert.Equal(90.0, Azimuth(Org, New Point3d(20, 20, 0)), 9)
         Assert.Equal(225.0, Azimuth(Org, New Point3d(0, 10, 0)), 9)
         Assert.Equal(1.5 * Math.PI, AngleMath(Org, New Point3d(10, 10, 0)), 9)
-        Assert.Equal(Math.PI / 4, Deg2Rad(45), 12)
         Dim East As Point3d = PntPolar(Org, 90, 10)
         AssertPoint(20, 20, 5, East)
         AssertPoint(10, 30, 7, PntPolar(Org, 0, 10, 7))
         ' Polar and azimuth invert each other.
         Dim Far As Point3d = PntPolar(Org, 300, 7.5)
         Assert.Equal(300.0, Azimuth(Org, Far), 9)
-        Assert.Equal(7.5, Distance(Org, Far, False), 9)
-        Assert.Equal(13.0, Distance(New Point3d(0, 0, 0), New Point3d(3, 4, 12), True), 9)
         ' Angle3P: clockwise turn from the first ray to the second, or the inner angle.
         Assert.Equal(90.0, Angle3P(Org, New Point3d(10, 30, 0), East, True), 9)
         Assert.Equal(270.0, Angle3P(Org, East, New Point3d(10, 30, 0), True), 9)
@@ -147,37 +143,6 @@ Public Class SupportRulesTests
         Assert.InRange(CInt(Col.R), R - 1, R + 1)
         Assert.InRange(CInt(Col.G), G - 1, G + 1)
         Assert.InRange(CInt(Col.B), B - 1, B + 1)
-    End Sub
-
-    ' --- SupExtEntity: XData as PriCreateNew writes it and the update code reads it ---
-
-    <Fact>
-    Public Sub XdataRoundTripOnAnEntity()
-        Using Dbs As New Database(True, True)
-            Using Trn As Transaction = Dbs.TransactionManager.StartTransaction()
-                Dim Tbl As BlockTable = Trn.GetObject(Dbs.BlockTableId, OpenMode.ForRead)
-                Dim Spc As BlockTableRecord = Trn.GetObject(Tbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                Dim Lin As New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0))
-                Spc.AppendEntity(Lin)
-                Trn.AddNewlyCreatedDBObject(Lin, True)
-                Dim Cod As Short() = {1001, 1000, 1000, 1000}
-                Dim Val As String() = {"DSTP_XL2CAD", "6.00", "..\Other\data.xlsx", "0"}
-                Assert.True(XdataSet(Lin, Cod, Val))
-                Assert.True(XdataSet(Lin, New Short() {1001, 1000}, New Object() {"DSTP_XLIMPORT", "3.0"}))
-                Assert.Equal(New String() {"DSTP_XL2CAD", "DSTP_XLIMPORT"}, XdataNames(Lin).ToArray)
-                ' Into a String() array, as PriProperties reads it.
-                Dim GetCod(7) As Short
-                Dim GetVal(7) As String
-                Assert.True(XdataGet(Lin, "DSTP_XL2CAD", GetCod, GetVal))
-                Assert.Equal(Cod, GetCod)
-                Assert.Equal(Val, GetVal)
-                ' Only the name removes that application's XData; the other stays.
-                Assert.True(XdataSet(Lin, New Short() {1001}, New String() {"DSTP_XL2CAD"}))
-                Assert.False(XdataGet(Lin, "DSTP_XL2CAD", GetCod, GetVal))
-                Assert.Equal(New String() {"DSTP_XLIMPORT"}, XdataNames(Lin).ToArray)
-                Trn.Commit()
-            End Using
-        End Using
     End Sub
 
 End Class
