@@ -14,9 +14,13 @@ Public Class StartupTests
         Assert.Contains("Menu group XL2CAD loaded.", first)
         Assert.Matches("DS> AlreMex XL2CAD 6\.0 \(\d\dbit\) Loaded\.", first)
 
-        ' Started without the plug-in on its command line, the host loads it from the registration.
-        Dim second As String = h.Run(h.StartInfo(Path.Combine(Harness.PlugDir, "CadHost.exe"), """" & dwg & """"), {"QUIT"})
-        Assert.DoesNotContain("Registered for Autoloading", second)
+        ' The host loads it from the registration; a copy from another folder on its command line is the
+        ' same assembly and is not loaded again.
+        Dim copy As String = Path.Combine(h.Work, "xl2cad.dll")
+        File.Copy(Path.Combine(Harness.PlugDir, "xl2cad.dll"), copy)
+        Dim second As String = h.Run(h.StartInfo(Path.Combine(Harness.PlugDir, "CadHost.exe"), """" & dwg & """ """ & copy & """"), {"QUIT"})
+        Assert.DoesNotContain("Autoloading", second)
+        Assert.DoesNotContain("already defined", second)
         Assert.Contains("XL2CAD 6.0", second)
     End Sub
 

@@ -8,7 +8,8 @@
 '     Opens the drawing (none or a missing file: a new untitled "Drawing1.dwg"), loads the managed
 '     applications registered for autoload under
 '     HKCU\Software\Bricsys\Bricscad\V21x64\en_US\Applications\* (LOADER, LOADCTRLS 2, MANAGED 1) and
-'     each plug-in named on the command line, calls IExtensionApplication.Initialize and collects the
+'     each plug-in named on the command line (an assembly once, by its identity: the same assembly
+'     from another folder is skipped), calls IExtensionApplication.Initialize and collects the
 '     <CommandMethod> names. Then it reads standard input. The host reports _VERNUM 21.2.07, or the
 '     value of the environment variable CADHOST_VERNUM when set.
 '
@@ -152,7 +153,7 @@ Namespace CadHostStandIn
         Private Shared ReadOnly Commands As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly CommandObjects As New Dictionary(Of Document, Dictionary(Of Type, Object))
         Private Shared ReadOnly Apps As New List(Of Teigha.Runtime.IExtensionApplication)
-        Private Shared ReadOnly LoadedPaths As New List(Of String)
+        Private Shared ReadOnly LoadedNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
         Private Shared PumpTimer As System.Windows.Forms.Timer
         Private Shared ReadOnly ActionBaselines As New Stack(Of List(Of Form))
@@ -270,16 +271,14 @@ Namespace CadHostStandIn
             Catch ex As System.Exception
                 full = fileName
             End Try
-            For Each p As String In LoadedPaths
-                If String.Equals(p, full, StringComparison.OrdinalIgnoreCase) Then Return
-            Next
-            LoadedPaths.Add(full)
             If Not File.Exists(full) Then
                 Out("Cannot load " & full & ": file not found." & vbLf)
                 Return
             End If
             Dim asm As Assembly
             Try
+                ' Once per assembly identity: the same plug-in from another folder is not loaded again.
+                If Not LoadedNames.Add(AssemblyName.GetAssemblyName(full).FullName) Then Return
                 asm = Assembly.LoadFrom(full)
             Catch ex As System.Exception
                 Out("Cannot load " & full & ": " & ex.GetType().FullName & ": " & ex.Message & vbLf)
