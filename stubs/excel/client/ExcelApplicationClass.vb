@@ -25,12 +25,6 @@ Public Class ExcelApplicationClass
         End Get
     End Property
 
-    Public ReadOnly Property Parent As Object
-        Get
-            Return Me
-        End Get
-    End Property
-
     Public ReadOnly Property Name As String
         Get
             Return _R.Name
@@ -139,12 +133,6 @@ Public Class ExcelApplicationClass
     Public ReadOnly Property Selection As Object
         Get
             Return _R.Selection
-        End Get
-    End Property
-
-    Public ReadOnly Property ActiveWindow As Object
-        Get
-            Return _R.ActiveWindow
         End Get
     End Property
 

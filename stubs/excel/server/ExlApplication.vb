@@ -33,12 +33,6 @@ Public Class ExlApplication
         End Get
     End Property
 
-    Public ReadOnly Property Parent As ExlApplication
-        Get
-            Return Me
-        End Get
-    End Property
-
     Public ReadOnly Property Name As String
         Get
             Return "Microsoft Excel"
@@ -81,10 +75,7 @@ Public Class ExlApplication
     Public Property ScreenUpdating As Boolean = True
     Public Property Interactive As Boolean = True
     Public Property UserControl As Boolean = False
-    Public Property EnableEvents As Boolean = True
     Public Property Calculation As Integer = -4105
-    Public Property CutCopyMode As Object = False
-    Public Property StatusBar As Object = False
 
     Public ReadOnly Property ErrorCheckingOptions As ExlErrorCheckingOptions = New ExlErrorCheckingOptions
 
@@ -122,13 +113,6 @@ Public Class ExlApplication
             Dim Ws As ExlWorksheet = ActiveSheet
             If Ws Is Nothing Then Return Nothing
             Return New ExlRange(Ws, Ws.SelR1, Ws.SelC1, Ws.SelR2, Ws.SelC2)
-        End Get
-    End Property
-
-    Public ReadOnly Property ActiveWindow As ExlWindow
-        Get
-            If ActiveBook Is Nothing Then Return Nothing
-            Return New ExlWindow(Me)
         End Get
     End Property
 
@@ -298,32 +282,6 @@ End Class
 Public Class ExlErrorCheckingOptions
     Inherits ExlObject
     Public Property BackgroundChecking As Boolean = True
-End Class
-
-''' <summary>Application.ActiveWindow.</summary>
-Public Class ExlWindow
-    Inherits ExlObject
-    Private ReadOnly _App As ExlApplication
-    Friend Sub New(App As ExlApplication)
-        _App = App
-    End Sub
-
-    Public ReadOnly Property Caption As String
-        Get
-            Return _App.Caption
-        End Get
-    End Property
-
-    Public Property DisplayGridlines As Boolean
-        Get
-            Dim Ws As ExlWorksheet = _App.ActiveSheet
-            Return Ws Is Nothing OrElse Ws.Ws.ShowGridLines
-        End Get
-        Set(value As Boolean)
-            Dim Ws As ExlWorksheet = _App.ActiveSheet
-            If Ws IsNot Nothing Then Ws.Ws.ShowGridLines = value : _App.Changed()
-        End Set
-    End Property
 End Class
 
 ''' <summary>Application.Workbooks.</summary>

@@ -57,18 +57,6 @@ Public Class ExlRange
         End Get
     End Property
 
-    Public ReadOnly Property Worksheet As ExlWorksheet
-        Get
-            Return Sheet
-        End Get
-    End Property
-
-    Public ReadOnly Property Parent As ExlWorksheet
-        Get
-            Return Sheet
-        End Get
-    End Property
-
     ' ---- position and size ----
 
     Public ReadOnly Property Row As Integer
@@ -145,28 +133,6 @@ Public Class ExlRange
             Return All.Item(Index)
         End Get
     End Property
-
-    Public ReadOnly Property EntireRow As ExlRange
-        Get
-            Return New ExlRange(Sheet, R1, 1, R2, MaxCol, ModeRows)
-        End Get
-    End Property
-
-    Public ReadOnly Property EntireColumn As ExlRange
-        Get
-            Return New ExlRange(Sheet, 1, C1, MaxRow, C2, ModeColumns)
-        End Get
-    End Property
-
-    Public Function Offset(Optional RowOffset As Object = Nothing, Optional ColumnOffset As Object = Nothing) As ExlRange
-        Dim Dr As Integer = If(IsMissing(RowOffset), 0, CInt(RowOffset)), Dc As Integer = If(IsMissing(ColumnOffset), 0, CInt(ColumnOffset))
-        Return New ExlRange(Sheet, R1 + Dr, C1 + Dc, R2 + Dr, C2 + Dc, Mode)
-    End Function
-
-    Public Function Resize(Optional RowSize As Object = Nothing, Optional ColumnSize As Object = Nothing) As ExlRange
-        Dim Nr As Integer = If(IsMissing(RowSize), R2 - R1 + 1, CInt(RowSize)), Nc As Integer = If(IsMissing(ColumnSize), C2 - C1 + 1, CInt(ColumnSize))
-        Return New ExlRange(Sheet, R1, C1, R1 + Nr - 1, C1 + Nc - 1, Mode)
-    End Function
 
     ''' <summary>Column width in points: characters × 7 px + 5 px padding, at 0.75 pt a pixel; hidden = 0.</summary>
     Friend Function ColumnPoints(C As Integer) As Double
@@ -250,23 +216,6 @@ Public Class ExlRange
             For R As Integer = R1 To Math.Min(R2, R1 + 10000)
                 Ws.Row(R).Height = CDbl(value)
             Next
-            Touch()
-        End Set
-    End Property
-
-    Public Property Hidden As Boolean
-        Get
-            If Mode = ModeColumns Then Return Ws.Column(C1).IsHidden
-            Return Ws.Row(R1).IsHidden
-        End Get
-        Set(value As Boolean)
-            If Mode = ModeColumns Then
-                For C As Integer = C1 To C2 : If value Then Ws.Column(C).Hide() Else Ws.Column(C).Unhide()
-                Next
-            Else
-                For R As Integer = R1 To Math.Min(R2, R1 + 10000) : If value Then Ws.Row(R).Hide() Else Ws.Row(R).Unhide()
-                Next
-            End If
             Touch()
         End Set
     End Property
@@ -365,30 +314,6 @@ Public Class ExlRange
         End Set
     End Property
 
-    Public Property Value2 As Object
-        Get
-            Return Value()
-        End Get
-        Set(V As Object)
-            Value() = V
-        End Set
-    End Property
-
-    Public Property Formula As Object
-        Get
-            Dim Cell As IXLCell = First()
-            If Cell.HasFormula Then Return "=" & Cell.FormulaA1
-            Dim V As Object = CellValue(Cell)
-            Return If(V Is Nothing, "", Convert.ToString(V, Globalization.CultureInfo.InvariantCulture))
-        End Get
-        Set(V As Object)
-            For Each Cell As IXLCell In Existing()
-                PutValue(Cell, V)
-            Next
-            Touch()
-        End Set
-    End Property
-
     ''' <summary>The displayed (formatted) text of the top-left cell.</summary>
     Public ReadOnly Property Text As String
         Get
@@ -445,13 +370,6 @@ Public Class ExlRange
             Case Else : Return ""
         End Select
     End Function
-
-    Public Sub ClearContents()
-        For Each Cell As IXLCell In Existing()
-            Cell.Value = ""
-        Next
-        Touch()
-    End Sub
 
     ' ---- formatting ----
 
@@ -552,32 +470,6 @@ Public Class ExlRange
         End Set
     End Property
 
-    Public Property MergeCells As Object
-        Get
-            Return First.IsMerged
-        End Get
-        Set(V As Object)
-            If CBool(V) Then XRange.Merge() Else XRange.Unmerge()
-            Touch()
-        End Set
-    End Property
-
-    Public ReadOnly Property MergeArea As ExlRange
-        Get
-            If Not First.IsMerged Then Return New ExlRange(Sheet, R1, C1, R1, C1)
-            Dim A As IXLRangeAddress = First.MergedRange.RangeAddress
-            Return New ExlRange(Sheet, A.FirstAddress.RowNumber, A.FirstAddress.ColumnNumber, A.LastAddress.RowNumber, A.LastAddress.ColumnNumber)
-        End Get
-    End Property
-
-    Public Sub Merge()
-        MergeCells = True
-    End Sub
-
-    Public Sub UnMerge()
-        MergeCells = False
-    End Sub
-
     Public ReadOnly Property Font As ExlFont
         Get
             Return New ExlFont(Me)
@@ -629,13 +521,6 @@ Public Class ExlRange
         Touch()
         Return New ExlComment(Me)
     End Function
-
-    Public Sub ClearComments()
-        For Each Cell As IXLCell In Existing()
-            If Cell.HasComment Then Cell.Clear(XLClearOptions.Comments)
-        Next
-        Touch()
-    End Sub
 
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
         Dim Items As New List(Of Object)
@@ -719,37 +604,6 @@ Public Class ExlFont
         End Set
     End Property
 
-    Public Property Italic As Object
-        Get
-            Return Fnt.Italic
-        End Get
-        Set(V As Object)
-            Apply(Sub(F) F.Italic = CBool(V))
-        End Set
-    End Property
-
-    ''' <summary>-4142 none, 2 single, -4119 double.</summary>
-    Public Property Underline As Object
-        Get
-            Select Case Fnt.Underline
-                Case XLFontUnderlineValues.None : Return -4142
-                Case XLFontUnderlineValues.Double, XLFontUnderlineValues.DoubleAccounting : Return -4119
-                Case Else : Return 2
-            End Select
-        End Get
-        Set(V As Object)
-            Dim U As XLFontUnderlineValues = XLFontUnderlineValues.Single
-            If TypeOf V Is Boolean Then
-                If Not CBool(V) Then U = XLFontUnderlineValues.None
-            ElseIf CInt(V) = -4142 Then
-                U = XLFontUnderlineValues.None
-            ElseIf CInt(V) = -4119 Then
-                U = XLFontUnderlineValues.Double
-            End If
-            Apply(Sub(F) F.Underline = U)
-        End Set
-    End Property
-
     Public Property Name As Object
         Get
             Return Fnt.FontName
@@ -818,13 +672,6 @@ Public Class ExlInterior
             End If
             _Rng.Sheet.Book.Touch()
         End Set
-    End Property
-
-    Public ReadOnly Property Pattern As Object
-        Get
-            If Not HasFill Then Return -4142
-            Return 1
-        End Get
     End Property
 End Class
 

@@ -41,12 +41,6 @@ Public Class ExlWorkbook
         End Get
     End Property
 
-    Public ReadOnly Property Parent As ExlApplication
-        Get
-            Return App
-        End Get
-    End Property
-
     Public ReadOnly Property FullName As String
         Get
             Return FullPath
@@ -63,12 +57,6 @@ Public Class ExlWorkbook
         Get
             If Not FullPath.Contains(IO.Path.DirectorySeparatorChar) AndAlso Not FullPath.Contains("\") Then Return ""
             Return IO.Path.GetDirectoryName(FullPath)
-        End Get
-    End Property
-
-    Public ReadOnly Property IsAddin As Boolean
-        Get
-            Return AddinAssembly IsNot Nothing
         End Get
     End Property
 
@@ -239,12 +227,6 @@ Public Class ExlWorksheet
         End Get
     End Property
 
-    Public ReadOnly Property Parent As ExlWorkbook
-        Get
-            Return Book
-        End Get
-    End Property
-
     Public Property Name As String
         Get
             Return Ws.Name
@@ -259,12 +241,6 @@ Public Class ExlWorksheet
             Ws.Name = value
             Book.Touch()
         End Set
-    End Property
-
-    Public ReadOnly Property Index As Integer
-        Get
-            Return Book.SheetList.IndexOf(Me) + 1
-        End Get
     End Property
 
     Public Sub Activate()
