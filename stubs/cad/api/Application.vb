@@ -95,13 +95,6 @@ Namespace Bricscad.ApplicationServices
             Return CadHostStandIn.Host.ShowModal(Nothing, formToShow)
         End Function
 
-        Public Shared Function ShowModalDialog(owner As System.Windows.Forms.IWin32Window, formToShow As System.Windows.Forms.Form) As System.Windows.Forms.DialogResult
-            Return CadHostStandIn.Host.ShowModal(owner, formToShow)
-        End Function
-
-        Public Shared Sub UpdateScreen()
-        End Sub
-
     End Class
 
     ''' <summary>One open drawing.</summary>
@@ -110,14 +103,12 @@ Namespace Bricscad.ApplicationServices
         Private ReadOnly Db As Database
         Private Ed As Bricscad.EditorInput.Editor
         Private FullPath As String
-        Private ReadOnly Data As New Hashtable
         Friend Titled As Boolean
         Friend ReadOnlyFlag As Boolean
         ' Current view (GetCurrentView/SetCurrentView) and UCS
         Friend ViewCenter As New Teigha.Geometry.Point2d(0, 0)
         Friend ViewWidth As Double = 100
         Friend ViewHeight As Double = 100
-        Friend Ucs As Teigha.Geometry.Matrix3d = Teigha.Geometry.Matrix3d.Identity
         Friend Closed As Boolean
 
         Friend Sub New(database As Database, path As String, titled As Boolean, isReadOnly As Boolean)
@@ -147,21 +138,9 @@ Namespace Bricscad.ApplicationServices
             End Get
         End Property
 
-        Public ReadOnly Property IsActive As Boolean
-            Get
-                Return Application.DocumentManager.MdiActiveDocument Is Me
-            End Get
-        End Property
-
         Public ReadOnly Property IsReadOnly As Boolean
             Get
                 Return ReadOnlyFlag
-            End Get
-        End Property
-
-        Public ReadOnly Property UserData As Hashtable
-            Get
-                Return Data
             End Get
         End Property
 
@@ -186,20 +165,6 @@ Namespace Bricscad.ApplicationServices
         Public Function LockDocument() As DocumentLock
             Return New DocumentLock
         End Function
-
-        Public Sub CloseAndSave(fileName As String)
-            CadHostStandIn.Host.SaveDocument(Me, fileName)
-            Application.DocumentManager.CloseDocument(Me)
-        End Sub
-
-        Public Sub CloseAndDiscard()
-            Application.DocumentManager.CloseDocument(Me)
-        End Sub
-
-        ''' <summary>Queues the text as input lines (space or newline ends a line, like Enter).</summary>
-        Public Sub SendStringToExecute(command As String, activate As Boolean, wrapUpInactiveDoc As Boolean, echoCommand As Boolean)
-            CadHostStandIn.Host.Input.PushFront(command)
-        End Sub
 
     End Class
 
@@ -340,13 +305,6 @@ Namespace Bricscad.Windows
         Friend Sub New(form As System.Windows.Forms.Form)
             Frm = form
         End Sub
-
-        Public ReadOnly Property Handle As IntPtr
-            Get
-                If Frm Is Nothing Then Return IntPtr.Zero
-                Return Frm.Handle
-            End Get
-        End Property
 
         Public Property Text As String
             Get
@@ -492,12 +450,6 @@ Namespace CadHostStandIn
             End Get
         End Property
 
-        Public ReadOnly Property MenuFileName As String
-            Get
-                Return FileName
-            End Get
-        End Property
-
         Public ReadOnly Property Menus As HostPopupMenus
             Get
                 Return MenuList
@@ -561,18 +513,8 @@ Namespace CadHostStandIn
             End Get
         End Property
 
-        Public ReadOnly Property OnMenuBar As Boolean
-            Get
-                Return InBar
-            End Get
-        End Property
-
         Public Sub InsertInMenuBar(index As Object)
             InBar = True
-        End Sub
-
-        Public Sub RemoveFromMenuBar()
-            InBar = False
         End Sub
 
     End Class

@@ -66,16 +66,6 @@ Namespace Teigha.Colors
             Return Col
         End Function
 
-        Public Shared Function FromColor(value As System.Drawing.Color) As Color
-            Return FromRgb(value.R, value.G, value.B)
-        End Function
-
-        Public ReadOnly Property ColorMethod As ColorMethod
-            Get
-                Return mMethod
-            End Get
-        End Property
-
         ' For a true colour this is the nearest ACI index.
         Public ReadOnly Property ColorIndex As Short
             Get
@@ -110,46 +100,6 @@ Namespace Teigha.Colors
         Public ReadOnly Property IsByLayer As Boolean
             Get
                 Return mMethod = ColorMethod.ByLayer
-            End Get
-        End Property
-
-        Public ReadOnly Property IsByBlock As Boolean
-            Get
-                Return mMethod = ColorMethod.ByBlock
-            End Get
-        End Property
-
-        Public ReadOnly Property IsByAci As Boolean
-            Get
-                Return mMethod = ColorMethod.ByAci
-            End Get
-        End Property
-
-        Public ReadOnly Property IsByColor As Boolean
-            Get
-                Return mMethod = ColorMethod.ByColor
-            End Get
-        End Property
-
-        Public ReadOnly Property ColorNameForDisplay As String
-            Get
-                Select Case mMethod
-                    Case ColorMethod.ByLayer : Return "BYLAYER"
-                    Case ColorMethod.ByBlock : Return "BYBLOCK"
-                    Case ColorMethod.Foreground : Return "Foreground"
-                    Case ColorMethod.None : Return "None"
-                    Case ColorMethod.ByColor : Return mRed & "," & mGreen & "," & mBlue
-                End Select
-                Select Case mIndex
-                    Case 1 : Return "red"
-                    Case 2 : Return "yellow"
-                    Case 3 : Return "green"
-                    Case 4 : Return "cyan"
-                    Case 5 : Return "blue"
-                    Case 6 : Return "magenta"
-                    Case 7 : Return "white"
-                End Select
-                Return mIndex.ToString(CultureInfo.InvariantCulture)
             End Get
         End Property
 
@@ -304,12 +254,6 @@ Namespace Teigha.Colors
         Public ReadOnly Property IsByLayer As Boolean
             Get
                 Return mMethod = TransparencyMethod.ByLayer
-            End Get
-        End Property
-
-        Public ReadOnly Property IsByBlock As Boolean
-            Get
-                Return mMethod = TransparencyMethod.ByBlock
             End Get
         End Property
 

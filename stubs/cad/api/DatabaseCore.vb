@@ -15,12 +15,6 @@ Namespace Teigha.Runtime
 
         Private mDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
-            Get
-                Return mDisposed
-            End Get
-        End Property
-
         Public Sub Dispose() Implements IDisposable.Dispose
             mDisposed = True
             DisposeCore()
@@ -54,11 +48,6 @@ Namespace Teigha.Runtime
                 Return mName
             End Get
         End Property
-
-        Public Shared Function GetClass(type As Type) As RXClass
-            Dim obj = TryCast(Teigha.DatabaseServices.DBObject.CreateByType(type), Teigha.DatabaseServices.DBObject)
-            Return New RXClass(If(obj Is Nothing, "AcDb" & type.Name, obj.RxName))
-        End Function
 
         Public Overrides Function ToString() As String
             Return mName
@@ -261,13 +250,6 @@ Namespace Teigha.DatabaseServices
             Return mValue.GetHashCode()
         End Function
 
-        Public Shared Operator =(a As Handle, b As Handle) As Boolean
-            Return a.mValue = b.mValue
-        End Operator
-
-        Public Shared Operator <>(a As Handle, b As Handle) As Boolean
-            Return a.mValue <> b.mValue
-        End Operator
     End Structure
 
     ' ----------------------------------------------------------------------------------------------
@@ -317,12 +299,6 @@ Namespace Teigha.DatabaseServices
                 If IsNull Then Return False
                 Dim obj = Db.FindObject(HandleValue)
                 Return obj Is Nothing OrElse obj.IsErased
-            End Get
-        End Property
-
-        Public ReadOnly Property IsEffectivelyErased As Boolean
-            Get
-                Return IsErased
             End Get
         End Property
 
@@ -456,26 +432,6 @@ Namespace Teigha.DatabaseServices
             Return mList.Contains(id)
         End Function
 
-        Public Function IndexOf(id As ObjectId) As Integer
-            Return mList.IndexOf(id)
-        End Function
-
-        Public Sub Remove(id As ObjectId)
-            mList.Remove(id)
-        End Sub
-
-        Public Sub RemoveAt(index As Integer)
-            mList.RemoveAt(index)
-        End Sub
-
-        Public Sub Clear()
-            mList.Clear()
-        End Sub
-
-        Public Sub CopyTo(array As ObjectId(), index As Integer)
-            mList.CopyTo(array, index)
-        End Sub
-
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
             Return mList.GetEnumerator()
         End Function
@@ -516,13 +472,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Sub [Set](min As Point3d, max As Point3d)
-            Dim e As New Extents3d(min, max)
-            mMin = e.mMin
-            mMax = e.mMax
-            mSet = True
-        End Sub
-
         Public Sub AddPoint(pt As Point3d)
             If Not mSet Then
                 mMin = pt
@@ -555,10 +504,6 @@ Namespace Teigha.DatabaseServices
                     New Point3d(mMin.X, mMax.Y, mMin.Z), New Point3d(mMax.X, mMax.Y, mMin.Z),
                     New Point3d(mMin.X, mMin.Y, mMax.Z), New Point3d(mMax.X, mMin.Y, mMax.Z),
                     New Point3d(mMin.X, mMax.Y, mMax.Z), New Point3d(mMax.X, mMax.Y, mMax.Z)}
-        End Function
-
-        Public Function IsEqualTo(other As Extents3d) As Boolean
-            Return mMin.IsEqualTo(other.mMin) AndAlso mMax.IsEqualTo(other.mMax)
         End Function
 
         Public Overrides Function ToString() As String
@@ -615,10 +560,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Sub SetOwnerId(id As ObjectId)
-            mOwner = id
-        End Sub
-
         Public ReadOnly Property Database As Database
             Get
                 Return mDb
@@ -631,37 +572,15 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property IsReadEnabled As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
         Public ReadOnly Property IsErased As Boolean
             Get
                 Return mErased
             End Get
         End Property
 
-        Public ReadOnly Property IsNewObject As Boolean
-            Get
-                Return mNewObject
-            End Get
-        End Property
-
-        Public ReadOnly Property IsPersistent As Boolean
-            Get
-                Return mDb IsNot Nothing
-            End Get
-        End Property
-
         Public Sub UpgradeOpen()
             If mDb IsNot Nothing Then mDb.TouchForWrite(Me)
             mWriteEnabled = True
-        End Sub
-
-        Public Sub DowngradeOpen()
-            mWriteEnabled = False
         End Sub
 
         Public Sub [Erase]()
@@ -743,14 +662,6 @@ Namespace Teigha.DatabaseServices
             mExtDict = mDb.AddObject(New DBDictionary(), ObjectId)
         End Sub
 
-        Public Sub ReleaseExtensionDictionary()
-            If ExtensionDictionary.IsNull Then Return
-            mDb.TouchForWrite(Me)
-            Dim d = mDb.FindObject(mExtDict.HandleValue)
-            If d IsNot Nothing Then d.mErased = True
-            mExtDict = ObjectId.Null
-        End Sub
-
         ' A copy outside any database, with the same fields.
         Public Overrides Function Clone() As Object
             Dim copy = DirectCast(CreateByType(Me.GetType()), DBObject)
@@ -804,20 +715,6 @@ Namespace Teigha.DatabaseServices
         Friend Overridable ReadOnly Property DxfName As String
             Get
                 Return Me.GetType().Name.ToUpperInvariant()
-            End Get
-        End Property
-
-        Public ReadOnly Property BlockId As ObjectId
-            Get
-                Return OwnerId
-            End Get
-        End Property
-
-        Public ReadOnly Property BlockName As String
-            Get
-                If mDb Is Nothing OrElse OwnerId.IsNull Then Return ""
-                Dim btr = TryCast(mDb.FindObject(OwnerId.HandleValue), SymbolTableRecord)
-                Return If(btr Is Nothing, "", btr.Name)
             End Get
         End Property
 
@@ -914,15 +811,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As LineWeight)
                 mLineWeight = value
-            End Set
-        End Property
-
-        Public Property Transparency As Transparency
-            Get
-                Return mTransparency
-            End Get
-            Set(value As Transparency)
-                mTransparency = value
             End Set
         End Property
 
@@ -1127,18 +1015,6 @@ Namespace Teigha.DatabaseServices
             Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.NotImplementedYet)
         End Function
 
-        Public Overridable Function GetParameterAtPoint(point As Point3d) As Double
-            ' Nearest of a fine sampling; subclasses give exact answers.
-            Dim best = StartParam, bestD = Double.MaxValue
-            Const N As Integer = 512
-            For i = 0 To N
-                Dim t = StartParam + (EndParam - StartParam) * i / N
-                Dim d = GetPointAtParameter(t).DistanceTo(point)
-                If d < bestD Then bestD = d : best = t
-            Next
-            Return best
-        End Function
-
         Public Overridable Function GetDistanceAtParameter(value As Double) As Double
             Dim total = 0.0
             Const N As Integer = 256
@@ -1149,27 +1025,6 @@ Namespace Teigha.DatabaseServices
                 prev = p
             Next
             Return total
-        End Function
-
-        Public Overridable Function GetParameterAtDistance(dist As Double) As Double
-            Dim lo = StartParam, hi = EndParam
-            For i = 1 To 60
-                Dim mid = (lo + hi) / 2
-                If GetDistanceAtParameter(mid) < dist Then lo = mid Else hi = mid
-            Next
-            Return (lo + hi) / 2
-        End Function
-
-        Public Function GetDistAtPoint(point As Point3d) As Double
-            Return GetDistanceAtParameter(GetParameterAtPoint(point))
-        End Function
-
-        Public Function GetPointAtDist(value As Double) As Point3d
-            Return GetPointAtParameter(GetParameterAtDistance(value))
-        End Function
-
-        Public Overridable Function GetClosestPointTo(point As Point3d, extend As Boolean) As Point3d
-            Return GetPointAtParameter(GetParameterAtPoint(point))
         End Function
 
         Public Overridable Sub ReverseCurve()
@@ -1191,12 +1046,6 @@ Namespace Teigha.DatabaseServices
         Friend Sub New(manager As TransactionManager)
             mManager = manager
         End Sub
-
-        Public ReadOnly Property TransactionManager As TransactionManager
-            Get
-                Return mManager
-            End Get
-        End Property
 
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
             Return GetObject(id, mode, False, False)
@@ -1359,20 +1208,10 @@ Namespace Teigha.DatabaseServices
             Return tr
         End Function
 
-        Public Function StartOpenCloseTransaction() As Transaction
-            Return StartTransaction()
-        End Function
-
         Public ReadOnly Property TopTransaction As Transaction
             Get
                 If mStack.Count = 0 Then Return Nothing
                 Return mStack(mStack.Count - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property NumberOfActiveTransactions As Integer
-            Get
-                Return mStack.Count
             End Get
         End Property
 
@@ -1383,12 +1222,6 @@ Namespace Teigha.DatabaseServices
         Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
             Return id.GetObject(mode, openErased)
         End Function
-
-        Public Sub QueueForGraphicsFlush()
-        End Sub
-
-        Public Sub FlushGraphics()
-        End Sub
 
         Friend Function OuterOf(tr As Transaction) As Transaction
             Dim i = mStack.IndexOf(tr)
@@ -1679,18 +1512,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property DimStyleTableId As ObjectId
-            Get
-                Return mDimStyleTable
-            End Get
-        End Property
-
-        Public ReadOnly Property ViewTableId As ObjectId
-            Get
-                Return mViewTable
-            End Get
-        End Property
-
         Public ReadOnly Property NamedObjectsDictionaryId As ObjectId
             Get
                 Return mNod
@@ -1766,28 +1587,10 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property Dimstyle As ObjectId
-            Get
-                Return mDimstyle
-            End Get
-            Set(value As ObjectId)
-                mDimstyle = value
-            End Set
-        End Property
-
         Public ReadOnly Property PlotStyleMode As Boolean
             Get
                 Return mPlotStyleMode
             End Get
-        End Property
-
-        Public Property Insunits As UnitsValue
-            Get
-                Return mInsunits
-            End Get
-            Set(value As UnitsValue)
-                mInsunits = value
-            End Set
         End Property
 
         Public Property FingerprintGuid As String
@@ -1796,15 +1599,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As String)
                 mFingerprint = value
-            End Set
-        End Property
-
-        Public Property VersionGuid As String
-            Get
-                Return mVersionGuid
-            End Get
-            Set(value As String)
-                mVersionGuid = value
             End Set
         End Property
 
@@ -1833,53 +1627,15 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        ' Extents of model space, from its entities.
-        Public ReadOnly Property Extmin As Point3d
-            Get
-                Return ModelExtents().MinPoint
-            End Get
-        End Property
-
-        Public ReadOnly Property Extmax As Point3d
-            Get
-                Return ModelExtents().MaxPoint
-            End Get
-        End Property
-
-        Private Function ModelExtents() As Extents3d
-            Dim e As New Extents3d()
-            Dim ms = TryCast(GetObjectById(mModelSpace), BlockTableRecord)
-            If ms IsNot Nothing Then
-                For Each id In ms.EntityIds(False)
-                    Dim ent = TryCast(FindObject(id.HandleValue), Entity)
-                    If ent Is Nothing Then Continue For
-                    Try
-                        e.AddExtents(ent.GeometricExtents)
-                    Catch ex As System.Exception
-                    End Try
-                Next
-            End If
-            If Not e.IsSet Then Return New Extents3d(New Point3d(1.0E+20, 1.0E+20, 1.0E+20), New Point3d(-1.0E+20, -1.0E+20, -1.0E+20))
-            Return e
-        End Function
-
         Public Function GetObjectId(createIfNotFound As Boolean, objHandle As Handle, identifier As Integer) As ObjectId
             If FindObject(objHandle.Value) IsNot Nothing Then Return New ObjectId(Me, objHandle.Value)
             If createIfNotFound AndAlso objHandle.Value <> 0 Then Return New ObjectId(Me, objHandle.Value)
             Return ObjectId.Null
         End Function
 
-        Public Function TryGetObjectId(objHandle As Handle, ByRef id As ObjectId) As Boolean
-            id = GetObjectId(False, objHandle, 0)
-            Return Not id.IsNull
-        End Function
-
         ' --- files ---
         Public Sub ReadDwgFile(fileName As String, fileSharing As IO.FileShare, allowCPConversion As Boolean, password As String)
             DwgFile.Read(Me, fileName)
-        End Sub
-
-        Public Sub CloseInput(closeFile As Boolean)
         End Sub
 
         Public Sub SaveAs(fileName As String, version As DwgVersion)

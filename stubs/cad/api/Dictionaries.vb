@@ -119,21 +119,11 @@ Namespace Teigha.DatabaseServices
             Return i >= 0 AndAlso Not mEntries(i).Value.IsErased
         End Function
 
-        Public Function Contains(id As ObjectId) As Boolean
-            Return KeyOf(id) IsNot Nothing
-        End Function
-
         Friend Function KeyOf(id As ObjectId) As String
             For Each e In mEntries
                 If e.Value = id AndAlso Not id.IsErased Then Return e.Key
             Next
             Return Nothing
-        End Function
-
-        Public Function NameAt(id As ObjectId) As String
-            Dim k = KeyOf(id)
-            If k Is Nothing Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.KeyNotFound)
-            Return k
         End Function
 
         Public Function GetAt(entryName As String) As ObjectId
@@ -173,24 +163,6 @@ Namespace Teigha.DatabaseServices
             mEntries.RemoveAt(i)
             Return id
         End Function
-
-        Public Sub Remove(id As ObjectId)
-            For i = 0 To mEntries.Count - 1
-                If mEntries(i).Value = id Then
-                    If mDb IsNot Nothing Then mDb.TouchForWrite(Me)
-                    mEntries.RemoveAt(i)
-                    Return
-                End If
-            Next
-            Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.KeyNotFound)
-        End Sub
-
-        Public Sub SetName(oldName As String, newName As String)
-            Dim i = IndexOf(oldName)
-            If i < 0 Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.KeyNotFound)
-            If mDb IsNot Nothing Then mDb.TouchForWrite(Me)
-            mEntries(i) = New DBDictionaryEntry(newName, mEntries(i).Value)
-        End Sub
 
         Public ReadOnly Property Count As Integer
             Get
@@ -295,8 +267,6 @@ Namespace Teigha.DatabaseServices
                 If value IsNot Nothing Then mData.AddRange(value.AsArray())
             End Set
         End Property
-
-        Public Property XlateReferences As Boolean = True
 
         Protected Friend Overrides Sub WriteFields(f As DwgFiler)
             MyBase.WriteFields(f)

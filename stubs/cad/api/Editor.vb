@@ -73,10 +73,6 @@ Namespace Bricscad.EditorInput
             Items.Add(New Keyword(globalName, localName, displayName))
         End Sub
 
-        Public Sub Clear()
-            Items.Clear()
-        End Sub
-
         Public ReadOnly Property Count As Integer
             Get
                 Return Items.Count
@@ -144,15 +140,6 @@ Namespace Bricscad.EditorInput
             End Get
         End Property
 
-        Public Sub SetMessageAndKeywords(messageAndKeywords As String, globalKeywords As String)
-            Message = messageAndKeywords
-            Kw.Clear()
-            For Each k As String In globalKeywords.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
-                Kw.Add(k)
-            Next
-            AppendKeywordsToMessage = False
-        End Sub
-
         Friend Function PromptText() As String
             If AppendKeywordsToMessage Then Return Message & Kw.Display()
             Return Message
@@ -170,19 +157,10 @@ Namespace Bricscad.EditorInput
     Public Class PromptCornerOptions
         Inherits PromptEditorOptions
 
-        Public Sub New(message As String, basePoint As Point3d)
-            MyBase.New(message)
-            Me.BasePoint = basePoint
-        End Sub
-
         Protected Sub New(message As String)
             MyBase.New(message)
         End Sub
-
-        Public Property BasePoint As Point3d
         Public Property AllowNone As Boolean
-        Public Property UseDashedLine As Boolean
-        Public Property AllowArbitraryInput As Boolean
     End Class
 
     Public Class PromptPointOptions
@@ -191,8 +169,6 @@ Namespace Bricscad.EditorInput
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
-
-        Public Property UseBasePoint As Boolean
     End Class
 
     Public Class PromptNumericalOptions
@@ -201,11 +177,8 @@ Namespace Bricscad.EditorInput
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
-
-        Public Property AllowNone As Boolean
         Public Property AllowZero As Boolean = True
         Public Property AllowNegative As Boolean = True
-        Public Property AllowArbitraryInput As Boolean
         Public Property UseDefaultValue As Boolean
     End Class
 
@@ -219,8 +192,6 @@ Namespace Bricscad.EditorInput
         Public Property BasePoint As Point3d
         Public Property UseBasePoint As Boolean
         Public Property DefaultValue As Double
-        Public Property Only2d As Boolean
-        Public Property UseDashedLine As Boolean
     End Class
 
     Public Class PromptEntityOptions
@@ -233,18 +204,11 @@ Namespace Bricscad.EditorInput
             MyBase.New(message)
         End Sub
 
-        Public Property AllowNone As Boolean
-        Public Property AllowObjectOnLockedLayer As Boolean
-
         Public Sub AddAllowedClass(type As Type, exactMatch As Boolean)
             If String.IsNullOrEmpty(RejectMessage) Then
                 Throw New InvalidOperationException("SetRejectMessage must be called before AddAllowedClass.")
             End If
             Allowed.Add(New KeyValuePair(Of Type, Boolean)(type, exactMatch))
-        End Sub
-
-        Public Sub RemoveAllowedClass(type As Type)
-            Allowed.RemoveAll(Function(p) p.Key Is type)
         End Sub
 
         Public Sub SetRejectMessage(message As String)
@@ -270,10 +234,6 @@ Namespace Bricscad.EditorInput
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
-
-        Public Property AllowNone As Boolean
-        Public Property NonInteractivePickPoint As Point3d
-        Public Property UseNonInteractivePickPoint As Boolean
     End Class
 
     Public Class PromptKeywordOptions
@@ -281,11 +241,6 @@ Namespace Bricscad.EditorInput
 
         Public Sub New(message As String)
             MyBase.New(message)
-        End Sub
-
-        Public Sub New(messageAndKeywords As String, globalKeywords As String)
-            MyBase.New(messageAndKeywords)
-            SetMessageAndKeywords(messageAndKeywords, globalKeywords)
         End Sub
 
         Public Property AllowNone As Boolean
@@ -305,19 +260,9 @@ Namespace Bricscad.EditorInput
     End Class
 
     Public Class PromptSelectionOptions
-        Private ReadOnly Kw As New KeywordCollection
-
         Public Property MessageForAdding As String = "Select entities:"
-        Public Property MessageForRemoval As String = "Remove entities:"
         Public Property SingleOnly As Boolean
         Public Property AllowDuplicates As Boolean
-        Public Property RejectObjectsOnLockedLayers As Boolean
-
-        Public ReadOnly Property Keywords As KeywordCollection
-            Get
-                Return Kw
-            End Get
-        End Property
     End Class
 
     ' ---------------------------------------------------------------- results
@@ -363,34 +308,17 @@ Namespace Bricscad.EditorInput
                 Return Id
             End Get
         End Property
-
-        Public ReadOnly Property PickedPoint As Point3d
-            Get
-                Return Picked
-            End Get
-        End Property
     End Class
 
     Public Class PromptNestedEntityResult
         Inherits PromptEntityResult
 
         Friend Containers As ObjectId() = New ObjectId() {}
-        Friend Xform As Matrix3d = Matrix3d.Identity
 
         Friend Sub New(status As PromptStatus, text As String)
             MyBase.New(status, text)
         End Sub
 
-        ''' <summary>The block references holding the entity, innermost first.</summary>
-        Public Function GetContainers() As ObjectId()
-            Return CType(Containers.Clone(), ObjectId())
-        End Function
-
-        Public ReadOnly Property Transform As Matrix3d
-            Get
-                Return Xform
-            End Get
-        End Property
     End Class
 
     Public Class PromptPointResult
@@ -456,12 +384,6 @@ Namespace Bricscad.EditorInput
         Friend Sub New(id As ObjectId)
             Me.Id = id
         End Sub
-
-        Public ReadOnly Property ObjectId As ObjectId
-            Get
-                Return Id
-            End Get
-        End Property
     End Class
 
     Public Class SelectionSet
@@ -517,17 +439,10 @@ Namespace Bricscad.EditorInput
     Public NotInheritable Class Editor
 
         Private ReadOnly Doc As Bricscad.ApplicationServices.Document
-        Private Implied As ObjectId() = New ObjectId() {}
 
         Friend Sub New(document As Bricscad.ApplicationServices.Document)
             Doc = document
         End Sub
-
-        Public ReadOnly Property Document As Bricscad.ApplicationServices.Document
-            Get
-                Return Doc
-            End Get
-        End Property
 
         Private ReadOnly Property Db As Database
             Get
@@ -547,15 +462,6 @@ Namespace Bricscad.EditorInput
         Public Sub UpdateScreen()
         End Sub
 
-        Public Property CurrentUserCoordinateSystem As Matrix3d
-            Get
-                Return Doc.Ucs
-            End Get
-            Set(value As Matrix3d)
-                Doc.Ucs = value
-            End Set
-        End Property
-
         Public Function GetCurrentView() As ViewTableRecord
             Dim v As New ViewTableRecord
             v.CenterPoint = Doc.ViewCenter
@@ -570,15 +476,7 @@ Namespace Bricscad.EditorInput
             Doc.ViewHeight = value.Height
         End Sub
 
-        Public Sub SetImpliedSelection(selectedObjects As ObjectId())
-            Implied = If(selectedObjects, New ObjectId() {})
-        End Sub
-
         ' ---- points, numbers, strings
-
-        Public Function GetPoint(message As String) As PromptPointResult
-            Return GetPoint(New PromptPointOptions(message))
-        End Function
 
         Public Function GetPoint(options As PromptPointOptions) As PromptPointResult
             Return ReadPoint(options, options.AllowNone)
@@ -599,10 +497,6 @@ Namespace Bricscad.EditorInput
                 End If
                 Host.Out("Invalid point." & vbLf)
             Loop
-        End Function
-
-        Public Function GetDistance(message As String) As PromptDoubleResult
-            Return GetDistance(New PromptDistanceOptions(message))
         End Function
 
         ''' <summary>A number, a point (distance from the base point) or two points separated by a space.</summary>
@@ -647,10 +541,6 @@ Namespace Bricscad.EditorInput
             Loop
         End Function
 
-        Public Function GetString(message As String) As PromptResult
-            Return GetString(New PromptStringOptions(message))
-        End Function
-
         Public Function GetString(options As PromptStringOptions) As PromptResult
             Dim line As String = Host.ReadAnswer(options.PromptText())
             If line Is Nothing Then Return New PromptResult(PromptStatus.Cancel, "")
@@ -662,14 +552,6 @@ Namespace Bricscad.EditorInput
             If kw IsNot Nothing Then Return New PromptResult(PromptStatus.Keyword, kw)
             If Not options.AllowSpaces AndAlso line.Contains(" ") Then line = line.Substring(0, line.IndexOf(" "c))
             Return New PromptResult(PromptStatus.OK, line)
-        End Function
-
-        Public Function GetKeywords(message As String, ParamArray globalKeywords As String()) As PromptResult
-            Dim o As New PromptKeywordOptions(message)
-            For Each k As String In globalKeywords
-                o.Keywords.Add(k)
-            Next
-            Return GetKeywords(o)
         End Function
 
         Public Function GetKeywords(options As PromptKeywordOptions) As PromptResult
@@ -688,10 +570,6 @@ Namespace Bricscad.EditorInput
         End Function
 
         ' ---- entities
-
-        Public Function GetEntity(message As String) As PromptEntityResult
-            Return GetEntity(New PromptEntityOptions(message))
-        End Function
 
         ''' <summary>Answer: a handle (hex), optionally followed by the picked point "x,y[,z]".</summary>
         Public Function GetEntity(options As PromptEntityOptions) As PromptEntityResult
@@ -714,10 +592,6 @@ Namespace Bricscad.EditorInput
                     Return r
                 End If
             Loop
-        End Function
-
-        Public Function GetNestedEntity(message As String) As PromptNestedEntityResult
-            Return GetNestedEntity(New PromptNestedEntityOptions(message))
         End Function
 
         ''' <summary>Answer: the handle of any entity, also one inside a block definition or an attribute.</summary>
@@ -744,16 +618,8 @@ Namespace Bricscad.EditorInput
 
         ' ---- selection sets
 
-        Public Function GetSelection() As PromptSelectionResult
-            Return GetSelection(New PromptSelectionOptions, Nothing)
-        End Function
-
         Public Function GetSelection(filter As SelectionFilter) As PromptSelectionResult
             Return GetSelection(New PromptSelectionOptions, filter)
-        End Function
-
-        Public Function GetSelection(options As PromptSelectionOptions) As PromptSelectionResult
-            Return GetSelection(options, Nothing)
         End Function
 
         ''' <summary>Answer: handles separated by spaces or commas, or ALL; the filter applies to both.</summary>
@@ -788,10 +654,6 @@ Namespace Bricscad.EditorInput
             Loop
         End Function
 
-        Public Function SelectAll() As PromptSelectionResult
-            Return SelectAll(Nothing)
-        End Function
-
         ''' <summary>Every entity of every layout that passes the filter; Error with no value when none does.</summary>
         Public Function SelectAll(filter As SelectionFilter) As PromptSelectionResult
             Dim values As TypedValue() = If(filter Is Nothing, New TypedValue() {}, filter.GetFilter())
@@ -799,12 +661,6 @@ Namespace Bricscad.EditorInput
             For Each ent As Entity In HostDb.LayoutEntities(Db)
                 If HostDb.Matches(ent, values) Then ids.Add(ent.ObjectId)
             Next
-            If ids.Count = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
-            Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(ids))
-        End Function
-
-        Public Function SelectImplied() As PromptSelectionResult
-            Dim ids As New List(Of ObjectId)(Implied)
             If ids.Count = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
             Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(ids))
         End Function

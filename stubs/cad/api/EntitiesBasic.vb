@@ -173,19 +173,8 @@ Namespace Teigha.DatabaseServices
             Return mStart + Delta * (value / len)
         End Function
 
-        Public Overrides Function GetParameterAtPoint(point As Point3d) As Double
-            Dim len = Length
-            If len = 0 Then Return 0
-            Dim t = mStart.GetVectorTo(point).DotProduct(Delta) / len
-            Return Math.Max(0, Math.Min(len, t))
-        End Function
-
         Public Overrides Function GetDistanceAtParameter(value As Double) As Double
             Return value
-        End Function
-
-        Public Overrides Function GetParameterAtDistance(dist As Double) As Double
-            Return dist
         End Function
 
         Public Overrides Sub ReverseCurve()
@@ -323,16 +312,8 @@ Namespace Teigha.DatabaseServices
             Return mCenter + OcsXAxis(mNormal) * (mRadius * Math.Cos(value)) + OcsYAxis(mNormal) * (mRadius * Math.Sin(value))
         End Function
 
-        Public Overrides Function GetParameterAtPoint(point As Point3d) As Double
-            Return OcsAngle(mCenter.GetVectorTo(point), mNormal)
-        End Function
-
         Public Overrides Function GetDistanceAtParameter(value As Double) As Double
             Return mRadius * value
-        End Function
-
-        Public Overrides Function GetParameterAtDistance(dist As Double) As Double
-            Return If(mRadius = 0, 0, dist / mRadius)
         End Function
 
         Public Overrides Sub ReverseCurve()
@@ -384,10 +365,6 @@ Namespace Teigha.DatabaseServices
         Private mThickness As Double
 
         Public Sub New()
-        End Sub
-
-        Public Sub New(center As Point3d, radius As Double, startAngle As Double, endAngle As Double)
-            Me.New(center, Vector3d.ZAxis, radius, startAngle, endAngle)
         End Sub
 
         Public Sub New(center As Point3d, normal As Vector3d, radius As Double, startAngle As Double, endAngle As Double)
@@ -508,18 +485,8 @@ Namespace Teigha.DatabaseServices
             Return mCenter + OcsXAxis(mNormal) * (mRadius * Math.Cos(value)) + OcsYAxis(mNormal) * (mRadius * Math.Sin(value))
         End Function
 
-        Public Overrides Function GetParameterAtPoint(point As Point3d) As Double
-            Dim a = OcsAngle(mCenter.GetVectorTo(point), mNormal)
-            If a < mStart Then a += 2 * Math.PI
-            Return a
-        End Function
-
         Public Overrides Function GetDistanceAtParameter(value As Double) As Double
             Return mRadius * (value - mStart)
-        End Function
-
-        Public Overrides Function GetParameterAtDistance(dist As Double) As Double
-            Return If(mRadius = 0, mStart, mStart + dist / mRadius)
         End Function
 
         Public Overrides Sub ReverseCurve()
@@ -881,39 +848,6 @@ Namespace Teigha.DatabaseServices
             Return total
         End Function
 
-        Public Overrides Function GetParameterAtDistance(dist As Double) As Double
-            Dim total = 0.0
-            For i = 0 To SegmentCount - 1
-                Dim l = SegmentLength(i)
-                If total + l >= dist Then Return i + If(l = 0, 0, (dist - total) / l)
-                total += l
-            Next
-            Return SegmentCount
-        End Function
-
-        Public Overrides Function GetParameterAtPoint(point As Point3d) As Double
-            Dim o = WcsToOcs(point, mNormal)
-            Dim best = 0.0, bestD = Double.MaxValue
-            For i = 0 To SegmentCount - 1
-                Dim a = mVerts(i).Pt, b = mVerts((i + 1) Mod mVerts.Count).Pt
-                If mVerts(i).Bulge = 0 Then
-                    Dim dx = b.X - a.X, dy = b.Y - a.Y
-                    Dim l2 = dx * dx + dy * dy
-                    Dim t = If(l2 = 0, 0, Math.Max(0, Math.Min(1, ((o.X - a.X) * dx + (o.Y - a.Y) * dy) / l2)))
-                    Dim px = a.X + dx * t, py = a.Y + dy * t
-                    Dim d = Math.Sqrt((px - o.X) ^ 2 + (py - o.Y) ^ 2)
-                    If d < bestD Then bestD = d : best = i + t
-                Else
-                    For k = 0 To 256
-                        Dim p = PointOnSegment(i, k / 256)
-                        Dim d = Math.Sqrt((p.X - o.X) ^ 2 + (p.Y - o.Y) ^ 2)
-                        If d < bestD Then bestD = d : best = i + k / 256
-                    Next
-                End If
-            Next
-            Return best
-        End Function
-
         Public Overrides Sub ReverseCurve()
             Dim n = mVerts.Count
             If n < 2 Then Return
@@ -1034,10 +968,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(position As Point3d)
-            mPosition = position
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbPoint"
@@ -1056,15 +986,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Point3d)
                 mPosition = value
-            End Set
-        End Property
-
-        Public Property Normal As Vector3d
-            Get
-                Return mNormal
-            End Get
-            Set(value As Vector3d)
-                mNormal = value
             End Set
         End Property
 
@@ -1112,10 +1033,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(pointer1 As Point3d, pointer2 As Point3d, pointer3 As Point3d)
-            Me.New(pointer1, pointer2, pointer3, pointer3)
-        End Sub
-
         Public Sub New(pointer1 As Point3d, pointer2 As Point3d, pointer3 As Point3d, pointer4 As Point3d)
             mPts = {pointer1, pointer2, pointer3, pointer4}
         End Sub
@@ -1129,15 +1046,6 @@ Namespace Teigha.DatabaseServices
             If index < 0 OrElse index > 3 Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.InvalidIndex)
             mPts(index) = point
         End Sub
-
-        Public Property Normal As Vector3d
-            Get
-                Return mNormal
-            End Get
-            Set(value As Vector3d)
-                mNormal = value
-            End Set
-        End Property
 
         Public Property Thickness As Double
             Get
@@ -1309,24 +1217,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property HorizontalMode As TextHorizontalMode
-            Get
-                Return mHMode
-            End Get
-            Set(value As TextHorizontalMode)
-                mHMode = value
-            End Set
-        End Property
-
-        Public Property VerticalMode As TextVerticalMode
-            Get
-                Return mVMode
-            End Get
-            Set(value As TextVerticalMode)
-                mVMode = value
-            End Set
-        End Property
-
         Private Shared ReadOnly JustifyMap As Integer(,) = {
             {AttachmentPoint.BaseLeft, TextHorizontalMode.TextLeft, TextVerticalMode.TextBase},
             {AttachmentPoint.BaseCenter, TextHorizontalMode.TextCenter, TextVerticalMode.TextBase},
@@ -1368,9 +1258,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Sub AdjustAlignment(alignmentDb As Database)
-        End Sub
-
         Public Property WidthFactor As Double
             Get
                 Return mWidthFactor
@@ -1395,15 +1282,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Double)
                 mThickness = value
-            End Set
-        End Property
-
-        Public Property Normal As Vector3d
-            Get
-                Return mNormal
-            End Get
-            Set(value As Vector3d)
-                mNormal = value.GetNormal()
             End Set
         End Property
 
@@ -1531,14 +1409,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(position As Point3d, text As String, tag As String, prompt As String, style As ObjectId)
-            Me.Position = position
-            TextString = text
-            mTag = If(tag, "")
-            mPrompt = If(prompt, "")
-            If Not style.IsNull Then TextStyleId = style
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbAttributeDefinition"
@@ -1557,15 +1427,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As String)
                 mTag = If(value, "")
-            End Set
-        End Property
-
-        Public Property Prompt As String
-            Get
-                Return mPrompt
-            End Get
-            Set(value As String)
-                mPrompt = If(value, "")
             End Set
         End Property
 
@@ -1746,10 +1607,6 @@ Namespace Teigha.DatabaseServices
             TransformCore(blockTransform)
         End Sub
 
-        Public Sub SetAttributeFromBlock(blockTransform As Matrix3d)
-            TransformCore(blockTransform)
-        End Sub
-
         Protected Friend Overrides Sub WriteFields(f As DwgFiler)
             MyBase.WriteFields(f)
             f.Put("Tag", mTag)
@@ -1865,18 +1722,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property DynamicBlockTableRecord As ObjectId
-            Get
-                Return mBtr
-            End Get
-        End Property
-
-        Public ReadOnly Property AnonymousBlockTableRecord As ObjectId
-            Get
-                Return ObjectId.Null
-            End Get
-        End Property
-
         Public ReadOnly Property IsDynamicBlock As Boolean
             Get
                 Return False
@@ -1910,15 +1755,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property Normal As Vector3d
-            Get
-                Return mNormal
-            End Get
-            Set(value As Vector3d)
-                mNormal = value.GetNormal()
-            End Set
-        End Property
-
         Public ReadOnly Property AttributeCollection As AttributeCollection
             Get
                 Return New AttributeCollection(Me)
@@ -1947,10 +1783,6 @@ Namespace Teigha.DatabaseServices
                 mScale = New Scale3d(x.Length, y.Length, z.Length)
             End Set
         End Property
-
-        Public Function ExplodeToOwnerSpace() As ObjectIdCollection
-            Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.NotImplementedYet)
-        End Function
 
         Protected Overrides Sub TransformCore(transform As Matrix3d)
             Dim x = (OcsXAxis(mNormal) * Math.Cos(mRotation) + OcsYAxis(mNormal) * Math.Sin(mRotation)).TransformBy(transform)
@@ -2185,15 +2017,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Vector3d)
                 mRotation = OcsAngle(value, mNormal)
-            End Set
-        End Property
-
-        Public Property Normal As Vector3d
-            Get
-                Return mNormal
-            End Get
-            Set(value As Vector3d)
-                mNormal = value.GetNormal()
             End Set
         End Property
 

@@ -8,23 +8,6 @@ Namespace Teigha.DatabaseServices
     ' Shared geometry and file helpers of the further entity classes.
     Friend Module MoreHelp
 
-        ' Extents of a list of points; no point throws like an entity without geometry.
-        Friend Function ExtentsOf(pts As IEnumerable(Of Point3d)) As Extents3d
-            Dim Any As Boolean = False
-            Dim MinX, MinY, MinZ, MaxX, MaxY, MaxZ As Double
-            For Each P As Point3d In pts
-                If Not Any Then
-                    MinX = P.X : MinY = P.Y : MinZ = P.Z : MaxX = P.X : MaxY = P.Y : MaxZ = P.Z
-                    Any = True
-                Else
-                    MinX = Math.Min(MinX, P.X) : MinY = Math.Min(MinY, P.Y) : MinZ = Math.Min(MinZ, P.Z)
-                    MaxX = Math.Max(MaxX, P.X) : MaxY = Math.Max(MaxY, P.Y) : MaxZ = Math.Max(MaxZ, P.Z)
-                End If
-            Next
-            If Not Any Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.InvalidExtents)
-            Return New Extents3d(New Point3d(MinX, MinY, MinZ), New Point3d(MaxX, MaxY, MaxZ))
-        End Function
-
         ' Centre, radius and angles of the arc between two points with a bulge (bulge <> 0).
         Friend Sub BulgeArc(p1 As Point2d, p2 As Point2d, bulge As Double, ByRef cx As Double, ByRef cy As Double,
                             ByRef radius As Double, ByRef startAng As Double, ByRef sweep As Double)
@@ -201,11 +184,6 @@ Namespace Teigha.DatabaseServices
             Return d.ToString("R", Globalization.CultureInfo.InvariantCulture)
         End Function
 
-        ' A point given as 3d maps to the XY plane.
-        Friend Function To2d(p As Point3d) As Point2d
-            Return New Point2d(p.X, p.Y)
-        End Function
-
         ' Uniform scale and mirror flag of a transform, taken from its X and Y unit vectors.
         Friend Function ScaleOf(m As Matrix3d) As Double
             Return Vector3d.XAxis.TransformBy(m).Length
@@ -258,31 +236,7 @@ Namespace Teigha.DatabaseServices
 
     ' A vertex of a hatch loop with the bulge of the segment that starts there.
     Public Structure BulgeVertex
-        Private mVertex As Point2d
-        Private mBulge As Double
 
-        Public Sub New(vertex As Point2d, bulge As Double)
-            mVertex = vertex
-            mBulge = bulge
-        End Sub
-
-        Public Property Vertex As Point2d
-            Get
-                Return mVertex
-            End Get
-            Set(value As Point2d)
-                mVertex = value
-            End Set
-        End Property
-
-        Public Property Bulge As Double
-            Get
-                Return mBulge
-            End Get
-            Set(value As Double)
-                mBulge = value
-            End Set
-        End Property
     End Structure
 
     Public Class BulgeVertexCollection
@@ -291,39 +245,7 @@ Namespace Teigha.DatabaseServices
 
     ' One boundary loop of a hatch; the stand-in keeps every loop as a polyline loop.
     Public Class HatchLoop
-        Private ReadOnly mType As HatchLoopTypes
-        Private ReadOnly mPolyline As BulgeVertexCollection
 
-        Public Sub New(loopType As HatchLoopTypes)
-            mType = loopType
-            mPolyline = New BulgeVertexCollection()
-        End Sub
-
-        Friend Sub New(loopType As HatchLoopTypes, pts As List(Of Point2d), bulges As List(Of Double))
-            mType = loopType
-            mPolyline = New BulgeVertexCollection()
-            For I As Integer = 0 To pts.Count - 1
-                mPolyline.Add(New BulgeVertex(pts(I), If(I < bulges.Count, bulges(I), 0.0)))
-            Next
-        End Sub
-
-        Public ReadOnly Property LoopType As HatchLoopTypes
-            Get
-                Return mType
-            End Get
-        End Property
-
-        Public ReadOnly Property IsPolyline As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Public ReadOnly Property Polyline As BulgeVertexCollection
-            Get
-                Return mPolyline
-            End Get
-        End Property
     End Class
 
     ' Hatch: pattern settings plus boundary loops in the XY plane at Elevation.
@@ -367,18 +289,6 @@ Namespace Teigha.DatabaseServices
             mPatternType = patternType
             mPatternName = If(patternName, "")
         End Sub
-
-        Public ReadOnly Property PatternName As String
-            Get
-                Return mPatternName
-            End Get
-        End Property
-
-        Public ReadOnly Property PatternType As HatchPatternType
-            Get
-                Return mPatternType
-            End Get
-        End Property
 
         Public ReadOnly Property IsSolidFill As Boolean
             Get
@@ -431,29 +341,12 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property HatchStyle As HatchStyle
-            Get
-                Return mStyle
-            End Get
-            Set(value As HatchStyle)
-                mStyle = value
-            End Set
-        End Property
-
         Public Property Elevation As Double
             Get
                 Return mElevation
             End Get
             Set(value As Double)
                 mElevation = value
-            End Set
-        End Property
-
-        Public Property Normal As Vector3d
-            Get
-                Return Vector3d.ZAxis
-            End Get
-            Set(value As Vector3d)
             End Set
         End Property
 
@@ -475,66 +368,6 @@ Namespace Teigha.DatabaseServices
                 L.Bulges.RemoveAt(L.Bulges.Count - 1)
             End If
             mLoops.Add(L)
-        End Sub
-
-        Public Sub AppendLoop(hatchLoop As HatchLoop)
-            Dim Pts As New List(Of Point2d), Bls As New List(Of Double)
-            For Each V As BulgeVertex In hatchLoop.Polyline
-                Pts.Add(V.Vertex) : Bls.Add(V.Bulge)
-            Next
-            AppendLoop(hatchLoop.LoopType, Pts, Bls)
-        End Sub
-
-        ' Loop from the boundary curves given by their ids (polylines, circles, arcs, lines, other curves).
-        Public Sub AppendLoop(loopType As HatchLoopTypes, dbObjIds As ObjectIdCollection)
-            Dim Pts As New List(Of Point2d), Bls As New List(Of Double)
-            Dim Z As Double = 0.0
-            For Each Id As ObjectId In dbObjIds
-                Dim Obj As DBObject = ObjOf(Id)
-                If TypeOf Obj Is Polyline Then
-                    Dim Pl As Polyline = DirectCast(Obj, Polyline)
-                    For I As Integer = 0 To Pl.NumberOfVertices - 1
-                        Pts.Add(Pl.GetPoint2dAt(I)) : Bls.Add(Pl.GetBulgeAt(I))
-                    Next
-                    Z = Pl.Elevation
-                ElseIf TypeOf Obj Is Circle Then
-                    Dim Ci As Circle = DirectCast(Obj, Circle)
-                    Pts.Add(New Point2d(Ci.Center.X - Ci.Radius, Ci.Center.Y)) : Bls.Add(1.0)
-                    Pts.Add(New Point2d(Ci.Center.X + Ci.Radius, Ci.Center.Y)) : Bls.Add(1.0)
-                    Z = Ci.Center.Z
-                ElseIf TypeOf Obj Is Arc Then
-                    Dim Ar As Arc = DirectCast(Obj, Arc)
-                    Dim Sw As Double = Ar.EndAngle - Ar.StartAngle
-                    If Sw < 0 Then Sw += 2 * Math.PI
-                    Pts.Add(To2d(Ar.StartPoint)) : Bls.Add(Math.Tan(Sw / 4.0))
-                    Z = Ar.Center.Z
-                ElseIf TypeOf Obj Is Line Then
-                    Pts.Add(To2d(DirectCast(Obj, Line).StartPoint)) : Bls.Add(0.0)
-                    Z = DirectCast(Obj, Line).StartPoint.Z
-                ElseIf TypeOf Obj Is Curve Then
-                    Dim Cv As Curve = DirectCast(Obj, Curve)
-                    Dim P0 As Double = Cv.StartParam, P1 As Double = Cv.EndParam
-                    For K As Integer = 0 To 31
-                        Pts.Add(To2d(Cv.GetPointAtParameter(P0 + (P1 - P0) * K / 32.0))) : Bls.Add(0.0)
-                    Next
-                    Z = Cv.StartPoint.Z
-                End If
-            Next
-            If mLoops.Count = 0 Then mElevation = Z
-            AppendLoop(loopType, Pts, Bls)
-        End Sub
-
-        Public Function GetLoopAt(loopIndex As Integer) As HatchLoop
-            Dim L As LoopData = mLoops(loopIndex)
-            Return New HatchLoop(L.LoopType, L.Pts, L.Bulges)
-        End Function
-
-        Public Function LoopTypeAt(loopIndex As Integer) As HatchLoopTypes
-            Return mLoops(loopIndex).LoopType
-        End Function
-
-        Public Sub RemoveLoopAt(loopIndex As Integer)
-            mLoops.RemoveAt(loopIndex)
         End Sub
 
         ' The stand-in draws nothing, so evaluation only marks the hatch.
@@ -718,38 +551,11 @@ Namespace Teigha.DatabaseServices
             mLoaded = False
         End Sub
 
-        Public ReadOnly Property IsLoaded As Boolean
-            Get
-                Return mLoaded
-            End Get
-        End Property
-
         Public ReadOnly Property Size As Vector2d
             Get
                 Return New Vector2d(mWidth, mHeight)
             End Get
         End Property
-
-        Public ReadOnly Property ResolutionMMPerPixel As Vector2d
-            Get
-                Return New Vector2d(mResX, mResY)
-            End Get
-        End Property
-
-        ' Number of image entities that show this definition.
-        Public Function GetEntityCount(ByRef locked As Boolean) As Integer
-            locked = False
-            Return GetEntityCount()
-        End Function
-
-        Public Function GetEntityCount() As Integer
-            If Database Is Nothing Then Return 0
-            Dim Cnt As Integer = 0
-            For Each Obj As DBObject In Database.Objects
-                If TypeOf Obj Is RasterImage AndAlso Not Obj.IsErased AndAlso DirectCast(Obj, RasterImage).ImageDefId.Equals(ObjectId) Then Cnt += 1
-            Next
-            Return Cnt
-        End Function
 
         Public Shared Function GetImageDictionary(db As Database) As ObjectId
             Dim Nod As DBDictionary = TryCast(db.GetObjectById(db.NamedObjectsDictionaryId), DBDictionary)
@@ -826,9 +632,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Shared Sub EnableReactors(enable As Boolean)
-        End Sub
-
         Public Property ImageDefId As ObjectId
             Get
                 Return mDefId
@@ -867,15 +670,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property Position As Point3d
-            Get
-                Return mOrigin
-            End Get
-            Set(value As Point3d)
-                mOrigin = value
-            End Set
-        End Property
-
         Public ReadOnly Property Width As Double
             Get
                 Return mU.Length
@@ -905,18 +699,6 @@ Namespace Teigha.DatabaseServices
                 mTransparent = value
             End Set
         End Property
-
-        Public Property DisplayOptions As ImageDisplayOptions
-            Get
-                Return mOptions
-            End Get
-            Set(value As ImageDisplayOptions)
-                mOptions = value
-            End Set
-        End Property
-
-        Public Sub SetClipBoundaryToWholeImage()
-        End Sub
 
         ' Corners counter-clockwise from the origin.
         Friend Function Corners() As List(Of Point3d)
@@ -980,15 +762,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        ' Entities of the owning block in drawing order, first drawn first.
-        Public Function GetFullDrawOrder(honorSortentsMask As Byte) As ObjectIdCollection
-            Dim Res As New ObjectIdCollection()
-            For Each Id As ObjectId In FullOrder()
-                Res.Add(Id)
-            Next
-            Return Res
-        End Function
-
         Private Function FullOrder() As List(Of ObjectId)
             Dim Lst As New List(Of ObjectId)
             Dim Btr As BlockTableRecord = TryCast(ObjOf(BlockId), BlockTableRecord)
@@ -1029,10 +802,6 @@ Namespace Teigha.DatabaseServices
 
         Public Sub MoveToBottom(objectIds As ObjectIdCollection)
             Reorder(objectIds, False)
-        End Sub
-
-        Public Sub MoveToTop(objectIds As ObjectIdCollection)
-            Reorder(objectIds, True)
         End Sub
 
         Protected Friend Overrides Sub WriteFields(f As DwgFiler)

@@ -10,20 +10,12 @@ Namespace Teigha.Geometry
 
         Public Sub New()
         End Sub
-
-        Public Sub New(points As Point3d())
-            MyBase.New(points)
-        End Sub
     End Class
 
     Public Class Point2dCollection
         Inherits List(Of Point2d)
 
         Public Sub New()
-        End Sub
-
-        Public Sub New(points As Point2d())
-            MyBase.New(points)
         End Sub
     End Class
 
@@ -32,20 +24,12 @@ Namespace Teigha.Geometry
 
         Public Sub New()
         End Sub
-
-        Public Sub New(values As Double())
-            MyBase.New(values)
-        End Sub
     End Class
 
     Public Class IntegerCollection
         Inherits List(Of Integer)
 
         Public Sub New()
-        End Sub
-
-        Public Sub New(values As Integer())
-            MyBase.New(values)
         End Sub
     End Class
 
@@ -102,30 +86,8 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Function AddLeader() As Integer
-            Dim Idx As Integer = If(mLeaders.Count = 0, 0, mLeaders.Max() + 1)
-            mLeaders.Add(Idx)
-            Return Idx
-        End Function
-
-        Public Function AddLeaderLine(leaderIndex As Integer) As Integer
-            If Not mLeaders.Contains(leaderIndex) Then mLeaders.Add(leaderIndex)
-            mLines.Add(New LeaderLine With {.LeaderIndex = leaderIndex})
-            Return mLines.Count - 1
-        End Function
-
-        Public Function AddLeaderLine(point As Point3d) As Integer
-            Dim Idx As Integer = AddLeaderLine(If(mLeaders.Count = 0, AddLeader(), mLeaders(0)))
-            mLines(Idx).Pts.Add(point)
-            Return Idx
-        End Function
-
         Public Function GetLeaderIndexes() As ArrayList
             Return New ArrayList(mLeaders)
-        End Function
-
-        Public Function GetLeaderLineIndexes() As ArrayList
-            Return New ArrayList(Enumerable.Range(0, mLines.Count).ToList())
         End Function
 
         Public ReadOnly Property LeaderLineCount As Integer
@@ -133,10 +95,6 @@ Namespace Teigha.DatabaseServices
                 Return mLines.Count
             End Get
         End Property
-
-        Public Function VerticesCount(leaderLineIndex As Integer) As Integer
-            Return LineAt(leaderLineIndex).Pts.Count
-        End Function
 
         Private Function LineAt(leaderLineIndex As Integer) As LeaderLine
             If leaderLineIndex < 0 OrElse leaderLineIndex >= mLines.Count Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.InvalidIndex)
@@ -149,69 +107,10 @@ Namespace Teigha.DatabaseServices
             Return L.Pts(index)
         End Function
 
-        Public Sub SetVertex(leaderLineIndex As Integer, index As Integer, position As Point3d)
-            LineAt(leaderLineIndex).Pts(index) = position
-        End Sub
-
-        Public Sub AddFirstVertex(leaderLineIndex As Integer, point As Point3d)
-            LineAt(leaderLineIndex).Pts.Insert(0, point)
-        End Sub
-
-        Public Sub AddLastVertex(leaderLineIndex As Integer, point As Point3d)
-            LineAt(leaderLineIndex).Pts.Add(point)
-        End Sub
-
-        Public Function GetFirstVertex(leaderLineIndex As Integer) As Point3d
-            Return GetVertex(leaderLineIndex, 0)
-        End Function
-
-        Public Function GetLastVertex(leaderLineIndex As Integer) As Point3d
-            Dim L As LeaderLine = LineAt(leaderLineIndex)
-            Return GetVertex(leaderLineIndex, L.Pts.Count - 1)
-        End Function
-
         Public Sub SetFirstVertex(leaderLineIndex As Integer, point As Point3d)
             Dim L As LeaderLine = LineAt(leaderLineIndex)
             If L.Pts.Count = 0 Then L.Pts.Add(point) Else L.Pts(0) = point
         End Sub
-
-        Public Sub SetLastVertex(leaderLineIndex As Integer, point As Point3d)
-            Dim L As LeaderLine = LineAt(leaderLineIndex)
-            If L.Pts.Count = 0 Then L.Pts.Add(point) Else L.Pts(L.Pts.Count - 1) = point
-        End Sub
-
-        Public Property ContentType As ContentType
-            Get
-                Return mContent
-            End Get
-            Set(value As ContentType)
-                mContent = value
-            End Set
-        End Property
-
-        Public Property TextLocation As Point3d
-            Get
-                Return mTextLocation
-            End Get
-            Set(value As Point3d)
-                mTextLocation = value
-            End Set
-        End Property
-
-        ' Text contents of the leader, read and written as an MText copy.
-        Public Property MText As MText
-            Get
-                Dim Mt As New MText()
-                Mt.Contents = mContents
-                Mt.Location = mTextLocation
-                Return Mt
-            End Get
-            Set(value As MText)
-                If value Is Nothing Then mContents = "" : Exit Property
-                mContents = value.Contents
-                mTextLocation = value.Location
-            End Set
-        End Property
 
         Protected Overrides Function ComputeExtents() As Extents3d
             Dim All As New List(Of Point3d)
@@ -317,16 +216,6 @@ Namespace Teigha.DatabaseServices
             mPts(index) = newPosition
         End Sub
 
-        Public Sub AppendSegment(newVertex As Point3d)
-            mPts.Add(newVertex)
-        End Sub
-
-        Public Sub RemoveLastSegment(ByRef lastVertex As Point3d)
-            If mPts.Count = 0 Then Exit Sub
-            lastVertex = mPts(mPts.Count - 1)
-            mPts.RemoveAt(mPts.Count - 1)
-        End Sub
-
         Public Property IsClosed As Boolean
             Get
                 Return mClosed
@@ -342,15 +231,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Double)
                 mScale = value
-            End Set
-        End Property
-
-        Public Property Justification As MlineJustification
-            Get
-                Return mJust
-            End Get
-            Set(value As MlineJustification)
-                mJust = value
             End Set
         End Property
 
@@ -398,15 +278,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(fitPoints As Point3dCollection, order As Integer, fitTolerance As Double)
-            mFit.AddRange(fitPoints)
-            mDegree = Math.Max(1, order - 1)
-        End Sub
-
-        Public Sub New(fitPoints As Point3dCollection, startTangent As Vector3d, endTangent As Vector3d, order As Integer, fitTolerance As Double)
-            Me.New(fitPoints, order, fitTolerance)
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbSpline"
@@ -446,10 +317,6 @@ Namespace Teigha.DatabaseServices
                 Return mFit.Count
             End Get
         End Property
-
-        Public Function GetControlPointAt(index As Integer) As Point3d
-            Return GetFitPointAt(index)
-        End Function
 
         Public ReadOnly Property Degree As Integer
             Get
@@ -545,17 +412,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(pt0 As Point3d, pt1 As Point3d, pt2 As Point3d, pt3 As Point3d,
-                       visibleEdge1 As Boolean, visibleEdge2 As Boolean, visibleEdge3 As Boolean, visibleEdge4 As Boolean)
-            mPts = New Point3d() {pt0, pt1, pt2, pt3}
-            mVisible = New Boolean() {visibleEdge1, visibleEdge2, visibleEdge3, visibleEdge4}
-        End Sub
-
-        Public Sub New(pt0 As Point3d, pt1 As Point3d, pt2 As Point3d,
-                       visibleEdge1 As Boolean, visibleEdge2 As Boolean, visibleEdge3 As Boolean, visibleEdge4 As Boolean)
-            Me.New(pt0, pt1, pt2, pt2, visibleEdge1, visibleEdge2, visibleEdge3, visibleEdge4)
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbFace"
@@ -577,10 +433,6 @@ Namespace Teigha.DatabaseServices
             If vertexIndex < 0 OrElse vertexIndex > 3 Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.InvalidIndex)
             mPts(vertexIndex) = point
         End Sub
-
-        Public Function IsEdgeVisibleAt(index As Short) As Boolean
-            Return mVisible(index)
-        End Function
 
         Protected Overrides Function ComputeExtents() As Extents3d
             Return ExtentsOf(mPts)
@@ -658,24 +510,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property ScaleFactors As Scale3d
-            Get
-                Return New Scale3d(mScale)
-            End Get
-            Set(value As Scale3d)
-                mScale = value.X
-            End Set
-        End Property
-
-        Public Property DefinitionId As ObjectId
-            Get
-                Return mDefId
-            End Get
-            Set(value As ObjectId)
-                mDefId = value
-            End Set
-        End Property
-
         ' The page size is unknown here, so the extents are the insertion point alone.
         Protected Overrides Function ComputeExtents() As Extents3d
             Return New Extents3d(mPosition, mPosition)
@@ -718,17 +552,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(center As Point3d, unitNormal As Vector3d, majorAxis As Vector3d, radiusRatio As Double,
-                       startAngle As Double, endAngle As Double)
-            mCenter = center
-            mNormal = unitNormal
-            mMajor = majorAxis
-            mRatio = radiusRatio
-            mStart = startAngle
-            mEnd = endAngle
-            If mEnd <= mStart Then mEnd += 2 * Math.PI
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbEllipse"
@@ -738,21 +561,6 @@ Namespace Teigha.DatabaseServices
         Friend Overrides ReadOnly Property DxfName As String
             Get
                 Return "ELLIPSE"
-            End Get
-        End Property
-
-        Public Property Center As Point3d
-            Get
-                Return mCenter
-            End Get
-            Set(value As Point3d)
-                mCenter = value
-            End Set
-        End Property
-
-        Public ReadOnly Property MajorAxis As Vector3d
-            Get
-                Return mMajor
             End Get
         End Property
 
@@ -809,13 +617,6 @@ Namespace Teigha.DatabaseServices
                 mNormal = value
             End Set
         End Property
-
-        Public Sub [Set](center As Point3d, unitNormal As Vector3d, majorAxis As Vector3d, radiusRatio As Double,
-                         startAngle As Double, endAngle As Double)
-            mCenter = center : mNormal = unitNormal : mMajor = majorAxis : mRatio = radiusRatio
-            mStart = startAngle : mEnd = endAngle
-            If mEnd <= mStart Then mEnd += 2 * Math.PI
-        End Sub
 
         Private ReadOnly Property IsFull As Boolean
             Get

@@ -75,16 +75,8 @@ Namespace Teigha.DatabaseServices
         Private mBulge As Double
         Private mStartWidth As Double
         Private mEndWidth As Double
-        Private mType As Vertex2dType = Vertex2dType.Vertex
 
         Public Sub New()
-        End Sub
-
-        Public Sub New(position As Point3d, bulge As Double, startWidth As Double, endWidth As Double, tangent As Double)
-            mPosition = position
-            mBulge = bulge
-            mStartWidth = startWidth
-            mEndWidth = endWidth
         End Sub
 
         Friend Overrides ReadOnly Property RxName As String
@@ -129,12 +121,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property VertexType As Vertex2dType
-            Get
-                Return mType
-            End Get
-        End Property
-
         Protected Friend Overrides Sub WriteFields(f As DwgFiler)
             MyBase.WriteFields(f)
             f.Put("Bulge", mBulge)
@@ -156,10 +142,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(position As Point3d)
-            mPosition = position
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDb3dPolylineVertex"
@@ -174,22 +156,12 @@ Namespace Teigha.DatabaseServices
                 mPosition = value
             End Set
         End Property
-
-        Public ReadOnly Property VertexType As Vertex3dType
-            Get
-                Return Vertex3dType.SimpleVertex
-            End Get
-        End Property
     End Class
 
     Public Class PolyFaceMeshVertex
         Inherits Vertex
 
         Public Sub New()
-        End Sub
-
-        Public Sub New(position As Point3d)
-            mPosition = position
         End Sub
 
         Friend Overrides ReadOnly Property RxName As String
@@ -217,23 +189,11 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(vertexIndex0 As Short, vertexIndex1 As Short, vertexIndex2 As Short, vertexIndex3 As Short)
-            mIdx = New Short() {vertexIndex0, vertexIndex1, vertexIndex2, vertexIndex3}
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbFaceRecord"
             End Get
         End Property
-
-        Public Function GetVertexAt(faceVertexIndex As Short) As Short
-            Return mIdx(faceVertexIndex)
-        End Function
-
-        Public Sub SetVertexAt(faceVertexIndex As Short, vertexIndex As Short)
-            mIdx(faceVertexIndex) = vertexIndex
-        End Sub
 
         Protected Friend Overrides Sub WriteFields(f As DwgFiler)
             MyBase.WriteFields(f)
@@ -255,15 +215,6 @@ Namespace Teigha.DatabaseServices
     Friend Class VertexOwner
         Friend Subs As New List(Of ObjectId)
         Friend Pending As New List(Of Vertex)
-
-        Friend Sub Append(owner As DBObject, v As Vertex)
-            If owner.Database Is Nothing Then
-                Pending.Add(v)
-            Else
-                Flush(owner)
-                Subs.Add(owner.Database.AddObject(v, owner.ObjectId))
-            End If
-        End Sub
 
         Friend Sub Flush(owner As DBObject)
             If owner.Database Is Nothing OrElse Pending.Count = 0 Then Exit Sub
@@ -340,18 +291,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(type As Poly2dType, vertices As Point3dCollection, elevation As Double, closed As Boolean,
-                       startWidth As Double, endWidth As Double, bulges As DoubleCollection)
-            mType = type
-            mElevation = elevation
-            mClosed = closed
-            mWidth = startWidth
-            For I As Integer = 0 To vertices.Count - 1
-                Dim B As Double = If(bulges IsNot Nothing AndAlso I < bulges.Count, bulges(I), 0.0)
-                mOwn.Pending.Add(New Vertex2d(vertices(I), B, startWidth, endWidth, 0))
-            Next
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDb2dPolyline"
@@ -363,11 +302,6 @@ Namespace Teigha.DatabaseServices
                 Return "POLYLINE"
             End Get
         End Property
-
-        Public Function AppendVertex(vertexToAppend As Vertex2d) As ObjectId
-            mOwn.Append(Me, vertexToAppend)
-            Return vertexToAppend.ObjectId
-        End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return mOwn.Ids(Me).GetEnumerator()
@@ -400,12 +334,6 @@ Namespace Teigha.DatabaseServices
             Set(value As Double)
                 mElevation = value
             End Set
-        End Property
-
-        Public ReadOnly Property PolyType As Poly2dType
-            Get
-                Return mType
-            End Get
         End Property
 
         ' Setting it gives every vertex that width.
@@ -539,14 +467,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(type As Poly3dType, vertices As Point3dCollection, closed As Boolean)
-            mType = type
-            mClosed = closed
-            For Each P As Point3d In vertices
-                mOwn.Pending.Add(New PolylineVertex3d(P))
-            Next
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDb3dPolyline"
@@ -558,11 +478,6 @@ Namespace Teigha.DatabaseServices
                 Return "POLYLINE"
             End Get
         End Property
-
-        Public Function AppendVertex(vertexToAppend As PolylineVertex3d) As ObjectId
-            mOwn.Append(Me, vertexToAppend)
-            Return vertexToAppend.ObjectId
-        End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return mOwn.Ids(Me).GetEnumerator()
@@ -583,12 +498,6 @@ Namespace Teigha.DatabaseServices
             Next
             Return Res
         End Function
-
-        Public ReadOnly Property PolyType As Poly3dType
-            Get
-                Return mType
-            End Get
-        End Property
 
         Public Overrides Property Closed As Boolean
             Get
@@ -702,14 +611,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Sub AppendVertex(vertexToAppend As PolyFaceMeshVertex)
-            mOwn.Append(Me, vertexToAppend)
-        End Sub
-
-        Public Sub AppendFaceRecord(faceRecord As FaceRecord)
-            mOwn.Append(Me, faceRecord)
-        End Sub
-
         Public ReadOnly Property NumVertices As Integer
             Get
                 Return mOwn.Vertices(Me).OfType(Of PolyFaceMeshVertex)().Count()
@@ -771,18 +672,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(meshType As PolyMeshType, mSize As Short, nSize As Short, vertices As Point3dCollection,
-                       isMClosed As Boolean, isNClosed As Boolean)
-            mType = meshType
-            mM = mSize
-            mN = nSize
-            mMClosed = isMClosed
-            mNClosed = isNClosed
-            For Each P As Point3d In vertices
-                mPts.Add(P)
-            Next
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbPolygonMesh"
@@ -804,12 +693,6 @@ Namespace Teigha.DatabaseServices
         Public ReadOnly Property NSize As Short
             Get
                 Return mN
-            End Get
-        End Property
-
-        Public ReadOnly Property PolyMeshType As PolyMeshType
-            Get
-                Return mType
             End Get
         End Property
 

@@ -57,12 +57,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property PrincipalMoments As Vector3d
-            Get
-                Return mPrincipal
-            End Get
-        End Property
-
         Public ReadOnly Property RadiiOfGyration As Vector3d
             Get
                 Return mRadii
@@ -95,16 +89,6 @@ Namespace Teigha.DatabaseServices
                 Return "3DSOLID"
             End Get
         End Property
-
-        ' Box of the given lengths along X, Y and Z, centred on the origin.
-        Public Sub CreateBox(xLen As Double, yLen As Double, zLen As Double)
-            If xLen <= 0 OrElse yLen <= 0 OrElse zLen <= 0 Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.InvalidInput)
-            mHasBox = True
-            mCenter = New Point3d(0, 0, 0)
-            mA = New Vector3d(xLen, 0, 0)
-            mB = New Vector3d(0, yLen, 0)
-            mC = New Vector3d(0, 0, zLen)
-        End Sub
 
         Public ReadOnly Property NumChanges As Integer
             Get
@@ -243,32 +227,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        ' One region per closed polyline or circle of the collection.
-        Public Shared Function CreateFromCurves(curveSegments As DBObjectCollection) As DBObjectCollection
-            Dim Res As New DBObjectCollection()
-            For Each Obj As DBObject In curveSegments
-                Dim Rg As New Region()
-                If TypeOf Obj Is Polyline Then
-                    Dim Pl As Polyline = DirectCast(Obj, Polyline)
-                    For I As Integer = 0 To Pl.NumberOfVertices - 1
-                        Rg.mPts.Add(Pl.GetPoint2dAt(I))
-                        Rg.mBulges.Add(Pl.GetBulgeAt(I))
-                    Next
-                    Rg.mElevation = Pl.Elevation
-                ElseIf TypeOf Obj Is Circle Then
-                    Dim Ci As Circle = DirectCast(Obj, Circle)
-                    Rg.mPts.Add(New Point2d(Ci.Center.X - Ci.Radius, Ci.Center.Y)) : Rg.mBulges.Add(1.0)
-                    Rg.mPts.Add(New Point2d(Ci.Center.X + Ci.Radius, Ci.Center.Y)) : Rg.mBulges.Add(1.0)
-                    Rg.mElevation = Ci.Center.Z
-                Else
-                    Continue For
-                End If
-                If TypeOf Obj Is Entity Then Rg.SetPropertiesFrom(DirectCast(Obj, Entity))
-                Res.Add(Rg)
-            Next
-            Return Res
-        End Function
-
         Public ReadOnly Property Area As Double
             Get
                 Return Math.Abs(LoopArea(mPts, mBulges))
@@ -334,34 +292,6 @@ Namespace Teigha.DatabaseServices
 
         Public MustOverride ReadOnly Property Measurement As Double
 
-        ' Override text; "" shows the measurement, "<>" stands for it inside other text.
-        Public Property DimensionText As String
-            Get
-                Return mText
-            End Get
-            Set(value As String)
-                mText = If(value, "")
-            End Set
-        End Property
-
-        Public Property TextPosition As Point3d
-            Get
-                Return mTextPos
-            End Get
-            Set(value As Point3d)
-                mTextPos = value
-            End Set
-        End Property
-
-        Public Property DimensionStyle As ObjectId
-            Get
-                Return mStyle
-            End Get
-            Set(value As ObjectId)
-                mStyle = value
-            End Set
-        End Property
-
         ' Definition points of the subclass, in a fixed order.
         Friend MustOverride Property DefPoints As Point3d()
 
@@ -412,47 +342,10 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(rotation As Double, line1Point As Point3d, line2Point As Point3d, dimensionLinePoint As Point3d,
-                       dimensionText As String, dimensionStyle As ObjectId)
-            mRotation = rotation
-            mX1 = line1Point
-            mX2 = line2Point
-            mLine = dimensionLinePoint
-            Me.DimensionText = dimensionText
-            Me.DimensionStyle = dimensionStyle
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbRotatedDimension"
             End Get
-        End Property
-
-        Public Property XLine1Point As Point3d
-            Get
-                Return mX1
-            End Get
-            Set(value As Point3d)
-                mX1 = value
-            End Set
-        End Property
-
-        Public Property XLine2Point As Point3d
-            Get
-                Return mX2
-            End Get
-            Set(value As Point3d)
-                mX2 = value
-            End Set
-        End Property
-
-        Public Property DimLinePoint As Point3d
-            Get
-                Return mLine
-            End Get
-            Set(value As Point3d)
-                mLine = value
-            End Set
         End Property
 
         Public Property Rotation As Double
@@ -505,46 +398,10 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(line1Point As Point3d, line2Point As Point3d, dimensionLinePoint As Point3d,
-                       dimensionText As String, dimensionStyle As ObjectId)
-            mX1 = line1Point
-            mX2 = line2Point
-            mLine = dimensionLinePoint
-            Me.DimensionText = dimensionText
-            Me.DimensionStyle = dimensionStyle
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbAlignedDimension"
             End Get
-        End Property
-
-        Public Property XLine1Point As Point3d
-            Get
-                Return mX1
-            End Get
-            Set(value As Point3d)
-                mX1 = value
-            End Set
-        End Property
-
-        Public Property XLine2Point As Point3d
-            Get
-                Return mX2
-            End Get
-            Set(value As Point3d)
-                mX2 = value
-            End Set
-        End Property
-
-        Public Property DimLinePoint As Point3d
-            Get
-                Return mLine
-            End Get
-            Set(value As Point3d)
-                mLine = value
-            End Set
         End Property
 
         Public Overrides ReadOnly Property Measurement As Double
@@ -573,36 +430,10 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(center As Point3d, chordPoint As Point3d, leaderLength As Double, dimensionText As String, dimensionStyle As ObjectId)
-            mCenter = center
-            mChord = chordPoint
-            mLeader = leaderLength
-            Me.DimensionText = dimensionText
-            Me.DimensionStyle = dimensionStyle
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbRadialDimension"
             End Get
-        End Property
-
-        Public Property Center As Point3d
-            Get
-                Return mCenter
-            End Get
-            Set(value As Point3d)
-                mCenter = value
-            End Set
-        End Property
-
-        Public Property ChordPoint As Point3d
-            Get
-                Return mChord
-            End Get
-            Set(value As Point3d)
-                mChord = value
-            End Set
         End Property
 
         Public Property LeaderLength As Double
@@ -645,41 +476,14 @@ Namespace Teigha.DatabaseServices
         Inherits Dimension
 
         Private mChord As Point3d, mFar As Point3d
-        Private mLeader As Double
 
         Public Sub New()
-        End Sub
-
-        Public Sub New(chordPoint As Point3d, farChordPoint As Point3d, leaderLength As Double, dimensionText As String, dimensionStyle As ObjectId)
-            mChord = chordPoint
-            mFar = farChordPoint
-            mLeader = leaderLength
-            Me.DimensionText = dimensionText
-            Me.DimensionStyle = dimensionStyle
         End Sub
 
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDbDiametricDimension"
             End Get
-        End Property
-
-        Public Property ChordPoint As Point3d
-            Get
-                Return mChord
-            End Get
-            Set(value As Point3d)
-                mChord = value
-            End Set
-        End Property
-
-        Public Property FarChordPoint As Point3d
-            Get
-                Return mFar
-            End Get
-            Set(value As Point3d)
-                mFar = value
-            End Set
         End Property
 
         Public Overrides ReadOnly Property Measurement As Double
@@ -707,62 +511,10 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Sub New(line1Start As Point3d, line1End As Point3d, line2Start As Point3d, line2End As Point3d,
-                       arcPoint As Point3d, dimensionText As String, dimensionStyle As ObjectId)
-            mS1 = line1Start : mE1 = line1End : mS2 = line2Start : mE2 = line2End : mArc = arcPoint
-            Me.DimensionText = dimensionText
-            Me.DimensionStyle = dimensionStyle
-        End Sub
-
         Friend Overrides ReadOnly Property RxName As String
             Get
                 Return "AcDb2LineAngularDimension"
             End Get
-        End Property
-
-        Public Property XLine1Start As Point3d
-            Get
-                Return mS1
-            End Get
-            Set(value As Point3d)
-                mS1 = value
-            End Set
-        End Property
-
-        Public Property XLine1End As Point3d
-            Get
-                Return mE1
-            End Get
-            Set(value As Point3d)
-                mE1 = value
-            End Set
-        End Property
-
-        Public Property XLine2Start As Point3d
-            Get
-                Return mS2
-            End Get
-            Set(value As Point3d)
-                mS2 = value
-            End Set
-        End Property
-
-        Public Property XLine2End As Point3d
-            Get
-                Return mE2
-            End Get
-            Set(value As Point3d)
-                mE2 = value
-            End Set
-        End Property
-
-        Public Property ArcPoint As Point3d
-            Get
-                Return mArc
-            End Get
-            Set(value As Point3d)
-                mArc = value
-            End Set
         End Property
 
         Public Overrides ReadOnly Property Measurement As Double

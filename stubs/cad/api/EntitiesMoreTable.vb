@@ -65,19 +65,6 @@ Namespace Teigha.DatabaseServices
             Return Data.Text
         End Function
 
-        Public Sub SetValue(value As Object, nOption As Integer)
-            Me.Value = value
-        End Sub
-
-        Public Property TextHeight As Double?
-            Get
-                Return Data.TextHeight
-            End Get
-            Set(value As Double?)
-                If value.HasValue Then Data.TextHeight = value.Value
-            End Set
-        End Property
-
         Public Property Alignment As CellAlignment?
             Get
                 Return Data.Alignment
@@ -300,46 +287,6 @@ Namespace Teigha.DatabaseServices
                 Return New CellRange(Me)
             End Get
         End Property
-
-        Public Sub SetRowHeight(height As Double)
-            For I As Integer = 0 To RowHeightList.Count - 1
-                RowHeightList(I) = height
-            Next
-        End Sub
-
-        Public Sub SetRowHeight(row As Integer, height As Double)
-            RowHeightList(row) = height
-        End Sub
-
-        Public Sub SetColumnWidth(width As Double)
-            For I As Integer = 0 To ColumnWidthList.Count - 1
-                ColumnWidthList(I) = width
-            Next
-        End Sub
-
-        Public Sub SetColumnWidth(col As Integer, width As Double)
-            ColumnWidthList(col) = width
-        End Sub
-
-        Public Sub SetTextString(row As Integer, col As Integer, text As String)
-            CellAt(row, col).Text = If(text, "")
-        End Sub
-
-        Public Function TextString(row As Integer, col As Integer) As String
-            Return CellAt(row, col).Text
-        End Function
-
-        Public Sub SetTextHeight(row As Integer, col As Integer, height As Double)
-            CellAt(row, col).TextHeight = height
-        End Sub
-
-        Public Sub SetAlignment(row As Integer, col As Integer, align As CellAlignment)
-            CellAt(row, col).Alignment = align
-        End Sub
-
-        ' Tables draw themselves; there is nothing to regenerate here.
-        Public Sub GenerateLayout()
-        End Sub
 
         Public ReadOnly Property Width As Double
             Get

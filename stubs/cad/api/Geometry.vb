@@ -82,18 +82,6 @@ Namespace Teigha.Geometry
             Return New Point2d(mX + vector.X, mY + vector.Y)
         End Function
 
-        Public Function Subtract(vector As Vector2d) As Point2d
-            Return New Point2d(mX - vector.X, mY - vector.Y)
-        End Function
-
-        Public Function IsEqualTo(point As Point2d) As Boolean
-            Return IsEqualTo(point, Tolerance.Global)
-        End Function
-
-        Public Function IsEqualTo(point As Point2d, tolerance As Tolerance) As Boolean
-            Return GetDistanceTo(point) <= tolerance.EqualPoint
-        End Function
-
         Public Overloads Function Equals(point As Point2d) As Boolean
             Return mX = point.mX AndAlso mY = point.mY
         End Function
@@ -114,21 +102,6 @@ Namespace Teigha.Geometry
             Return point.Add(vector)
         End Operator
 
-        Public Shared Operator -(point As Point2d, vector As Vector2d) As Point2d
-            Return point.Subtract(vector)
-        End Operator
-
-        Public Shared Operator -(a As Point2d, b As Point2d) As Vector2d
-            Return b.GetVectorTo(a)
-        End Operator
-
-        Public Shared Operator =(a As Point2d, b As Point2d) As Boolean
-            Return a.Equals(b)
-        End Operator
-
-        Public Shared Operator <>(a As Point2d, b As Point2d) As Boolean
-            Return Not a.Equals(b)
-        End Operator
     End Structure
 
     Public Structure Vector2d
@@ -140,18 +113,6 @@ Namespace Teigha.Geometry
             mX = x
             mY = y
         End Sub
-
-        Public Shared ReadOnly Property XAxis As Vector2d
-            Get
-                Return New Vector2d(1, 0)
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property YAxis As Vector2d
-            Get
-                Return New Vector2d(0, 1)
-            End Get
-        End Property
 
         Public ReadOnly Property X As Double
             Get
@@ -190,15 +151,6 @@ Namespace Teigha.Geometry
             Return mX * vector.mX + mY * vector.mY
         End Function
 
-        ' Smallest angle between the two vectors, 0..pi.
-        Public Function GetAngleTo(vector As Vector2d) As Double
-            Return Math.Abs(Math.Atan2(mX * vector.mY - mY * vector.mX, DotProduct(vector)))
-        End Function
-
-        Public Function Negate() As Vector2d
-            Return New Vector2d(-mX, -mY)
-        End Function
-
         Public Overloads Function Equals(vector As Vector2d) As Boolean
             Return mX = vector.mX AndAlso mY = vector.mY
         End Function
@@ -219,25 +171,10 @@ Namespace Teigha.Geometry
             Return New Vector2d(a.mX + b.mX, a.mY + b.mY)
         End Operator
 
-        Public Shared Operator -(a As Vector2d, b As Vector2d) As Vector2d
-            Return New Vector2d(a.mX - b.mX, a.mY - b.mY)
-        End Operator
-
-        Public Shared Operator -(a As Vector2d) As Vector2d
-            Return a.Negate()
-        End Operator
-
         Public Shared Operator *(a As Vector2d, factor As Double) As Vector2d
             Return New Vector2d(a.mX * factor, a.mY * factor)
         End Operator
 
-        Public Shared Operator *(factor As Double, a As Vector2d) As Vector2d
-            Return New Vector2d(a.mX * factor, a.mY * factor)
-        End Operator
-
-        Public Shared Operator /(a As Vector2d, divisor As Double) As Vector2d
-            Return New Vector2d(a.mX / divisor, a.mY / divisor)
-        End Operator
     End Structure
 
     Public Structure Point3d
@@ -250,12 +187,6 @@ Namespace Teigha.Geometry
             mX = x
             mY = y
             mZ = z
-        End Sub
-
-        Public Sub New(xyz() As Double)
-            mX = xyz(0)
-            mY = xyz(1)
-            mZ = If(xyz.Length > 2, xyz(2), 0.0)
         End Sub
 
         Public Shared ReadOnly Property Origin As Point3d
@@ -286,10 +217,6 @@ Namespace Teigha.Geometry
             Return New Point3d(mX + vector.X, mY + vector.Y, mZ + vector.Z)
         End Function
 
-        Public Function Subtract(vector As Vector3d) As Point3d
-            Return New Point3d(mX - vector.X, mY - vector.Y, mZ - vector.Z)
-        End Function
-
         Public Function GetVectorTo(point As Point3d) As Vector3d
             Return New Vector3d(point.mX - mX, point.mY - mY, point.mZ - mZ)
         End Function
@@ -314,10 +241,6 @@ Namespace Teigha.Geometry
             Return DistanceTo(point) <= tolerance.EqualPoint
         End Function
 
-        Public Function ToArray() As Double()
-            Return New Double() {mX, mY, mZ}
-        End Function
-
         Public Overloads Function Equals(point As Point3d) As Boolean
             Return mX = point.mX AndAlso mY = point.mY AndAlso mZ = point.mZ
         End Function
@@ -338,25 +261,10 @@ Namespace Teigha.Geometry
             Return point.Add(vector)
         End Operator
 
-        Public Shared Operator -(point As Point3d, vector As Vector3d) As Point3d
-            Return point.Subtract(vector)
-        End Operator
-
         Public Shared Operator -(a As Point3d, b As Point3d) As Vector3d
             Return b.GetVectorTo(a)
         End Operator
 
-        Public Shared Operator *(matrix As Matrix3d, point As Point3d) As Point3d
-            Return matrix.Apply(point)
-        End Operator
-
-        Public Shared Operator =(a As Point3d, b As Point3d) As Boolean
-            Return a.Equals(b)
-        End Operator
-
-        Public Shared Operator <>(a As Point3d, b As Point3d) As Boolean
-            Return Not a.Equals(b)
-        End Operator
     End Structure
 
     Public Structure Vector3d
@@ -413,10 +321,6 @@ Namespace Teigha.Geometry
             End Get
         End Property
 
-        Public Function IsZeroLength() As Boolean
-            Return Length <= Tolerance.Global.EqualVector
-        End Function
-
         ' Unit vector; a zero vector stays zero.
         Public Function GetNormal() As Vector3d
             Dim Len As Double = Length
@@ -451,13 +355,6 @@ Namespace Teigha.Geometry
             Return Math.Atan2(CrossProduct(vector).Length, DotProduct(vector))
         End Function
 
-        ' Angle from this vector to the other, counter-clockwise about reference, 0..2pi.
-        Public Function GetAngleTo(vector As Vector3d, reference As Vector3d) As Double
-            Dim Ang As Double = Math.Atan2(reference.GetNormal().DotProduct(CrossProduct(vector)), DotProduct(vector))
-            If Ang < 0 Then Ang += 2 * Math.PI
-            Return Ang
-        End Function
-
         ' Angle of the projection onto the plane, measured from the plane's X axis
         ' (arbitrary-axis rule) counter-clockwise about its normal, 0..2pi.
         Public Function AngleOnPlane(plane As Plane) As Double
@@ -467,39 +364,9 @@ Namespace Teigha.Geometry
             Return Ang
         End Function
 
-        ' Rotation about axis by angle (right-hand rule).
-        Public Function RotateBy(angle As Double, axis As Vector3d) As Vector3d
-            Return TransformBy(Matrix3d.Rotation(angle, axis, Point3d.Origin))
-        End Function
-
-        Public Function IsParallelTo(vector As Vector3d) As Boolean
-            Return CrossProduct(vector).Length <= Tolerance.Global.EqualVector * Math.Max(1.0, Length * vector.Length)
-        End Function
-
-        Public Function IsPerpendicularTo(vector As Vector3d) As Boolean
-            Return Math.Abs(DotProduct(vector)) <= Tolerance.Global.EqualVector * Math.Max(1.0, Length * vector.Length)
-        End Function
-
-        ' A unit vector perpendicular to this one.
-        Public Function GetPerpendicularVector() As Vector3d
-            Return Plane.ArbitraryXAxis(GetNormal())
-        End Function
-
         ' Transforms as a direction: the translation part is ignored.
         Public Function TransformBy(matrix As Matrix3d) As Vector3d
             Return matrix.ApplyVector(Me)
-        End Function
-
-        Public Function IsEqualTo(vector As Vector3d) As Boolean
-            Return IsEqualTo(vector, Tolerance.Global)
-        End Function
-
-        Public Function IsEqualTo(vector As Vector3d, tolerance As Tolerance) As Boolean
-            Return (Me - vector).Length <= tolerance.EqualVector
-        End Function
-
-        Public Function ToArray() As Double()
-            Return New Double() {mX, mY, mZ}
         End Function
 
         Public Overloads Function Equals(vector As Vector3d) As Boolean
@@ -522,37 +389,14 @@ Namespace Teigha.Geometry
             Return New Vector3d(a.mX + b.mX, a.mY + b.mY, a.mZ + b.mZ)
         End Operator
 
-        Public Shared Operator -(a As Vector3d, b As Vector3d) As Vector3d
-            Return New Vector3d(a.mX - b.mX, a.mY - b.mY, a.mZ - b.mZ)
-        End Operator
-
-        Public Shared Operator -(a As Vector3d) As Vector3d
-            Return a.Negate()
-        End Operator
-
         Public Shared Operator *(a As Vector3d, factor As Double) As Vector3d
             Return a.MultiplyBy(factor)
-        End Operator
-
-        Public Shared Operator *(factor As Double, a As Vector3d) As Vector3d
-            Return a.MultiplyBy(factor)
-        End Operator
-
-        Public Shared Operator *(matrix As Matrix3d, vector As Vector3d) As Vector3d
-            Return matrix.ApplyVector(vector)
         End Operator
 
         Public Shared Operator /(a As Vector3d, divisor As Double) As Vector3d
             Return a.DivideBy(divisor)
         End Operator
 
-        Public Shared Operator =(a As Vector3d, b As Vector3d) As Boolean
-            Return a.Equals(b)
-        End Operator
-
-        Public Shared Operator <>(a As Vector3d, b As Vector3d) As Boolean
-            Return Not a.Equals(b)
-        End Operator
     End Structure
 
     ' Non-uniform scale factors (block references).
@@ -562,10 +406,6 @@ Namespace Teigha.Geometry
         Private ReadOnly mY As Double
         Private ReadOnly mZ As Double
         Private ReadOnly mSet As Boolean
-
-        Public Sub New(factor As Double)
-            Me.New(factor, factor, factor)
-        End Sub
 
         Public Sub New(x As Double, y As Double, z As Double)
             mX = x
@@ -596,12 +436,6 @@ Namespace Teigha.Geometry
         ' The matrix that scales about the origin by these factors.
         Public Function GetMatrix() As Matrix3d
             Return New Matrix3d(New Double() {X, 0, 0, 0, 0, Y, 0, 0, 0, 0, Z, 0, 0, 0, 0, 1})
-        End Function
-
-        Public Function IsEqualTo(scale As Scale3d) As Boolean
-            Return Math.Abs(X - scale.X) <= Tolerance.Global.EqualPoint AndAlso
-                Math.Abs(Y - scale.Y) <= Tolerance.Global.EqualPoint AndAlso
-                Math.Abs(Z - scale.Z) <= Tolerance.Global.EqualPoint
         End Function
 
         Public Overrides Function ToString() As String
@@ -672,21 +506,11 @@ Namespace Teigha.Geometry
             Return New Double() {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1}
         End Function
 
-        Public Shared ReadOnly Property Identity As Matrix3d
-            Get
-                Return New Matrix3d(IdentityData())
-            End Get
-        End Property
-
         Default Public ReadOnly Property Item(row As Integer, column As Integer) As Double
             Get
                 Return Data(row * 4 + column)
             End Get
         End Property
-
-        Public Function ToArray() As Double()
-            Return CType(Data.Clone(), Double())
-        End Function
 
         Public Shared Function Displacement(vector As Vector3d) As Matrix3d
             Return New Matrix3d(New Double() {1, 0, 0, vector.X, 0, 1, 0, vector.Y, 0, 0, 1, vector.Z, 0, 0, 0, 1})
@@ -716,17 +540,6 @@ Namespace Teigha.Geometry
             Return Displacement(ToCenter) * R * Displacement(ToCenter.Negate())
         End Function
 
-        ' Mirror in a plane.
-        Public Shared Function Mirroring(plane As Plane) As Matrix3d
-            Dim N As Vector3d = plane.Normal
-            Dim D As Double = plane.PointOnPlane.GetAsVector().DotProduct(N)
-            Return New Matrix3d(New Double() {
-                1 - 2 * N.X * N.X, -2 * N.X * N.Y, -2 * N.X * N.Z, 2 * D * N.X,
-                -2 * N.X * N.Y, 1 - 2 * N.Y * N.Y, -2 * N.Y * N.Z, 2 * D * N.Y,
-                -2 * N.X * N.Z, -2 * N.Y * N.Z, 1 - 2 * N.Z * N.Z, 2 * D * N.Z,
-                0, 0, 0, 1})
-        End Function
-
         ' Maps plane coordinates (arbitrary-axis rule for the normal) to world coordinates.
         Public Shared Function PlaneToWorld(normal As Vector3d) As Matrix3d
             Return PlaneToWorld(New Plane(Point3d.Origin, normal))
@@ -737,35 +550,12 @@ Namespace Teigha.Geometry
             Return FromAxes(Cs.Origin, Cs.Xaxis, Cs.Yaxis, Cs.Zaxis)
         End Function
 
-        Public Shared Function WorldToPlane(normal As Vector3d) As Matrix3d
-            Return PlaneToWorld(normal).Inverse()
-        End Function
-
-        Public Shared Function WorldToPlane(plane As Plane) As Matrix3d
-            Return PlaneToWorld(plane).Inverse()
-        End Function
-
-        ' Maps the "from" system onto the "to" system.
-        Public Shared Function AlignCoordinateSystem(fromOrigin As Point3d, fromXAxis As Vector3d, fromYAxis As Vector3d, fromZAxis As Vector3d,
-                                                     toOrigin As Point3d, toXAxis As Vector3d, toYAxis As Vector3d, toZAxis As Vector3d) As Matrix3d
-            Return FromAxes(toOrigin, toXAxis, toYAxis, toZAxis) * FromAxes(fromOrigin, fromXAxis, fromYAxis, fromZAxis).Inverse()
-        End Function
-
         Private Shared Function FromAxes(origin As Point3d, xAxis As Vector3d, yAxis As Vector3d, zAxis As Vector3d) As Matrix3d
             Return New Matrix3d(New Double() {xAxis.X, yAxis.X, zAxis.X, origin.X,
                                               xAxis.Y, yAxis.Y, zAxis.Y, origin.Y,
                                               xAxis.Z, yAxis.Z, zAxis.Z, origin.Z,
                                               0, 0, 0, 1})
         End Function
-
-        ' The system this matrix maps the world axes to.
-        Public ReadOnly Property CoordinateSystem3d As CoordinateSystem3d
-            Get
-                Return New CoordinateSystem3d(New Point3d(Item(0, 3), Item(1, 3), Item(2, 3)),
-                                              New Vector3d(Item(0, 0), Item(1, 0), Item(2, 0)),
-                                              New Vector3d(Item(0, 1), Item(1, 1), Item(2, 1)))
-            End Get
-        End Property
 
         ' Product a*b: b is applied first.
         Public Shared Operator *(a As Matrix3d, b As Matrix3d) As Matrix3d
@@ -784,75 +574,6 @@ Namespace Teigha.Geometry
             Return New Matrix3d(Res)
         End Operator
 
-        Public Function PreMultiplyBy(leftSide As Matrix3d) As Matrix3d
-            Return leftSide * Me
-        End Function
-
-        Public Function PostMultiplyBy(rightSide As Matrix3d) As Matrix3d
-            Return Me * rightSide
-        End Function
-
-        Public Function Transpose() As Matrix3d
-            Dim Res(15) As Double
-            For Row As Integer = 0 To 3
-                For Col As Integer = 0 To 3
-                    Res(Col * 4 + Row) = Data(Row * 4 + Col)
-                Next
-            Next
-            Return New Matrix3d(Res)
-        End Function
-
-        ' Gauss-Jordan inverse; a singular matrix throws.
-        Public Function Inverse() As Matrix3d
-            Dim M(3, 7) As Double
-            For Row As Integer = 0 To 3
-                For Col As Integer = 0 To 3
-                    M(Row, Col) = Data(Row * 4 + Col)
-                Next
-                M(Row, Row + 4) = 1
-            Next
-            For Col As Integer = 0 To 3
-                Dim Pivot As Integer = Col
-                For Row As Integer = Col + 1 To 3
-                    If Math.Abs(M(Row, Col)) > Math.Abs(M(Pivot, Col)) Then Pivot = Row
-                Next
-                If Math.Abs(M(Pivot, Col)) < 1.0E-300 Then
-                    Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.DegenerateGeometry, "Matrix is singular.")
-                End If
-                If Pivot <> Col Then
-                    For K As Integer = 0 To 7
-                        Dim Tmp As Double = M(Col, K)
-                        M(Col, K) = M(Pivot, K)
-                        M(Pivot, K) = Tmp
-                    Next
-                End If
-                Dim Div As Double = M(Col, Col)
-                For K As Integer = 0 To 7
-                    M(Col, K) /= Div
-                Next
-                For Row As Integer = 0 To 3
-                    If Row <> Col AndAlso M(Row, Col) <> 0 Then
-                        Dim Fac As Double = M(Row, Col)
-                        For K As Integer = 0 To 7
-                            M(Row, K) -= Fac * M(Col, K)
-                        Next
-                    End If
-                Next
-            Next
-            Dim Res(15) As Double
-            For Row As Integer = 0 To 3
-                For Col As Integer = 0 To 3
-                    Res(Row * 4 + Col) = M(Row, Col + 4)
-                Next
-            Next
-            Return New Matrix3d(Res)
-        End Function
-
-        ' Uniform scale factor of the linear part (length of the transformed X axis).
-        Public Function GetScale() As Double
-            Return ApplyVector(Vector3d.XAxis).Length
-        End Function
-
         Friend Function Apply(point As Point3d) As Point3d
             Dim D() As Double = Data
             Return New Point3d(D(0) * point.X + D(1) * point.Y + D(2) * point.Z + D(3),
@@ -865,13 +586,6 @@ Namespace Teigha.Geometry
             Return New Vector3d(D(0) * vector.X + D(1) * vector.Y + D(2) * vector.Z,
                                 D(4) * vector.X + D(5) * vector.Y + D(6) * vector.Z,
                                 D(8) * vector.X + D(9) * vector.Y + D(10) * vector.Z)
-        End Function
-
-        Public Function IsEqualTo(matrix As Matrix3d) As Boolean
-            For Idx As Integer = 0 To 15
-                If Math.Abs(Data(Idx) - matrix.Data(Idx)) > Tolerance.Global.EqualPoint Then Return False
-            Next
-            Return True
         End Function
 
         Public Overrides Function ToString() As String
@@ -918,26 +632,10 @@ Namespace Teigha.Geometry
             mNormal = normal.GetNormal()
         End Sub
 
-        Public ReadOnly Property Normal As Vector3d
-            Get
-                Return mNormal
-            End Get
-        End Property
-
-        Public ReadOnly Property PointOnPlane As Point3d
-            Get
-                Return mOrigin
-            End Get
-        End Property
-
         ' Axes by the arbitrary-axis rule (the rule drawings use for object coordinate systems).
         Public Function GetCoordinateSystem() As CoordinateSystem3d
             Dim Xax As Vector3d = ArbitraryXAxis(mNormal)
             Return New CoordinateSystem3d(mOrigin, Xax, mNormal.CrossProduct(Xax).GetNormal())
-        End Function
-
-        Public Function DistanceTo(point As Point3d) As Double
-            Return Math.Abs(mOrigin.GetVectorTo(point).DotProduct(mNormal))
         End Function
 
         Friend Shared Function ArbitraryXAxis(normal As Vector3d) As Vector3d
@@ -956,12 +654,7 @@ Namespace Teigha.Geometry
         Public MustOverride ReadOnly Property StartPoint As Point3d
         Public MustOverride ReadOnly Property EndPoint As Point3d
         Public MustOverride Function EvaluatePoint(param As Double) As Point3d
-        Public MustOverride Function GetParameterOf(point As Point3d) As Double
         Public MustOverride Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
-
-        Public Function GetLength(fromParameter As Double, toParameter As Double) As Double
-            Return GetLength(fromParameter, toParameter, Geometry.Tolerance.Global.EqualPoint)
-        End Function
     End Class
 
     ' A parametric curve in the plane.
@@ -1007,22 +700,6 @@ Namespace Teigha.Geometry
             mRefVec = mCenter.GetVectorTo(startPoint).GetNormal()
             mStartAngle = 0
             mEndAngle = AngleOf(endPoint)
-        End Sub
-
-        ' Full circle.
-        Public Sub New(center As Point3d, normal As Vector3d, radius As Double)
-            Me.New(center, normal, Plane.ArbitraryXAxis(normal), radius, 0, 2 * Math.PI)
-        End Sub
-
-        Public Sub New(center As Point3d, normal As Vector3d, referenceVector As Vector3d, radius As Double, startAngle As Double, endAngle As Double)
-            mCenter = center
-            mNormal = normal.GetNormal()
-            ' Keep the reference vector in the arc's plane.
-            Dim Ref As Vector3d = referenceVector - mNormal * referenceVector.DotProduct(mNormal)
-            mRefVec = If(Ref.Length = 0, Plane.ArbitraryXAxis(mNormal), Ref.GetNormal())
-            mRadius = radius
-            mStartAngle = startAngle
-            mEndAngle = endAngle
         End Sub
 
         Public ReadOnly Property Center As Point3d
@@ -1078,15 +755,6 @@ Namespace Teigha.Geometry
             Return mCenter + (mRefVec * Math.Cos(param) + Perp * Math.Sin(param)) * mRadius
         End Function
 
-        ' Angle of the point about the center, taken into the arc's range where possible.
-        Public Overrides Function GetParameterOf(point As Point3d) As Double
-            Dim Ang As Double = AngleOf(point)
-            If Ang < mStartAngle Then Ang += 2 * Math.PI * Math.Ceiling((mStartAngle - Ang) / (2 * Math.PI))
-            ' A point at the start of a closed arc reads as the start.
-            If Ang - mStartAngle >= 2 * Math.PI - 0.000000001 Then Ang -= 2 * Math.PI
-            Return Ang
-        End Function
-
         Public Overrides Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
             Return Math.Abs(toParameter - fromParameter) * mRadius
         End Function
@@ -1134,47 +802,15 @@ Namespace Teigha.Geometry
             mEndAngle = AngleOf(endPoint)
         End Sub
 
-        Public Sub New(center As Point2d, radius As Double)
-            mCenter = center
-            mRadius = radius
-            mRefVec = Vector2d.XAxis
-            mStartAngle = 0
-            mEndAngle = 2 * Math.PI
-        End Sub
-
-        Public ReadOnly Property Center As Point2d
-            Get
-                Return mCenter
-            End Get
-        End Property
-
         Public ReadOnly Property Radius As Double
             Get
                 Return mRadius
             End Get
         End Property
 
-        Public ReadOnly Property ReferenceVector As Vector2d
-            Get
-                Return mRefVec
-            End Get
-        End Property
-
-        Public ReadOnly Property StartAngle As Double
-            Get
-                Return mStartAngle
-            End Get
-        End Property
-
         Public ReadOnly Property EndAngle As Double
             Get
                 Return mEndAngle
-            End Get
-        End Property
-
-        Public ReadOnly Property IsClockWise As Boolean
-            Get
-                Return mClockWise
             End Get
         End Property
 

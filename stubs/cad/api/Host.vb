@@ -89,19 +89,6 @@ Namespace CadHostStandIn
             End SyncLock
         End Sub
 
-        ''' <summary>Puts text (split at line breaks) before the waiting lines.</summary>
-        Friend Sub PushFront(text As String)
-            Dim parts As String() = text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(ChrW(10))
-            Dim n As Integer = parts.Length
-            If n > 1 AndAlso parts(n - 1).Length = 0 Then n -= 1
-            SyncLock Lines
-                For i As Integer = n - 1 To 0 Step -1
-                    Lines.AddFirst(parts(i).TrimEnd(" "c))
-                Next
-                Monitor.PulseAll(Lines)
-            End SyncLock
-        End Sub
-
         Friend Function TryPeek(ByRef line As String) As Boolean
             SyncLock Lines
                 If Lines.Count = 0 Then Return False

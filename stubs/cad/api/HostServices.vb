@@ -50,32 +50,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Overridable ReadOnly Property MachineRegistryProductRootKey As String
-            Get
-                Return "Software\Bricsys\Bricscad\V21x64\en_US"
-            End Get
-        End Property
-
-        ''' <summary>Finds a file: as given, then in the drawing's folder, the SRCHPATH folders and the current folder.</summary>
-        Public Overridable Function FindFile(fileName As String, database As Database, hint As FindFileHint) As String
-            If System.IO.File.Exists(fileName) Then Return System.IO.Path.GetFullPath(fileName)
-            Dim name As String = fileName.Replace("\"c, "/"c)
-            name = System.IO.Path.GetFileName(name)
-            Dim folders As New System.Collections.Generic.List(Of String)
-            If database IsNot Nothing AndAlso Not String.IsNullOrEmpty(database.Filename) Then
-                folders.Add(System.IO.Path.GetDirectoryName(database.Filename))
-            End If
-            Dim srch As Object = Bricscad.ApplicationServices.Application.GetSystemVariable("SRCHPATH")
-            If srch IsNot Nothing Then folders.AddRange(CStr(srch).Split(";"c))
-            folders.Add(Environment.CurrentDirectory)
-            For Each folder As String In folders
-                If String.IsNullOrEmpty(folder) Then Continue For
-                Dim candidate As String = System.IO.Path.Combine(folder.TrimEnd("\"c), name)
-                If System.IO.File.Exists(candidate) Then Return candidate
-            Next
-            Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.FileNotFound, "File not found: " & fileName)
-        End Function
-
     End Class
 
 End Namespace

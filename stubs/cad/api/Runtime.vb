@@ -66,12 +66,6 @@ Namespace Teigha.Runtime
             MyBase.New(message)
             mStatus = status
         End Sub
-
-        Public ReadOnly Property ErrorStatus As ErrorStatus
-            Get
-                Return mStatus
-            End Get
-        End Property
     End Class
 
     ' Status-bar progress meter; here it writes one line at Start and one at Stop.
@@ -82,10 +76,6 @@ Namespace Teigha.Runtime
         Private mLimit As Integer
         Private mPosition As Integer
         Private mRunning As Boolean
-
-        Public Sub Start()
-            Start("")
-        End Sub
 
         Public Sub Start(message As String)
             mMessage = If(message, "")

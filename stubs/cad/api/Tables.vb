@@ -30,10 +30,6 @@ Namespace Teigha.DatabaseServices
             Return Not Find(name).IsNull
         End Function
 
-        Public Function Has(id As ObjectId) As Boolean
-            Return mRecords.Contains(id) AndAlso Not id.IsErased
-        End Function
-
         Default Public ReadOnly Property Item(name As String) As ObjectId
             Get
                 Dim id = Find(name)
@@ -50,15 +46,6 @@ Namespace Teigha.DatabaseServices
             If Not mRecords.Contains(id) Then mRecords.Add(id)
             Return id
         End Function
-
-        ' The same table, enumerating erased records too.
-        Public ReadOnly Property IncludingErased As SymbolTable
-            Get
-                Dim view = DirectCast(MemberwiseClone(), SymbolTable)
-                view.mIncludingErased = True
-                Return view
-            End Get
-        End Property
 
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
             Dim list As New List(Of ObjectId)
@@ -140,18 +127,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property IsDependent As Boolean
-            Get
-                Return mName.Contains("|")
-            End Get
-        End Property
-
-        Public ReadOnly Property IsResolved As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
         Protected Friend Overrides Sub WriteFields(f As DwgFiler)
             MyBase.WriteFields(f)
             f.Put("Name", mName)
@@ -207,12 +182,6 @@ Namespace Teigha.DatabaseServices
         Private Function GetEnumeratorObj() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
         End Function
-
-        Public ReadOnly Property IncludingErased As BlockTableRecord
-            Get
-                Return Me
-            End Get
-        End Property
 
         Public Property Origin As Point3d
             Get
@@ -271,30 +240,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property IsDynamicBlock As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Property Explodable As Boolean
-            Get
-                Return mExplodable
-            End Get
-            Set(value As Boolean)
-                mExplodable = value
-            End Set
-        End Property
-
-        Public Property Units As UnitsValue
-            Get
-                Return mUnits
-            End Get
-            Set(value As UnitsValue)
-                mUnits = value
-            End Set
-        End Property
-
         Public ReadOnly Property HasAttributeDefinitions As Boolean
             Get
                 For Each id In EntityIds(False)
@@ -314,10 +259,6 @@ Namespace Teigha.DatabaseServices
                 If br.BlockTableRecord = ObjectId Then res.Add(br.ObjectId)
             Next
             Return res
-        End Function
-
-        Public Function GetAnonymousBlockIds() As ObjectIdCollection
-            Return New ObjectIdCollection()
         End Function
 
         ' Id of the draw order table kept in the extension dictionary (made when missing).
@@ -482,15 +423,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property IsHidden As Boolean
-            Get
-                Return mHidden
-            End Get
-            Set(value As Boolean)
-                mHidden = value
-            End Set
-        End Property
-
         Public Property IsPlottable As Boolean
             Get
                 Return mPlottable
@@ -642,34 +574,7 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property Comments As String
-            Get
-                Return mDescription
-            End Get
-            Set(value As String)
-                mDescription = If(value, "")
-            End Set
-        End Property
-
-        Public Property PatternLength As Double
-            Get
-                Return mPatternLength
-            End Get
-            Set(value As Double)
-                mPatternLength = value
-            End Set
-        End Property
-
         Public Property NumDashes As Integer
-
-        Public Property IsScaledToFit As Boolean
-            Get
-                Return mScaledToFit
-            End Get
-            Set(value As Boolean)
-                mScaledToFit = value
-            End Set
-        End Property
 
         Protected Friend Overrides Sub WriteFields(f As DwgFiler)
             MyBase.WriteFields(f)
@@ -704,17 +609,6 @@ Namespace Teigha.DatabaseServices
         Public Sub New()
         End Sub
 
-        Public Property TextSize As Double
-            Get
-                Return mTextSize
-            End Get
-            Set(value As Double)
-                mTextSize = value
-            End Set
-        End Property
-
-        Public Property PriorSize As Double
-
         Public Property FileName As String
             Get
                 Return mFileName
@@ -724,57 +618,12 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property BigFontFileName As String
-            Get
-                Return mBigFont
-            End Get
-            Set(value As String)
-                mBigFont = If(value, "")
-            End Set
-        End Property
-
         Public Property Font As Teigha.GraphicsInterface.FontDescriptor
             Get
                 Return mFont
             End Get
             Set(value As Teigha.GraphicsInterface.FontDescriptor)
                 mFont = value
-            End Set
-        End Property
-
-        Public Property XScale As Double
-            Get
-                Return mXScale
-            End Get
-            Set(value As Double)
-                mXScale = value
-            End Set
-        End Property
-
-        Public Property ObliquingAngle As Double
-            Get
-                Return mOblique
-            End Get
-            Set(value As Double)
-                mOblique = value
-            End Set
-        End Property
-
-        Public Property IsVertical As Boolean
-            Get
-                Return mVertical
-            End Get
-            Set(value As Boolean)
-                mVertical = value
-            End Set
-        End Property
-
-        Public Property IsShapeFile As Boolean
-            Get
-                Return mShapeFile
-            End Get
-            Set(value As Boolean)
-                mShapeFile = value
             End Set
         End Property
 
@@ -862,33 +711,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Double)
                 mHeight = value
-            End Set
-        End Property
-
-        Public Property Target As Point3d
-            Get
-                Return mTarget
-            End Get
-            Set(value As Point3d)
-                mTarget = value
-            End Set
-        End Property
-
-        Public Property ViewDirection As Vector3d
-            Get
-                Return mDirection
-            End Get
-            Set(value As Vector3d)
-                mDirection = value
-            End Set
-        End Property
-
-        Public Property ViewTwist As Double
-            Get
-                Return mTwist
-            End Get
-            Set(value As Double)
-                mTwist = value
             End Set
         End Property
 

@@ -142,11 +142,6 @@ Namespace Teigha.DatabaseServices
         Private ReadOnly mCode As Short
         Private ReadOnly mValue As Object
 
-        Public Sub New(typeCode As Integer)
-            mCode = CShort(typeCode)
-            mValue = Nothing
-        End Sub
-
         Public Sub New(typeCode As Integer, value As Object)
             mCode = CShort(typeCode)
             mValue = value
@@ -177,14 +172,6 @@ Namespace Teigha.DatabaseServices
         Public Overrides Function GetHashCode() As Integer
             Return mCode.GetHashCode() Xor If(mValue Is Nothing, 0, mValue.GetHashCode())
         End Function
-
-        Public Shared Operator =(a As TypedValue, b As TypedValue) As Boolean
-            Return a.Equals(b)
-        End Operator
-
-        Public Shared Operator <>(a As TypedValue, b As TypedValue) As Boolean
-            Return Not a.Equals(b)
-        End Operator
 
         Friend Enum ValueKind
             Text
