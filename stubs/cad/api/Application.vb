@@ -109,7 +109,6 @@ Namespace Bricscad.ApplicationServices
         Friend ViewCenter As New Teigha.Geometry.Point2d(0, 0)
         Friend ViewWidth As Double = 100
         Friend ViewHeight As Double = 100
-        Friend Closed As Boolean
 
         Friend Sub New(database As Database, path As String, titled As Boolean, isReadOnly As Boolean)
             Db = database
@@ -278,7 +277,6 @@ Namespace Bricscad.ApplicationServices
             If Not Docs.Contains(doc) Then Return
             RaiseEvent DocumentToBeDestroyed(Me, New DocumentCollectionEventArgs(doc))
             Docs.Remove(doc)
-            doc.Closed = True
             CadHostStandIn.Host.ForgetDocument(doc)
             If Active Is doc Then
                 Active = Nothing
@@ -361,7 +359,7 @@ Namespace CadHostStandIn
         Private ReadOnly Items As New List(Of HostMenuGroup)
 
         Friend Sub New()
-            Items.Add(New HostMenuGroup(Me, "BRICSCAD", "", New List(Of String)))
+            Items.Add(New HostMenuGroup(Me, "BRICSCAD", New List(Of String)))
         End Sub
 
         Public ReadOnly Property Count As Integer
@@ -418,7 +416,7 @@ Namespace CadHostStandIn
                     Throw New System.Runtime.InteropServices.COMException("Menu group already loaded: " & name, &H80004005)
                 End If
             Next
-            Dim grp As New HostMenuGroup(Me, name, menuFileName, menus)
+            Dim grp As New HostMenuGroup(Me, name, menus)
             Items.Add(grp)
             Host.Out("Menu group " & name & " loaded." & vbLf)
             Return grp
@@ -434,13 +432,11 @@ Namespace CadHostStandIn
 
         Private ReadOnly Owner As HostMenuGroups
         Private ReadOnly GroupName As String
-        Private ReadOnly FileName As String
         Private ReadOnly MenuList As HostPopupMenus
 
-        Friend Sub New(owner As HostMenuGroups, name As String, file As String, menus As List(Of String))
+        Friend Sub New(owner As HostMenuGroups, name As String, menus As List(Of String))
             Me.Owner = owner
             GroupName = name
-            FileName = file
             MenuList = New HostPopupMenus(menus)
         End Sub
 
@@ -501,7 +497,6 @@ Namespace CadHostStandIn
     Public Class HostPopupMenu
 
         Private ReadOnly MenuName As String
-        Private InBar As Boolean
 
         Friend Sub New(name As String)
             MenuName = name
@@ -514,7 +509,6 @@ Namespace CadHostStandIn
         End Property
 
         Public Sub InsertInMenuBar(index As Object)
-            InBar = True
         End Sub
 
     End Class

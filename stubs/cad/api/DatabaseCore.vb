@@ -13,10 +13,7 @@ Namespace Teigha.Runtime
     Public Class DisposableWrapper
         Implements IDisposable
 
-        Private mDisposed As Boolean
-
         Public Sub Dispose() Implements IDisposable.Dispose
-            mDisposed = True
             DisposeCore()
         End Sub
 
@@ -215,12 +212,6 @@ Namespace Teigha.DatabaseServices
         TextBottom = 1
         TextVerticalMid = 2
         TextTop = 3
-    End Enum
-
-    Public Enum SaveType
-        Unknown = -1
-        Save12 = 0
-        Save13 = 1
     End Enum
 
     ' ----------------------------------------------------------------------------------------------
@@ -521,7 +512,6 @@ Namespace Teigha.DatabaseServices
         Friend mOwner As ObjectId
         Friend mErased As Boolean
         Friend mWriteEnabled As Boolean
-        Friend mNewObject As Boolean = True
         Friend mExtDict As ObjectId
         ' XData by application, in order: each list starts with the 1001 app entry.
         Friend mXData As New List(Of List(Of TypedValue))
@@ -709,7 +699,6 @@ Namespace Teigha.DatabaseServices
         Private mTransparency As Transparency = New Transparency(TransparencyMethod.ByLayer)
         Private mVisible As Boolean = True
         Private mLinetypeScale As Double = 1.0
-        Private mHighlighted As Boolean
 
         ' DXF type name used by selection filters.
         Friend Overridable ReadOnly Property DxfName As String
@@ -833,11 +822,9 @@ Namespace Teigha.DatabaseServices
         End Property
 
         Public Sub Highlight()
-            mHighlighted = True
         End Sub
 
         Public Sub Unhighlight()
-            mHighlighted = False
         End Sub
 
         ' Nothing is displayed here, so there is no graphics cache to refresh.
@@ -1113,10 +1100,6 @@ Namespace Teigha.DatabaseServices
                 For Each o In mNewObjects
                     outer.RegisterNew(o)
                 Next
-            Else
-                For Each o In mNewObjects
-                    o.mNewObject = False
-                Next
             End If
             CloseAll()
             mManager.Ended(Me)
@@ -1195,11 +1178,9 @@ Namespace Teigha.DatabaseServices
     Public Class TransactionManager
         Inherits Teigha.Runtime.RXObject
 
-        Private ReadOnly mDb As Database
         Private ReadOnly mStack As New List(Of Transaction)
 
-        Friend Sub New(db As Database)
-            mDb = db
+        Friend Sub New()
         End Sub
 
         Public Function StartTransaction() As Transaction
@@ -1253,7 +1234,7 @@ Namespace Teigha.DatabaseServices
         Private mFilename As String = ""
 
         Friend mBlockTable, mLayerTable, mLinetypeTable, mTextStyleTable, mRegAppTable, mDimStyleTable, mViewTable As ObjectId
-        Friend mNod, mModelSpace, mPaperSpace, mLayerZero, mByBlock, mByLayer, mContinuous, mStandardStyle As ObjectId
+        Friend mNod, mModelSpace, mLayerZero, mByBlock, mByLayer, mContinuous, mStandardStyle As ObjectId
         Friend mClayer, mTextstyle, mCeltype, mDimstyle As ObjectId
         Friend mFingerprint As String = "{" & Guid.NewGuid().ToString().ToUpperInvariant() & "}"
         Friend mVersionGuid As String = "{" & Guid.NewGuid().ToString().ToUpperInvariant() & "}"
@@ -1267,7 +1248,7 @@ Namespace Teigha.DatabaseServices
         End Sub
 
         Public Sub New(buildDefaultDrawing As Boolean, noDocument As Boolean)
-            mTm = New TransactionManager(Me)
+            mTm = New TransactionManager()
             If buildDefaultDrawing Then EnsureStandard()
         End Sub
 
@@ -1293,7 +1274,6 @@ Namespace Teigha.DatabaseServices
             obj.mOwner = ownerId
             obj.mErased = False
             obj.mWriteEnabled = True
-            obj.mNewObject = True
             mObjects(obj.mHandle) = obj
             Dim tr = mTm.TopTransaction
             If tr IsNot Nothing Then tr.RegisterNew(obj)
@@ -1306,7 +1286,6 @@ Namespace Teigha.DatabaseServices
         Friend Sub PlaceObject(obj As DBObject, handle As Long)
             obj.mDb = Me
             obj.mHandle = handle
-            obj.mNewObject = False
             mObjects(handle) = obj
             If handle >= mNextHandle Then mNextHandle = handle + 1
         End Sub
@@ -1356,7 +1335,7 @@ Namespace Teigha.DatabaseServices
             mNextHandle = &H20
             mBlockTable = Nothing : mLayerTable = Nothing : mLinetypeTable = Nothing : mTextStyleTable = Nothing
             mRegAppTable = Nothing : mDimStyleTable = Nothing : mViewTable = Nothing : mNod = Nothing
-            mModelSpace = Nothing : mPaperSpace = Nothing : mLayerZero = Nothing : mByBlock = Nothing
+            mModelSpace = Nothing : mLayerZero = Nothing : mByBlock = Nothing
             mByLayer = Nothing : mContinuous = Nothing : mStandardStyle = Nothing
             mClayer = Nothing : mTextstyle = Nothing : mCeltype = Nothing : mDimstyle = Nothing
             mHeader.Clear()
@@ -1398,7 +1377,7 @@ Namespace Teigha.DatabaseServices
             EnsureRecord(mRegAppTable, "ACAD", Function() New RegAppTableRecord())
             EnsureRecord(mDimStyleTable, "Standard", Function() New DimStyleTableRecord())
             mModelSpace = EnsureRecord(mBlockTable, BlockTableRecord.ModelSpace, Function() New BlockTableRecord())
-            mPaperSpace = EnsureRecord(mBlockTable, BlockTableRecord.PaperSpace, Function() New BlockTableRecord())
+            EnsureRecord(mBlockTable, BlockTableRecord.PaperSpace, Function() New BlockTableRecord())
             If mClayer.IsNull OrElse FindObject(mClayer.HandleValue) Is Nothing Then mClayer = mLayerZero
             If mTextstyle.IsNull OrElse FindObject(mTextstyle.HandleValue) Is Nothing Then mTextstyle = mStandardStyle
             If mCeltype.IsNull OrElse FindObject(mCeltype.HandleValue) Is Nothing Then mCeltype = mByLayer

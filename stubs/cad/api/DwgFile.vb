@@ -444,11 +444,9 @@ Namespace Teigha.DatabaseServices
             Next
             For Each o In db.Objects
                 o.mWriteEnabled = False
-                o.mNewObject = False
             Next
             For Each p In items
                 p.Obj.mWriteEnabled = False
-                p.Obj.mNewObject = False
             Next
             db.SetFilename(IO.Path.GetFullPath(path))
         End Sub

@@ -297,7 +297,6 @@ Namespace Bricscad.EditorInput
         Inherits PromptResult
 
         Friend Id As ObjectId
-        Friend Picked As Point3d
 
         Friend Sub New(status As PromptStatus, text As String)
             MyBase.New(status, text)
@@ -312,8 +311,6 @@ Namespace Bricscad.EditorInput
 
     Public Class PromptNestedEntityResult
         Inherits PromptEntityResult
-
-        Friend Containers As ObjectId() = New ObjectId() {}
 
         Friend Sub New(status As PromptStatus, text As String)
             MyBase.New(status, text)
@@ -379,10 +376,7 @@ Namespace Bricscad.EditorInput
     ' ---------------------------------------------------------------- selection
 
     Public Class SelectedObject
-        Private ReadOnly Id As ObjectId
-
-        Friend Sub New(id As ObjectId)
-            Me.Id = id
+        Friend Sub New()
         End Sub
     End Class
 
@@ -403,7 +397,7 @@ Namespace Bricscad.EditorInput
 
         Default Public ReadOnly Property Item(index As Integer) As SelectedObject
             Get
-                Return New SelectedObject(Ids(index))
+                Return New SelectedObject()
             End Get
         End Property
 
@@ -414,7 +408,7 @@ Namespace Bricscad.EditorInput
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Dim items As New List(Of SelectedObject)
             For Each id As ObjectId In Ids
-                items.Add(New SelectedObject(id))
+                items.Add(New SelectedObject())
             Next
             Return items.GetEnumerator()
         End Function
@@ -579,8 +573,7 @@ Namespace Bricscad.EditorInput
                 If line.Trim().Length = 0 Then Return New PromptEntityResult(PromptStatus.None, "")
                 Dim kw As String = options.Keywords.Match(line)
                 If kw IsNot Nothing Then Return New PromptEntityResult(PromptStatus.Keyword, kw)
-                Dim picked As Point3d
-                Dim ent As Entity = HostDb.EntityFromAnswer(Db, line, picked)
+                Dim ent As Entity = HostDb.EntityFromAnswer(Db, line)
                 If ent Is Nothing OrElse Not HostDb.IsInLayout(ent) Then
                     Host.Out("Nothing selected." & vbLf)
                 ElseIf Not options.IsAllowed(ent.GetType()) Then
@@ -588,7 +581,6 @@ Namespace Bricscad.EditorInput
                 Else
                     Dim r As New PromptEntityResult(PromptStatus.OK, "")
                     r.Id = ent.ObjectId
-                    r.Picked = picked
                     Return r
                 End If
             Loop
@@ -602,15 +594,12 @@ Namespace Bricscad.EditorInput
                 If line.Trim().Length = 0 Then Return New PromptNestedEntityResult(PromptStatus.None, "")
                 Dim kw As String = options.Keywords.Match(line)
                 If kw IsNot Nothing Then Return New PromptNestedEntityResult(PromptStatus.Keyword, kw)
-                Dim picked As Point3d
-                Dim ent As Entity = HostDb.EntityFromAnswer(Db, line, picked)
+                Dim ent As Entity = HostDb.EntityFromAnswer(Db, line)
                 If ent Is Nothing Then
                     Host.Out("Nothing selected." & vbLf)
                 Else
                     Dim r As New PromptNestedEntityResult(PromptStatus.OK, "")
                     r.Id = ent.ObjectId
-                    r.Picked = picked
-                    r.Containers = HostDb.ContainersOf(ent)
                     Return r
                 End If
             Loop
@@ -637,8 +626,7 @@ Namespace Bricscad.EditorInput
                     Next
                 Else
                     For Each token As String In line.Split(New Char() {" "c, ","c, ";"c, vbTab}, StringSplitOptions.RemoveEmptyEntries)
-                        Dim p As Point3d
-                        Dim ent As Entity = HostDb.EntityFromAnswer(Db, token, p)
+                        Dim ent As Entity = HostDb.EntityFromAnswer(Db, token)
                         If ent Is Nothing OrElse Not HostDb.IsInLayout(ent) Then
                             Host.Out("Not found: " & token & vbLf)
                             bad = True

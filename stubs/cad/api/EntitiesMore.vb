@@ -234,20 +234,6 @@ Namespace Teigha.DatabaseServices
         Ignore = 2
     End Enum
 
-    ' A vertex of a hatch loop with the bulge of the segment that starts there.
-    Public Structure BulgeVertex
-
-    End Structure
-
-    Public Class BulgeVertexCollection
-        Inherits List(Of BulgeVertex)
-    End Class
-
-    ' One boundary loop of a hatch; the stand-in keeps every loop as a polyline loop.
-    Public Class HatchLoop
-
-    End Class
-
     ' Hatch: pattern settings plus boundary loops in the XY plane at Elevation.
     Public Class Hatch
         Inherits Entity
@@ -268,7 +254,6 @@ Namespace Teigha.DatabaseServices
         Private mAssociative As Boolean = False
         Private mStyle As HatchStyle = HatchStyle.Normal
         Private mElevation As Double = 0.0
-        Private mEvaluated As Boolean = False
 
         Public Sub New()
         End Sub
@@ -370,9 +355,8 @@ Namespace Teigha.DatabaseServices
             mLoops.Add(L)
         End Sub
 
-        ' The stand-in draws nothing, so evaluation only marks the hatch.
+        ' The stand-in draws nothing, so there is nothing to evaluate.
         Public Sub EvaluateHatch(underEstimateNumLines As Boolean)
-            mEvaluated = True
         End Sub
 
         ' Net area: loops nested an odd number of times are holes.

@@ -1,53 +1,9 @@
-' Stand-in for the CAD host's .NET API (Teigha.DatabaseServices: MLeader, Mline, Spline, Face, PdfReference, Ellipse;
-' Teigha.Geometry point and number collections); not the real product.
+' Stand-in for the CAD host's .NET API (Teigha.DatabaseServices: MLeader, Mline, Spline, Face, PdfReference, Ellipse);
+' not the real product.
 
 Imports Teigha.Geometry
 
-Namespace Teigha.Geometry
-
-    Public Class Point3dCollection
-        Inherits List(Of Point3d)
-
-        Public Sub New()
-        End Sub
-    End Class
-
-    Public Class Point2dCollection
-        Inherits List(Of Point2d)
-
-        Public Sub New()
-        End Sub
-    End Class
-
-    Public Class DoubleCollection
-        Inherits List(Of Double)
-
-        Public Sub New()
-        End Sub
-    End Class
-
-    Public Class IntegerCollection
-        Inherits List(Of Integer)
-
-        Public Sub New()
-        End Sub
-    End Class
-
-End Namespace
-
 Namespace Teigha.DatabaseServices
-
-    ' A list of database objects (open or not), e.g. curves for Region.CreateFromCurves.
-    Public Class DBObjectCollection
-        Inherits System.Collections.ObjectModel.Collection(Of DBObject)
-        Implements IDisposable
-
-        Public Sub New()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
-    End Class
 
     Public Enum ContentType
         NoneContent = 0

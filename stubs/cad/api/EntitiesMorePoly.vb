@@ -18,19 +18,6 @@ Namespace Teigha.DatabaseServices
         CubicSplinePoly = 2
     End Enum
 
-    Public Enum Vertex2dType
-        Vertex = 0
-        SplineCtlVertex = 1
-        SplineFitVertex = 2
-        CurveFitVertex = 3
-    End Enum
-
-    Public Enum Vertex3dType
-        SimpleVertex = 0
-        ControlVertex = 1
-        FitVertex = 2
-    End Enum
-
     Public Enum PolyMeshType
         SimpleMesh = 0
         QuadSurfaceMesh = 5

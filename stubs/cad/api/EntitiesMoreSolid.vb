@@ -12,17 +12,15 @@ Namespace Teigha.DatabaseServices
         Private mExtents As Extents3d
         Private mMoments As Vector3d
         Private mProducts As Vector3d
-        Private mPrincipal As Vector3d
         Private mRadii As Vector3d
 
         Friend Sub New(volume As Double, centroid As Point3d, extents As Extents3d, moments As Vector3d,
-                       products As Vector3d, principal As Vector3d, radii As Vector3d)
+                       products As Vector3d, radii As Vector3d)
             mVolume = volume
             mCentroid = centroid
             mExtents = extents
             mMoments = moments
             mProducts = products
-            mPrincipal = principal
             mRadii = radii
         End Sub
 
@@ -122,7 +120,7 @@ Namespace Teigha.DatabaseServices
                 If Not mHasBox Then
                     Dim O As New Point3d(0, 0, 0)
                     Dim Z As New Vector3d(0, 0, 0)
-                    Return New Solid3dMassProperties(0, O, New Extents3d(O, O), Z, Z, Z, Z)
+                    Return New Solid3dMassProperties(0, O, New Extents3d(O, O), Z, Z, Z)
                 End If
                 Dim V As Double = Math.Abs(mA.DotProduct(mB.CrossProduct(mC)))
                 Dim La As Double = mA.Length, Lb As Double = mB.Length, Lc As Double = mC.Length
@@ -146,7 +144,7 @@ Namespace Teigha.DatabaseServices
                 Dim Pzx As Double = -T(2, 0) + V * Cz * Cx
                 Dim Radii As New Vector3d(Math.Sqrt(Ixx / V), Math.Sqrt(Iyy / V), Math.Sqrt(Izz / V))
                 Return New Solid3dMassProperties(V, mCenter, ExtentsOf(Corners()), New Vector3d(Ixx, Iyy, Izz),
-                                                 New Vector3d(Pxy, Pyz, Pzx), New Vector3d(Ia, Ib, Ic), Radii)
+                                                 New Vector3d(Pxy, Pyz, Pzx), Radii)
             End Get
         End Property
 

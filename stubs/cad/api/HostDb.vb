@@ -37,57 +37,17 @@ Namespace CadHostStandIn
             Return Nothing
         End Function
 
-        ''' <summary>"handle [x,y[,z]]": the entity and the picked point (given, or the centre of its extents).</summary>
-        Friend Function EntityFromAnswer(db As Database, line As String, ByRef picked As Point3d) As Entity
+        ''' <summary>"handle [x,y[,z]]": the entity (a picked point after the handle is not kept).</summary>
+        Friend Function EntityFromAnswer(db As Database, line As String) As Entity
             Dim parts As String() = line.Trim().Split(New Char() {" "c, vbTab}, StringSplitOptions.RemoveEmptyEntries)
             If parts.Length = 0 Then Return Nothing
-            Dim ent As Entity = TryCast(ObjectByHandle(db, parts(0)), Entity)
-            If ent Is Nothing Then Return Nothing
-            If parts.Length > 1 AndAlso TryParsePoint(parts(1), picked) Then Return ent
-            Try
-                Dim ext As Extents3d = ent.GeometricExtents
-                picked = New Point3d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2, (ext.MinPoint.Z + ext.MaxPoint.Z) / 2)
-            Catch ex As System.Exception
-                picked = Point3d.Origin
-            End Try
-            Return ent
+            Return TryCast(ObjectByHandle(db, parts(0)), Entity)
         End Function
 
         ''' <summary>True when the entity lies directly in model space or a paper-space layout.</summary>
         Friend Function IsInLayout(ent As Entity) As Boolean
             Dim owner As BlockTableRecord = TryCast(ent.Database.GetObjectById(ent.OwnerId), BlockTableRecord)
             Return owner IsNot Nothing AndAlso owner.IsLayout
-        End Function
-
-        ''' <summary>Block references holding a nested entity, innermost first.</summary>
-        Friend Function ContainersOf(ent As Entity) As ObjectId()
-            Dim result As New List(Of ObjectId)
-            Dim db As Database = ent.Database
-            Dim current As DBObject = ent
-            For depth As Integer = 0 To 20
-                Dim owner As DBObject = db.GetObjectById(current.OwnerId)
-                If owner Is Nothing Then Exit For
-                If TypeOf owner Is BlockReference Then
-                    ' attribute reference: its insert
-                    result.Add(owner.ObjectId)
-                    current = owner
-                    Continue For
-                End If
-                Dim btr As BlockTableRecord = TryCast(owner, BlockTableRecord)
-                If btr Is Nothing OrElse btr.IsLayout Then Exit For
-                Dim found As BlockReference = Nothing
-                For Each o As DBObject In db.Objects
-                    Dim br As BlockReference = TryCast(o, BlockReference)
-                    If br IsNot Nothing AndAlso Not br.IsErased AndAlso br.BlockTableRecord = btr.ObjectId Then
-                        found = br
-                        Exit For
-                    End If
-                Next
-                If found Is Nothing Then Exit For
-                result.Add(found.ObjectId)
-                current = found
-            Next
-            Return result.ToArray()
         End Function
 
         ''' <summary>Entities of the current space (model space).</summary>

@@ -1,22 +1,9 @@
-' Stand-in for the CAD host's .NET API (Teigha.DatabaseServices.HostApplicationServices, FindFileHint);
-' not the real product.
+' Stand-in for the CAD host's .NET API (Teigha.DatabaseServices.HostApplicationServices); not the real
+' product.
 
 Namespace Teigha.DatabaseServices
 
-    Public Enum FindFileHint
-        [Default] = 0
-        FontFile = 1
-        CompiledShapeFile = 2
-        TrueTypeFontFile = 3
-        EmbeddedImageFile = 4
-        XRefDrawing = 5
-        PatternFile = 6
-        ARXApplication = 7
-        FontMapFile = 8
-        UnderlayFile = 9
-    End Enum
-
-    ''' <summary>Services the host offers to the database layer: registry keys, working database, file search.</summary>
+    ''' <summary>Services the host offers to the database layer: registry keys, working database.</summary>
     Public MustInherit Class HostApplicationServices
 
         Private Shared CurrentServices As HostApplicationServices = New CadHostStandIn.HostServicesImpl

@@ -55,16 +55,12 @@ Namespace Teigha.Runtime
     Public Class Exception
         Inherits System.Exception
 
-        Private ReadOnly mStatus As ErrorStatus
-
         Public Sub New(status As ErrorStatus)
             MyBase.New("e" & status.ToString())
-            mStatus = status
         End Sub
 
         Public Sub New(status As ErrorStatus, message As String)
             MyBase.New(message)
-            mStatus = status
         End Sub
     End Class
 
@@ -73,7 +69,6 @@ Namespace Teigha.Runtime
         Implements IDisposable
 
         Private mMessage As String = ""
-        Private mLimit As Integer
         Private mPosition As Integer
         Private mRunning As Boolean
 
@@ -85,7 +80,6 @@ Namespace Teigha.Runtime
         End Sub
 
         Public Sub SetLimit(max As Integer)
-            mLimit = max
         End Sub
 
         Public Sub MeterProgress()

@@ -17,7 +17,7 @@ Namespace CadHostStandIn
         Private ReadOnly Docs As SecondInstanceDocuments
 
         Public Sub New()
-            Docs = New SecondInstanceDocuments(Me)
+            Docs = New SecondInstanceDocuments()
         End Sub
 
         Public Property Visible As Boolean
@@ -39,11 +39,9 @@ Namespace CadHostStandIn
 
     Public Class SecondInstanceDocuments
 
-        Private ReadOnly App As SecondInstanceApplication
         Friend ReadOnly OpenDocuments As New List(Of SecondInstanceDocument)
 
-        Friend Sub New(app As SecondInstanceApplication)
-            Me.App = app
+        Friend Sub New()
         End Sub
 
         Public ReadOnly Property Count As Integer
