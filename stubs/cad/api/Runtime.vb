@@ -55,23 +55,13 @@ Namespace Teigha.Runtime
     Public Class Exception
         Inherits System.Exception
 
-        Private ReadOnly mStatus As ErrorStatus
-
         Public Sub New(status As ErrorStatus)
             MyBase.New("e" & status.ToString())
-            mStatus = status
         End Sub
 
         Public Sub New(status As ErrorStatus, message As String)
             MyBase.New(message)
-            mStatus = status
         End Sub
-
-        Public ReadOnly Property ErrorStatus As ErrorStatus
-            Get
-                Return mStatus
-            End Get
-        End Property
     End Class
 
     ' Status-bar progress meter; here it writes one line at Start and one at Stop.
@@ -79,13 +69,8 @@ Namespace Teigha.Runtime
         Implements IDisposable
 
         Private mMessage As String = ""
-        Private mLimit As Integer
         Private mPosition As Integer
         Private mRunning As Boolean
-
-        Public Sub Start()
-            Start("")
-        End Sub
 
         Public Sub Start(message As String)
             mMessage = If(message, "")
@@ -95,7 +80,6 @@ Namespace Teigha.Runtime
         End Sub
 
         Public Sub SetLimit(max As Integer)
-            mLimit = max
         End Sub
 
         Public Sub MeterProgress()
