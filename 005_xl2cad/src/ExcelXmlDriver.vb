@@ -700,7 +700,7 @@ Module ExcelXmlDriver
 												'' save bitmap object to temp directory
 												MemBmp.Save(ImgTmp)
 
-											Catch ex As Exception
+											Catch ex As System.Exception
 
 											End Try
 
@@ -1816,7 +1816,7 @@ Module ExcelXmlDriver
 
 			End If
 
-		Catch ex As Exception
+		Catch ex As System.Exception
 
 		End Try
 

@@ -1270,7 +1270,7 @@ Module PriSupport
                                         Else
                                             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Link [" & DatPck.LnkNam & "] Appears Unchanged, Skipped.", True)
                                         End If
-                                    Catch ex As Exception
+                                    Catch ex As System.Exception
                                         ' The stored time was written with Date.ToString in the
                                         ' current culture. If it is read back under a different
                                         ' day/month order, the failure ends up here and that link

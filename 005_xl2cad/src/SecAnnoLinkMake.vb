@@ -90,9 +90,9 @@ Public Class SecAnnoLinkMake
             '   ********************************
             '
             If AppXls.ActiveWorkbook.Saved = False Then
-                ' An unsaved new workbook's FullName is only the book name, with no backslash. A
+                ' An unsaved new workbook's FullName is only the book name, with no directory separator. A
                 ' saved file with pending edits has a path and gets no warning.
-                If InStr(XlsFil.Text, "\") = 0 Then
+                If InStr(XlsFil.Text, IO.Path.DirectorySeparatorChar) = 0 Then
 
                     MsgBox("Your Excel file does not appear to be saved.  Switch" & vbCrLf & _
                            "to Excel and save to a valid file/path/name.",
@@ -103,7 +103,7 @@ Public Class SecAnnoLinkMake
 
             AppXls = Nothing
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             EchoString(ActEdt, "DS> Excel Does Not Appear To Be Ready", True)
         End Try
 
@@ -389,7 +389,7 @@ Public Class SecAnnoLinkMake
 
                 AppXls = Nothing
 
-            Catch ex As Exception
+            Catch ex As System.Exception
                 '
                 '   Prompt not needed bc no Excel file will not raise error.
                 '
@@ -447,6 +447,7 @@ Public Class SecAnnoLinkMake
         FormHide(ActEdt, Me, False)
 
         Dim TxtOid  As ObjectId = ObjectId.Null
+        Dim AttOid  As ObjectId = ObjectId.Null
 
         If SngNew.Checked = True Then
             '
@@ -497,11 +498,13 @@ Public Class SecAnnoLinkMake
 
                     Dim CadEnt As Entity = CurOid.GetObject(OpenMode.ForWrite)
 
-                    ' For an attribute, the text goes on the attribute but the link xdata goes on
-                    ' its parent block reference.
+                    ' For an attribute, the text goes on the attribute and the link xdata goes on
+                    ' it (the update reads it there) and on its parent block reference (the
+                    ' update's selection finds the block by it).
                     If TypeOf CadEnt Is AttributeReference Then
                         Dim AttRef As AttributeReference = CadEnt
                         AttRef.TextString = SngTxt.Text
+                        AttOid = CurOid
                         Dim InsREf As BlockReference = ParentInsert(AttRef, OpenMode.ForRead)
                         TxtOid = InsREf.ObjectId
                     ElseIf TypeOf CadEnt Is DBText Then
@@ -540,7 +543,7 @@ Public Class SecAnnoLinkMake
             Try
                 ' A failure to add the name is ignored, and the link xdata below is still written.
                 AppXls.Names.Add(DrwNam, AppXls.Selection)
-            Catch ex As Exception
+            Catch ex As System.Exception
             End Try
 
             AppXls = Nothing
@@ -576,6 +579,7 @@ Public Class SecAnnoLinkMake
 
                 Dim CadEnt As Entity = TxtOid.GetObject(OpenMode.ForWrite)
                 XdataSet(CadEnt, ResBuf, ResVal)
+                If AttOid.IsValid Then XdataSet(AttOid.GetObject(OpenMode.ForWrite), ResBuf, ResVal)
 
                 Tra.Commit()
             End Using

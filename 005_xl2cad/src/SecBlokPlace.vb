@@ -35,8 +35,8 @@ Partial Public Class SecBlokPlace
           ' Entries are in degrees; 90 becomes about 1.5708 radians.
           WrkDblRot = SupGenDouble.ToRadians(SupExtStrings.ToDouble(BlkRot.Text))
           WrkBlkLay = BlkLay.Text                                   'write to buffer
-          ' Colour only changes from index 0 when BlkCol names a column.
-          WrkBlkCol = 0                                             'write to buffer
+          ' A typed colour (name or index) is converted as a column's colour is.
+          WrkBlkCol = SupExtColorAcd.String2Index(BlkCol.Text)     'write to buffer
           ' A bracketed entry "[Header]" selects the column whose header matches exactly,
           ' including case. If no header matches, the name stays the bracketed text and the row is
           ' skipped unless a block has that name.

@@ -95,7 +95,7 @@ Public Class SecLayerImport
                         ' is ignored so the remaining properties are still applied for the row.
                         Try
                             acLyrTblRec.IsFrozen = IIf(strTmp = "Y" Or strTmp = "F", True, False)
-                        Catch ex As Exception
+                        Catch ex As System.Exception
 
                         End Try
 

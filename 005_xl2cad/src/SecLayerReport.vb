@@ -50,7 +50,7 @@ Public Module SecLayerReport
                 NewRow = tblOut.Rows.Add()
                 NewRow(0) = lyrDef.IsUsed
                 NewRow(1) = lyrDef.Name
-                NewRow(2) = lyrDef.IsOff
+                NewRow(2) = Not lyrDef.IsOff
                 NewRow(3) = lyrDef.IsFrozen
                 NewRow(4) = lyrDef.IsLocked
                 NewRow(5) = lyrDef.Color.ToString

@@ -90,8 +90,8 @@ Public Class SecPropLinkMgr
         CurCol.Text = CELL.Column 'Get active cell column
       End If
       If XLCS.ActiveWorkbook.Saved = False Then 'Check for unsaved file
-        ' A workbook that has never been saved has a FullName with no backslash, such as "Book1".
-        If InStr(ProcFile.Text, "\") = 0 Then 'New unsaved file
+        ' A workbook that has never been saved has a FullName with no directory separator, such as "Book1".
+        If InStr(ProcFile.Text, IO.Path.DirectorySeparatorChar) = 0 Then 'New unsaved file
           MsgBox("Your Excel file does not appear to be saved.  Switch" & vbCrLf & _
                  "to Excel and save to a valid file/path/name.", vbOKOnly + vbExclamation)
         End If

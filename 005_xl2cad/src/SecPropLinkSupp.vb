@@ -99,7 +99,7 @@ Public Module SecPropLinkSupp
                                 Try
                                     Dim TmpNum As Double = CallByName(AcEntTtt, TmpPrp, CallType.Get)
                                     TmpVal += TmpNum
-                                Catch ex As Exception
+                                Catch ex As System.Exception
                                 End Try
                             Next
                         End Using
@@ -223,7 +223,7 @@ Public Module SecPropLinkSupp
             ' instance. The update loop sits in Finally, so it runs after either path.
             Try
                 ObjExa = GetObject(, "Excel.Application")
-            Catch ex As Exception
+            Catch ex As System.Exception
                 ObjExa = CreateObject("Excel.Application")
                 ObjExa.Application.Visible = True
             Finally

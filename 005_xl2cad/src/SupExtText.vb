@@ -6,9 +6,10 @@ Imports Teigha.Geometry
 ''' <summary>Text helpers: turn drawing text laid out as a table into a grid.</summary>
 Public Module SupExtText
 
-    ' One piece of text with its centre, height and rotation (degrees).
+    ' One piece of text with its extents, centre, height and rotation (degrees).
     Private Class TextItem
         Public Text As String
+        Public Ext As Extents3d
         Public Center As Point3d
         Public Height As Double
         Public Rotation As Double
@@ -40,7 +41,8 @@ Public Module SupExtText
         End Try
     End Function
 
-    ' Free text: rows by Y (top first) and columns by X, within half the mean text height.
+    ' Free text: one column holds the texts whose X extents overlap, one row those whose Y extents
+    ' overlap (top row first), so left, centred, right-aligned and turned texts share their cell.
     Private Function FromText(ByVal Trn As Transaction, ByVal Ids As List(Of ObjectId)) As TextItem(,)
         Dim Items As New List(Of TextItem)
         For Each Oid As ObjectId In Ids
@@ -48,13 +50,25 @@ Public Module SupExtText
             If Itm IsNot Nothing Then Items.Add(Itm)
         Next
         If Items.Count = 0 Then Return Nothing
-        Dim Tol As Double = Items.Average(Function(I) I.Height) * 0.5
-        If Tol <= 0 Then Tol = 0.001
-        Dim RowVal As List(Of Double) = Cluster(Items.Select(Function(I) -I.Center.Y), Tol)
-        Dim ColVal As List(Of Double) = Cluster(Items.Select(Function(I) I.Center.X), Tol)
-        Dim Res(RowVal.Count - 1, ColVal.Count - 1) As TextItem
+        Dim RowIdx As Dictionary(Of TextItem, Integer) = Overlap(Items, Function(I) -I.Ext.MaxPoint.Y, Function(I) -I.Ext.MinPoint.Y)
+        Dim ColIdx As Dictionary(Of TextItem, Integer) = Overlap(Items, Function(I) I.Ext.MinPoint.X, Function(I) I.Ext.MaxPoint.X)
+        Dim Res(RowIdx.Values.Max, ColIdx.Values.Max) As TextItem
         For Each Itm As TextItem In Items
-            Place(Res, Nearest(RowVal, -Itm.Center.Y), Nearest(ColVal, Itm.Center.X), Itm)
+            Place(Res, RowIdx(Itm), ColIdx(Itm), Itm)
+        Next
+        Return Res
+    End Function
+
+    ' Group index of each text: spans Lo..Hi, taken in ascending order, share a group while they
+    ' overlap the group's spans so far.
+    Private Function Overlap(ByVal Items As List(Of TextItem), ByVal Lo As Func(Of TextItem, Double), ByVal Hi As Func(Of TextItem, Double)) As Dictionary(Of TextItem, Integer)
+        Dim Res As New Dictionary(Of TextItem, Integer)
+        Dim Grp As Integer = -1
+        Dim Top As Double = Double.MinValue
+        For Each Itm As TextItem In Items.OrderBy(Lo)
+            If Lo(Itm) > Top Then Grp += 1
+            Top = Math.Max(Top, Hi(Itm))
+            Res(Itm) = Grp
         Next
         Return Res
     End Function
@@ -138,11 +152,11 @@ Public Module SupExtText
         End If
         Dim Ent As Entity = Obj
         Try
-            Dim Ext As Extents3d = Ent.GeometricExtents
-            Itm.Center = New Point3d((Ext.MinPoint.X + Ext.MaxPoint.X) / 2, (Ext.MinPoint.Y + Ext.MaxPoint.Y) / 2, 0)
+            Itm.Ext = Ent.GeometricExtents
         Catch
-            Itm.Center = SupExtEntity.Points(Ent, 0)(0)
+            Itm.Ext = New Extents3d(SupExtEntity.Points(Ent, 0)(0), SupExtEntity.Points(Ent, 0)(0))
         End Try
+        Itm.Center = New Point3d((Itm.Ext.MinPoint.X + Itm.Ext.MaxPoint.X) / 2, (Itm.Ext.MinPoint.Y + Itm.Ext.MaxPoint.Y) / 2, 0)
         Itm.Rotation = Itm.Rotation * 180 / Math.PI
         Return Itm
     End Function
@@ -160,14 +174,6 @@ Public Module SupExtText
             Grp.Add(Val)
         Next
         If Grp.Count > 0 Then Res.Add(Grp.Average)
-        Return Res
-    End Function
-
-    Private Function Nearest(ByVal Vals As List(Of Double), ByVal Val As Double) As Integer
-        Dim Res As Integer = 0
-        For Idx As Integer = 1 To Vals.Count - 1
-            If Math.Abs(Vals(Idx) - Val) < Math.Abs(Vals(Res) - Val) Then Res = Idx
-        Next
         Return Res
     End Function
 

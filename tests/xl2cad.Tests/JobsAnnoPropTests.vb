@@ -35,13 +35,13 @@ Public Class JobsAnnoPropTests
                 "XData = 1000 " & name, "XData = 1000 2020-01-01 00:00:00"}
     End Function
 
-    ' Two DOOR inserts and two lines (lengths 5 and 7) on layer Walls.
+    ' Two DOOR inserts, two lines (lengths 5 and 7) and a text (no LENGTH) on layer Walls.
     Private Shared ReadOnly Doors As String() = {
         Obj("BlockTableRecord 200", "Name = DOOR"),
         Obj("BlockReference 210", "Name = DOOR", "Position = 10,10,0"),
         Obj("BlockReference 211", "Name = DOOR", "Position = 20,10,0"),
         Obj("Line 220", "Layer = Walls", "StartPoint = 0,0,0", "EndPoint = 3,4,0"),
-        Obj("Line 221", "Layer = Walls", "StartPoint = 0,0,0", "EndPoint = 0,7,0")}
+        Obj("Line 221", "Layer = Walls", "StartPoint = 0,0,0", "EndPoint = 0,7,0"), Obj("DBText 222", "Layer = Walls", "TextString = w")}
 
     ' Rule Xrecord of the DSXLTOOL3EXP dictionary (handle 300).
     Private Shared Function Rule(handle As String, rul As String, bk As String, cel As String, opt As Integer, fac As Double) As String
@@ -73,17 +73,31 @@ Public Class JobsAnnoPropTests
     Public Sub AnnoLinkSinglePlacesCellTextAsMTextAndNamesTheCell()
         Dim h As New Harness
         Dim bk As String = Book(h)
-        Dim a As String = h.WriteFile("a.dwg", Dwg(Obj("DBText 100", "TextString = x")))
+        Dim a As String = h.WriteFile("a.dwg", Dwg(Obj("DBText 100", "TextString = x"), Obj("BlockTableRecord 200", "Name = TAG"),
+                                                   Obj("BlockReference 210", "Name = TAG"), Obj("AttributeReference 211 owner=210", "Tag = T")))
         Dim xl = h.StartExcel(bk, "Sheet1!A2")
         Try
-            Dim output As String = h.RunHost(a, "XL2CADTLA", "!click SngMak", "5,5", "!click Cancel", "QSAVE", "QUIT")
+            ' The saved book has an edit pending; the second link is made on an attribute.
+            Harness.ExcelApp(xl).ActiveSheet.Range("D1").Value = "x"
+            Dim output As String = h.RunHost(a, "XL2CADTLA", "!click SngMak", "5,5", "!check SngExi 1", "!click SngMak", "211", "!click Cancel", "QSAVE", "QUIT")
+            Assert.DoesNotContain("[msgbox]", output)
             Dim mt As String = Saved(a, "Contents = Main Door 90")
             Assert.Contains("Location = 5,5,0", mt)
             Assert.Contains("XData = 1001 DSTP_XLIMPORT" & vbLf & "  XData = 1000 3.0" & vbLf & "  XData = 1000 " & bk & vbLf & "  XData = 1000 Sheet1", mt)
             Assert.Equal("=Sheet1!$A$2", Harness.ExcelApp(xl).Names(XName(mt)).RefersTo)
+            ' The attribute (which the update reads) and its insert (which the update selects) carry the link.
+            Dim ins As String = Saved(a, "Sub = 211"), att As String = Saved(a, "Tag = T")
+            Assert.Contains("XData = 1001 DSTP_XLIMPORT", ins)
+            Assert.Contains("TextString = Main Door 90", att)
+            Assert.Contains("XData = 1000 " & XName(ins), att)
         Finally
             h.StopExcel()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnnoLinkWithoutExcelSaysExcelIsNotReady()
+        Assert.Contains("DS> Excel Does Not Appear To Be Ready", New Harness().RunHost(Nothing, "XL2CADTLA", "!close", "QUIT"))
     End Sub
 
     <Fact>
@@ -151,7 +165,7 @@ Public Class JobsAnnoPropTests
         Try
             h.RunHost(Nothing, NoUpdates)
             h.RunHost(a, "XL2CADTEM", "!check MoveDown 1",
-                      "!select ObjTypes BLOCK", "!select ItmBox DOOR", "!click OK", "!select ObjProps COUNT", "!click ExpAdd",
+                      "!select ObjTypes BLOCK", "!select ItmBox DOOR", "!click OK", "!select ObjProps COUNT", "!click ExpAdd", "!click ChkSta",
                       "!select ObjTypes LINE", "220", "!select ObjProps LENGTH", "!click ExpAdd", "!select ObjTypes SYSVAR",
                       "!select ObjTypes LINE", "220", "!select ObjProps LENGTH", "!click ExpAdd",
                       "!select ObjTypes LAYER", "!select ItmBox Walls", "!click OK", "!select ObjProps LENGTH",
@@ -217,6 +231,18 @@ Public Class JobsAnnoPropTests
             h.RunHost(a, "QSAVE", "QUIT")
             Assert.Contains("TextString = Main Door 90", Saved(a, "OBJECT DBText 100"))
             Assert.Equal("2", Harness.ExcelApp(xl).ActiveSheet.Range("B2").Text)
+        Finally
+            h.StopExcel()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StartupWithoutExcelStartsOneForTheRules()
+        Dim h As New Harness
+        Dim a As String = h.WriteFile("a.dwg", Dwg(Doors.Concat({RuleDic, Rule("301", "BLOCK(DOOR).COUNT", Book(h), "XLTOOL_B", 0, 0)}).ToArray))
+        Try
+            h.RunHost(a, "QUIT")
+            Assert.Equal("2", Harness.ExcelApp(h.ExcelProcesses.Single).ActiveSheet.Range("B2").Text)
         Finally
             h.StopExcel()
         End Try

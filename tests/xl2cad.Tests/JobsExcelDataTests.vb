@@ -86,8 +86,8 @@ Public Class JobsExcelDataTests
             Dim xl As Object = Harness.ExcelApp(p)
             Assert.Equal("Status | Name | On | Freeze | Lock | Color", Row(xl, 2, 2, 6))
             Assert.Equal("0 | Doors | Walls", Row(xl, 3, 3, 1) & " | " & Row(xl, 4, 3, 1) & " | " & Row(xl, 5, 3, 1))
-            Assert.Equal("False | Doors | True | False", Row(xl, 4, 2, 4))
-            Assert.Equal("True | Walls | False | True | False | 1 | Continuous | Default | 0 | Normal | True | False | outer walls", Row(xl, 5, 2, 13))
+            Assert.Equal("False | Doors | False | False", Row(xl, 4, 2, 4))
+            Assert.Equal("True | Walls | True | True | False | 1 | Continuous | Default | 0 | Normal | True | False | outer walls", Row(xl, 5, 2, 13))
         Finally
             h.StopExcel()
         End Try
@@ -154,22 +154,25 @@ Public Class JobsExcelDataTests
     <Fact>
     Public Sub AnnoExportPutsTextGridIntoSheetNamedAfterDrawing()
         Dim h As New Harness
+        ' Left-aligned texts of different lengths, the last one turned 90 degrees.
         Dim a As String = h.WriteFile("plan.dwg", Dwg("OBJECT DBText|  TextString = Item|  Position = 0,10,0|  Height = 2|END|" &
-            "OBJECT DBText|  TextString = Qty|  Position = 20,10,0|  Height = 2|END|OBJECT DBText|  TextString = Bolt|  Position = 0,5,0|  Height = 2|END|" &
-            "OBJECT DBText|  TextString = 42|  Position = 20,5,0|  Height = 2|END"))
+            "OBJECT DBText|  TextString = Qty|  Position = 20,10,0|  Height = 2|END|OBJECT DBText|  TextString = Bolt M8|  Position = 0,5,0|  Height = 2|END|" &
+            "OBJECT DBText|  TextString = 42|  Position = 20,5,0|  Height = 2|END|OBJECT DBText|  TextString = Washer|  Position = 0,0,0|  Height = 2|END|" &
+            "OBJECT DBText|  TextString = 7|  Position = 22,0,0|  Height = 2|  Rotation = 1.5707963267949|END"))
         Try
             ' ActiveX: a new Excel gets the sheet.
             Host(h, a, "XL2CADTAE", "Freetext", "ALL", "QUIT")
             Dim xl As Object = OtherExcel(h)
             Assert.Equal("plan", CStr(xl.ActiveSheet.Name))
             Assert.Equal("Item | Qty", Row(xl, 1, 1, 2))
-            Assert.Equal("Bolt | 42", Row(xl, 2, 1, 2))
+            Assert.Equal("Bolt M8 | 42", Row(xl, 2, 1, 2))
+            Assert.Equal("Washer | 7", Row(xl, 3, 1, 2))
             h.StopExcel()
             ' Direct: a workbook; the method answered last is the default now.
             Dim xlsx As String = Path.Combine(h.Work, "plan.xlsx")
             Host(h, a, DirectMode, "XL2CADTAE", "", "ALL", "!file " & xlsx, "QUIT")
             Using wb As New XLWorkbook(xlsx)
-                Assert.Equal("Bolt", wb.Worksheet("Sheet1").Cell(2, 1).GetString)
+                Assert.Equal("Bolt M8", wb.Worksheet("Sheet1").Cell(2, 1).GetString)
                 Assert.Equal("42", wb.Worksheet("Sheet1").Cell(2, 2).GetString)
             End Using
         Finally
@@ -270,9 +273,9 @@ Public Class JobsExcelDataTests
         Dim a As String = h.WriteFile("a.dwg", Tags)
         h.StartExcel(Book(h, "Block|XCoord|YCoord|Layer|NUM|DESC", "TAG|5|6|Pipes|7|Valve", "TAG|8|9|Pipes|8|Tap"), "Sheet1!A1:F3")
         Try
-            Dim output As String = Host(h, a, "XL2CADTBP", "!dump", "!set BlkNam [Block]", "!set BlkScl 2", "!set BlkRot 90", "!click Accept", "QSAVE", "QUIT")
+            Dim output As String = Host(h, a, "XL2CADTBP", "!dump", "!set BlkNam [Block]", "!set BlkScl 2", "!set BlkRot 90", "!set BlkCol red", "!click Accept", "QSAVE", "QUIT")
             Dim saved As String = File.ReadAllText(a)
-            Assert.Contains("Position = 5,6,0", saved)
+            Assert.Contains("Color = 1" & vbLf & "  Position = 5,6,0", saved)
             Assert.Contains("Position = 8,9,0", saved)
             Assert.Contains("TextString = Valve", saved)
             Assert.Contains("TextString = Tap", saved)

@@ -35,12 +35,12 @@ Public Class JobsLinkTests
     End Function
 
     ' Block XL2CAD_T1 holding the text "old" and its insert 200 linked to range PARTS of the book.
-    Private Shared Function Linked(bk As String, lck As String, Optional handle As String = "200") As String
+    Private Shared Function Linked(bk As String, lck As String, Optional handle As String = "200", Optional tim As String = OldTime) As String
         Return Blank & "OBJECT BlockTableRecord 1" & handle & vbLf & "  Name = XL2CAD_T" & handle & vbLf & "END" & vbLf &
                "OBJECT DBText owner=1" & handle & vbLf & "  TextString = old" & vbLf & "  Height = 2.5" & vbLf & "END" & vbLf &
                "OBJECT BlockReference " & handle & vbLf & "  Name = XL2CAD_T" & handle & vbLf & "  Position = 10,10,0" & vbLf &
                "  XData = 1001 DSTP_XL2CAD" & vbLf & "  XData = 1000 6.00" & vbLf & "  XData = 1000 " & bk & vbLf &
-               "  XData = 1000 " & lck & vbLf & "  XData = 1000 PARTS" & vbLf & "  XData = 1000 " & OldTime & vbLf &
+               "  XData = 1000 " & lck & vbLf & "  XData = 1000 PARTS" & vbLf & "  XData = 1000 " & tim & vbLf &
                "  XData = 1000 !default" & vbLf & "  XData = 1000 1.000000" & vbLf & "END" & vbLf
     End Function
 
@@ -122,6 +122,9 @@ Public Class JobsLinkTests
         h.RunHost(locked, "XL2CADUS", "ALL", "QSAVE", "QUIT")
         Assert.Equal({"old"}, Texts(locked))
         Assert.Equal(OldTime, Link(locked)(4))
+        ' A time stored under another day/month order is reported.
+        Dim other As String = h.WriteFile("c.dwg", Linked(bk, "0", tim:="31/12/2020 00:00:00"))
+        Assert.Contains("DS> *** System Settings Date Format (MM/DD -vs- DD/MM) Error ***", h.RunHost(other, "XL2CADUS", "ALL", "QUIT"))
     End Sub
 
     <Fact>
