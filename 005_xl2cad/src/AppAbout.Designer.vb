@@ -51,8 +51,8 @@ Partial Public NotInheritable Class AppAbout
         Me.FrmLyo.ColumnCount = 2
         Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.FrmLyo.Controls.Add(Me.PrdDes, 0, 5)
-        Me.FrmLyo.Controls.Add(Me.DllDat, 0, 2)
+        Me.FrmLyo.Controls.Add(Me.PrdDes, 1, 5)
+        Me.FrmLyo.Controls.Add(Me.DllDat, 1, 2)
         Me.FrmLyo.Controls.Add(Me.LogoPictureBox, 0, 0)
         Me.FrmLyo.Controls.Add(Me.PrdNam, 1, 0)
         Me.FrmLyo.Controls.Add(Me.FilVer, 1, 1)
@@ -170,7 +170,7 @@ Partial Public NotInheritable Class AppAbout
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.OKButton
-        Me.ClientSize = New System.Drawing.Size(366, 188)
+        Me.ClientSize = New System.Drawing.Size(560, 188)
         Me.Controls.Add(Me.FrmLyo)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
         Me.MaximizeBox = False

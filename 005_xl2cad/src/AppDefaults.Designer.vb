@@ -310,9 +310,9 @@ Partial Class AppDefaults
         Me.FrmLyo.Location = New System.Drawing.Point(0, 0)
         Me.FrmLyo.Name = "FrmLyo"
         Me.FrmLyo.RowCount = 4
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 69.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 69.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 139.0!))
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
         Me.FrmLyo.Size = New System.Drawing.Size(109, 68)
         Me.FrmLyo.TabIndex = 6
@@ -429,8 +429,8 @@ Partial Class AppDefaults
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.AutoSize = True
-        Me.ClientSize = New System.Drawing.Size(109, 68)
+        Me.AutoSize = False
+        Me.ClientSize = New System.Drawing.Size(300, 310)
         Me.Controls.Add(Me.FrmLyo)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False

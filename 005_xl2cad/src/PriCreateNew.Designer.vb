@@ -116,7 +116,7 @@ Partial Class PriCreateNew
         Me.OptFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.OptFrm.AutoSize = True
+        Me.OptFrm.AutoSize = False
         Me.OptFrm.BackColor = System.Drawing.SystemColors.Control
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
@@ -336,7 +336,7 @@ Partial Class PriCreateNew
         Me.InsFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.InsFrm.AutoSize = True
+        Me.InsFrm.AutoSize = False
         Me.InsFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.InsFrm.BackColor = System.Drawing.SystemColors.Control
         Me.InsFrm.Controls.Add(Me.InsLyo)
@@ -620,7 +620,7 @@ Partial Class PriCreateNew
         Me.DirLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.DirLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.DirLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-        Me.DirLyo.Controls.Add(Me.ShtLst, 0, 2)
+        Me.DirLyo.Controls.Add(Me.ShtLst, 1, 2)
         Me.DirLyo.Controls.Add(Me.RngOpt, 0, 1)
         Me.DirLyo.Controls.Add(Me.DirFil, 1, 0)
         Me.DirLyo.Controls.Add(Me.DirLb1, 0, 0)

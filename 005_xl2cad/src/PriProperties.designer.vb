@@ -412,9 +412,9 @@ Partial Class PriProperties
         Me.AcceptButton = Me.Accept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.AutoSize = True
+        Me.AutoSize = False
         Me.CancelButton = Me.Cancel
-        Me.ClientSize = New System.Drawing.Size(183, 89)
+        Me.ClientSize = New System.Drawing.Size(400, 200)
         Me.Controls.Add(Me.FrmLyo)
         Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
         Me.MaximizeBox = False

@@ -103,7 +103,7 @@ Partial Class SecAnnoLinkMake
         Me.FrmLyo.Name = "FrmLyo"
         Me.FrmLyo.RowCount = 3
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 90.0!))
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
         Me.FrmLyo.Size = New System.Drawing.Size(359, 284)
         Me.FrmLyo.TabIndex = 5
@@ -719,7 +719,7 @@ Partial Class SecAnnoLinkMake
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.AutoSize = True
+        Me.AutoSize = False
         Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.ClientSize = New System.Drawing.Size(359, 284)
         Me.Controls.Add(Me.FrmLyo)

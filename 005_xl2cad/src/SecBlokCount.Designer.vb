@@ -62,7 +62,7 @@ Partial Class SecBlokCount
         '
         'OrdFrm
         '
-        Me.OrdFrm.AutoSize = True
+        Me.OrdFrm.AutoSize = False
         Me.OrdFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OrdFrm.BackColor = System.Drawing.SystemColors.Control
         Me.OrdFrm.Controls.Add(Me.OrdLyo)
@@ -240,7 +240,7 @@ Partial Class SecBlokCount
         '
         'InsFrm
         '
-        Me.InsFrm.AutoSize = True
+        Me.InsFrm.AutoSize = False
         Me.InsFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.InsFrm.BackColor = System.Drawing.SystemColors.Control
         Me.FrmLyo.SetColumnSpan(Me.InsFrm, 2)
@@ -391,7 +391,7 @@ Partial Class SecBlokCount
         '
         'ExpFrm
         '
-        Me.ExpFrm.AutoSize = True
+        Me.ExpFrm.AutoSize = False
         Me.ExpFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.ExpFrm.BackColor = System.Drawing.SystemColors.Control
         Me.ExpFrm.Controls.Add(Me.ExpLyo)

@@ -385,7 +385,7 @@ Partial Class SecBlokPlace
     '
     'SprFrm
     '
-    Me.SprFrm.AutoSize = True
+    Me.SprFrm.AutoSize = False
     Me.SprFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
     Me.SprFrm.BackColor = System.Drawing.SystemColors.Control
     Me.SprFrm.Controls.Add(Me.SprLyo)

@@ -509,7 +509,7 @@ Partial Class SecLayerImport
         '
         'SprFrm
         '
-        Me.SprFrm.AutoSize = True
+        Me.SprFrm.AutoSize = False
         Me.SprFrm.BackColor = System.Drawing.SystemColors.Control
         Me.SprFrm.Controls.Add(Me.SprLyo)
         Me.SprFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -769,7 +769,7 @@ Partial Class SecLayerImport
         Me.AcceptButton = Me.Accept
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.AutoSize = True
+        Me.AutoSize = False
         Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.CancelButton = Me.Cancel
         Me.ClientSize = New System.Drawing.Size(304, 436)

@@ -68,7 +68,7 @@ Partial Class SecPathReplace
         '
         'PthFrm
         '
-        Me.PthFrm.AutoSize = True
+        Me.PthFrm.AutoSize = False
         Me.PthFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PthFrm.BackColor = System.Drawing.SystemColors.Control
         Me.PthFrm.Controls.Add(Me.PthLyo)
@@ -233,7 +233,7 @@ Partial Class SecPathReplace
         '
         'PrcFrm
         '
-        Me.PrcFrm.AutoSize = True
+        Me.PrcFrm.AutoSize = False
         Me.PrcFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrcFrm.BackColor = System.Drawing.SystemColors.Control
         Me.PrcFrm.Controls.Add(Me.ProLyo)
@@ -479,13 +479,13 @@ Partial Class SecPathReplace
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
+        Me.OptFrm.AutoSize = False
         Me.OptFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OptFrm.Location = New System.Drawing.Point(3, 257)
         Me.OptFrm.Name = "OptFrm"
-        Me.OptFrm.Size = New System.Drawing.Size(582, 67)
+        Me.OptFrm.Size = New System.Drawing.Size(582, 80)
         Me.OptFrm.TabIndex = 17
         Me.OptFrm.TabStop = False
         Me.OptFrm.Text = "Options"

@@ -93,7 +93,7 @@ Partial Class SecPropLinkMgr
     '
     'SprFrm
     '
-    Me.SprFrm.AutoSize = True
+    Me.SprFrm.AutoSize = False
     Me.SprFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
     Me.SprFrm.BackColor = System.Drawing.SystemColors.Control
     Me.SprFrm.Controls.Add(Me.SprLyo)
@@ -378,7 +378,7 @@ Partial Class SecPropLinkMgr
     '
     'SrcFrm
     '
-    Me.SrcFrm.AutoSize = True
+    Me.SrcFrm.AutoSize = False
     Me.SrcFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
     Me.SrcFrm.BackColor = System.Drawing.SystemColors.Control
     Me.SrcFrm.Controls.Add(Me.SrcLyo)
@@ -604,7 +604,7 @@ Partial Class SecPropLinkMgr
     '
     'AdvFrm
     '
-    Me.AdvFrm.AutoSize = True
+    Me.AdvFrm.AutoSize = False
     Me.AdvFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
     Me.AdvFrm.BackColor = System.Drawing.SystemColors.Control
     Me.AdvFrm.Controls.Add(Me.AdvLyo)
@@ -720,7 +720,7 @@ Partial Class SecPropLinkMgr
     '
     'NumFrm
     '
-    Me.NumFrm.AutoSize = True
+    Me.NumFrm.AutoSize = False
     Me.NumFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
     Me.NumFrm.BackColor = System.Drawing.SystemColors.Control
     Me.NumFrm.Controls.Add(Me.NumLyo)
@@ -819,7 +819,7 @@ Partial Class SecPropLinkMgr
     '
     'LnkFrm
     '
-    Me.LnkFrm.AutoSize = True
+    Me.LnkFrm.AutoSize = False
     Me.LnkFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
     Me.LnkFrm.BackColor = System.Drawing.SystemColors.Control
     Me.LnkFrm.Controls.Add(Me.LnkLyo)
@@ -974,7 +974,7 @@ Partial Class SecPropLinkMgr
     Me.AcceptButton = Me.Accept
     Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
     Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-    Me.AutoSize = True
+    Me.AutoSize = False
     Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
     Me.CancelButton = Me.Cancel
     Me.ClientSize = New System.Drawing.Size(392, 519)

@@ -527,27 +527,16 @@ Namespace CadHostStandIn
             Next
         End Sub
 
-        ''' <summary>Screenshot of the window: ImageMagick's import of its screen area, else Control.DrawToBitmap.</summary>
+        ''' <summary>Screenshot of the window: the part of its area on the screen, copied from the screen as a user sees it.</summary>
         Private Sub Shot(f As Form, file As String)
             f.Refresh()
             Application.DoEvents()
-            Dim b As System.Drawing.Rectangle = f.Bounds
+            Dim b As System.Drawing.Rectangle = System.Drawing.Rectangle.Intersect(f.Bounds, Screen.FromControl(f).Bounds)
             Try
-                Dim psi As New System.Diagnostics.ProcessStartInfo("import", String.Format(CultureInfo.InvariantCulture,
-                    "-window root -crop {0}x{1}+{2}+{3} +repage ""{4}""", b.Width, b.Height, Math.Max(0, b.X), Math.Max(0, b.Y), file))
-                psi.UseShellExecute = False
-                Using p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
-                    p.WaitForExit(20000)
-                    If p.ExitCode = 0 AndAlso System.IO.File.Exists(file) Then
-                        Host.Out("[dialog] screenshot " & file & vbLf)
-                        Return
-                    End If
-                End Using
-            Catch ex As System.Exception
-            End Try
-            Try
-                Using bmp As New System.Drawing.Bitmap(Math.Max(1, f.Width), Math.Max(1, f.Height))
-                    f.DrawToBitmap(bmp, New System.Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+                Using bmp As New System.Drawing.Bitmap(Math.Max(1, b.Width), Math.Max(1, b.Height))
+                    Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp)
+                        g.CopyFromScreen(b.Location, System.Drawing.Point.Empty, bmp.Size)
+                    End Using
                     bmp.Save(file, System.Drawing.Imaging.ImageFormat.Png)
                 End Using
                 Host.Out("[dialog] screenshot " & file & vbLf)
