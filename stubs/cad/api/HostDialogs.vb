@@ -14,13 +14,24 @@ Namespace CadHostStandIn
         Private ReadOnly Announced As New List(Of Form)
         Private Const AnyInstance As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 
-        ''' <summary>Visible top-level windows other than the main window, oldest first.</summary>
+        ''' <summary>Visible top-level windows other than the main window, oldest first; a file dialog once
+        ''' it is shown whole, its folder read in (answered before, Mono's reading thread would call into
+        ''' the closed window and end the host).</summary>
         Friend Function OpenWindows() As List(Of Form)
             Dim list As New List(Of Form)
             For Each f As Form In Application.OpenForms
-                If f IsNot Host.MainForm AndAlso Not f.IsDisposed AndAlso f.Visible AndAlso Not list.Contains(f) Then list.Add(f)
+                If f IsNot Host.MainForm AndAlso Not f.IsDisposed AndAlso f.Visible AndAlso Not list.Contains(f) AndAlso Not ReadingFolder(f) Then list.Add(f)
             Next
             Return list
+        End Function
+
+        ''' <summary>Whether the window is a file dialog whose folder is still being read.</summary>
+        Private Function ReadingFolder(f As Form) As Boolean
+            Dim dlg As FileDialog = TryCast(CommonDialogOf(f), FileDialog)
+            If dlg Is Nothing Then Return False
+            Dim vfs As Object = GetType(FileDialog).GetField("vfs", AnyInstance).GetValue(dlg)
+            Dim worker As System.Threading.Thread = TryCast(vfs.GetType().GetField("worker", AnyInstance).GetValue(vfs), System.Threading.Thread)
+            Return worker IsNot Nothing AndAlso worker.IsAlive
         End Function
 
         Private Function Topmost() As Form
