@@ -24,7 +24,7 @@ Module xlsupp
     "GetActiveWindow" () As IntPtr
     Private Declare Function IsClipboardFormatAvailable Lib _
     "user32" Alias "IsClipboardFormatAvailable" (ByVal wFormat  _
-    As Long) As Long
+    As UInteger) As Integer
 
     <DllImport("user32.dll")> _
     Private Function CloseClipboard() As Boolean
@@ -71,7 +71,7 @@ Module xlsupp
         If OpenClipboard(GetActiveWindow()) Then
             If IsClipboardFormatAvailable(CF_ENHMETAFILE) Then
                 Dim hEmf As IntPtr
-                hEmf = GetClipboardData(CF_ENHMETAFILE)
+                hEmf = CopyEnhMetaFile(GetClipboardData(CF_ENHMETAFILE), Nothing)
                 Dim hEmfDest As IntPtr
                 Dim c As IntPtr = New System.IntPtr(0)
                 If Not hEmf.Equals(c) Then
@@ -98,7 +98,7 @@ Module xlsupp
         If OpenClipboard(GetActiveWindow()) Then
             If IsClipboardFormatAvailable(CF_ENHMETAFILE) Then
                 Dim hEmf As IntPtr
-                hEmf = GetClipboardData(CF_ENHMETAFILE)
+                hEmf = CopyEnhMetaFile(GetClipboardData(CF_ENHMETAFILE), Nothing)
                 If Not hEmf = IntPtr.Zero Then
                     Using SrcMet As Metafile = New Metafile(hEmf, True)
                         Dim convertedDataSize As UInteger
@@ -224,6 +224,7 @@ Module xlsupp
                                 SetRegValue("Success", "1")
                             End If
                         End If
+                        System.IO.File.Delete(WmfFil)
                     Catch ex As Exception
                     End Try
             End Select

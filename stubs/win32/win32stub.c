@@ -15,7 +15,8 @@
  * Handles. xlsupp gives the clipboard's HENHMETAFILE to System.Drawing (New Metafile(hEmf, True)),
  * and libgdiplus takes an HENHMETAFILE to be one of its own GpMetafile pointers (it clones it, and
  * Metafile.GetHenhmetafile returns the clone). So GetClipboardData loads the EMF file through
- * libgdiplus (dlopen, GdipCreateMetafileFromFile) and hands out that GpMetafile pointer. The library
+ * libgdiplus (dlopen, GdipCreateMetafileFromFile) and hands out that GpMetafile pointer; a copy in
+ * memory (CopyEnhMetaFile with no file name) hands out a clone of it (GdipCloneImage). The library
  * keeps the EMF bytes of every handle it hands out; GdipEmfToWmfBits given a handle it did not hand
  * out (libgdiplus' clone) uses the live handle whose libgdiplus header matches, else the newest.
  * When libgdiplus cannot load the file, the handle is a zeroed block libgdiplus rejects cleanly.
@@ -55,6 +56,7 @@ static void *gdip;
 static int (*pGdiplusStartup)(uintptr_t *, const GdipStartupInput *, void *);
 static int (*pCreateFromFile)(const uint16_t *, void **);
 static int (*pDisposeImage)(void *);
+static int (*pCloneImage)(void *, void **);
 static int (*pGetHeader)(void *, void *);
 
 static int GdipLoad(void)
@@ -66,6 +68,7 @@ static int GdipLoad(void)
     pGdiplusStartup = (int (*)(uintptr_t *, const GdipStartupInput *, void *))dlsym(gdip, "GdiplusStartup");
     pCreateFromFile = (int (*)(const uint16_t *, void **))dlsym(gdip, "GdipCreateMetafileFromFile");
     pDisposeImage = (int (*)(void *))dlsym(gdip, "GdipDisposeImage");
+    pCloneImage = (int (*)(void *, void **))dlsym(gdip, "GdipCloneImage");
     pGetHeader = (int (*)(void *, void *))dlsym(gdip, "GdipGetMetafileHeaderFromMetafile");
     int *initialized = (int *)dlsym(gdip, "gdiplusInitialized");
     if (!pGdiplusStartup || !pCreateFromFile || !pDisposeImage) { gdip = NULL; return 0; }
@@ -110,13 +113,21 @@ static int IsEmf(const unsigned char *d, size_t len)
     return d && len >= 88 && U32(d) == 1 && U32(d + 40) == 0x464D4520;
 }
 
-/* Makes a handle for EMF bytes; path names a file holding them, for libgdiplus to load. */
-static void *NewHandle(unsigned char *data, size_t len, const char *path)
+/* Makes a handle for EMF bytes; path names a file holding them, for libgdiplus to load, or
+ * else src is the handle they were copied from, whose libgdiplus metafile is cloned. */
+static void *NewHandle(unsigned char *data, size_t len, const char *path, const EmfHandle *src)
 {
     EmfHandle *e = calloc(1, sizeof *e);
     e->data = data;
     e->len = len;
-    if (path && GdipLoad()) {
+    if (!path && src && src->fromGdip && pCloneImage) {
+        void *m = NULL;
+        if (pCloneImage(src->h, &m) == 0 && m) {
+            e->h = m;
+            e->fromGdip = 1;
+            memcpy(e->hdr, src->hdr, sizeof e->hdr);
+        }
+    } else if (path && GdipLoad()) {
         uint16_t wpath[4096];
         size_t i;
         for (i = 0; path[i] && i < 4095; i++) wpath[i] = (unsigned char)path[i];
@@ -160,7 +171,7 @@ int CloseClipboard(void)
     return was;
 }
 
-int64_t IsClipboardFormatAvailable(int64_t format)
+int IsClipboardFormatAvailable(uint32_t format)
 {
     char path[4096];
     if (format != CF_ENHMETAFILE) return 0;
@@ -179,7 +190,7 @@ void *GetClipboardData(uint32_t format)
     ClipPath(path, sizeof path, "CF_ENHMETAFILE.emf");
     unsigned char *data = ReadAll(path, &len);
     if (!IsEmf(data, len)) { free(data); return NULL; }
-    return NewHandle(data, len, path);
+    return NewHandle(data, len, path, NULL);
 }
 
 /* ---- gdi32 ---- */
@@ -190,7 +201,7 @@ void *CopyEnhMetaFile(void *hemf, const char *file)
     if (!src) return NULL;
     unsigned char *copy = malloc(src->len);
     memcpy(copy, src->data, src->len);
-    if (!file) return NewHandle(copy, src->len, NULL);
+    if (!file) return NewHandle(copy, src->len, NULL, src);
     char path[4096];
     snprintf(path, sizeof path, "%s", file);
     for (char *c = path; *c; c++) if (*c == '\\') *c = '/';
@@ -198,7 +209,7 @@ void *CopyEnhMetaFile(void *hemf, const char *file)
     if (!f) { free(copy); return NULL; }
     size_t n = fwrite(copy, 1, src->len, f);
     if (fclose(f) != 0 || n != src->len) { free(copy); return NULL; }
-    return NewHandle(copy, src->len, path);
+    return NewHandle(copy, src->len, path, NULL);
 }
 
 int DeleteEnhMetaFile(void *hemf)
