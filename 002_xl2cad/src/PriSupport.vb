@@ -496,9 +496,9 @@ Module PriSupport
                               To TblCel.ColSpn
                             ' Rows and columns are 1-based, but ColWid and RowHgt are 0-based.
                             ' Example: a cell in column 2 spanning 3 adds ColWid(1), ColWid(2) and
-                            ' ColWid(3). Column spans have no end check, so they must stay inside
-                            ' ColWid.
-                            CelWth += _
+                            ' ColWid(3). Column spans are clipped at the last column, like row
+                            ' spans.
+                            If ColCrn + ColCrz - 2 < TblDat.ColWid.Count Then CelWth += _
                                    TblDat.ColWid _
                                                   (ColCrn + ColCrz - 2)
                         Next
@@ -642,7 +642,7 @@ Module PriSupport
                                                         PolVrc, _
                                                         HchSty, _
                                                         HchFac, _
-                                                        HchAng, _
+                                                        SupGenMath.Deg2Rad(HchAng), _
                                                         HchDblh, _
                                                         False)
                                     OutExt.AddExtents(HchNod.GeometricExtents)
@@ -820,7 +820,7 @@ Module PriSupport
                                     MgnHor = CelWth - PadTxt
                                     MgnVer = CelHgt * 0.5#
                                 Case 7
-                                    MgnHor = 0
+                                    MgnHor = PadTxt
                                     MgnVer = CelHgt - PadTxt
                                 Case 8
                                     MgnHor = CelWth * 0.5#
