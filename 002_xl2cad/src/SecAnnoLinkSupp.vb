@@ -186,6 +186,7 @@ Public Module SecAnnoLinkSupp
                     ExcApp.Application.Visible = False
                     DidIt = True
                 End Try
+                Try
                 Dim WkbNum As Integer = -1
                 Dim ExcWkbs As Object = ExcApp.Workbooks
                 ' Workbooks is 1-based. Paths are compared case-insensitively, and a workbook that
@@ -210,6 +211,7 @@ Public Module SecAnnoLinkSupp
                         If XdataGet(ent, "DSTP_XLIMPORT", xtyp, xval) Then
                             If xval(2).ToString.ToUpper = fil.ToUpper Then
                                 Dim NamStr As String = CStr(xval(4))
+                                Dim RngSel As Boolean = False
                                 Try
                                     Dim RefVal As String = ExcApp.Names(NamStr).RefersTo
                                     ' RefersTo looks like =Sheet1!$B$3 or ='My Sheet'!$B$3. The
@@ -225,11 +227,13 @@ Public Module SecAnnoLinkSupp
                                             ' ActiveCell that is read below.
                                             ExcApp.Sheets(ShtNam).Activate
                                             ExcApp.Names(NamStr).RefersToRange.Select
+                                            RngSel = True
                                         End If
                                     End If
                                 Catch ex As System.Exception
                                     Call EchoString(ActEdt, "DS> Range Name (" & NamStr & ") Not Found !!!", True)
                                 End Try
+                                If Not RngSel Then Continue For
 
                                 ' Range.Text is the displayed, formatted text, not the raw value.
                                 Dim OrgVal As String = ExcApp.ActiveCell.Text
@@ -258,6 +262,14 @@ Public Module SecAnnoLinkSupp
                     ExcApp = Nothing
                     tx.Commit()
                 End Using
+                Finally
+                    If DidIt AndAlso ExcApp IsNot Nothing Then
+                        ExcApp.DisplayAlerts = False
+                        ExcApp.Quit()
+                        ReleaseComObject(ExcApp)
+                        ExcApp = Nothing
+                    End If
+                End Try
             Next
         End If
 
