@@ -67,7 +67,13 @@ Public Module SecAttrExpImp
                     BlkTrs.Commit() ', not needed because we don't save down nothing change
                 End Using
                 If Not BlkVar Then
-                    Dim XL = GetObject(, "Excel.Application")
+                    Dim XL As Object
+                    Try
+                        XL = GetObject(, "Excel.Application")
+                    Catch Ex As Exception
+                        MsgBox("Excel Does Not Appear Ready", MsgBoxStyle.Exclamation, "XL2CAD Block Export")
+                        Return
+                    End Try
                     Dim XLS = XL.ActiveSheet
                     Dim XLC = XL.Selection
                     Dim IniRow As Integer
@@ -117,6 +123,7 @@ Public Module SecAttrExpImp
                                         XL.ActiveCell.Value = BlkAtt.Item(TagLst.Item(AttNum))
                                         ' The cell comment holds handle¦tag. Highlight and Recall
                                         ' split on "¦" and rely on this layout.
+                                        XL.ActiveCell.ClearComments()
                                         XL.ActiveCell.AddComment(HandleString(BlkLst.Item(BlkNod).NodOid) + "¦" + TagLst.Item(AttNum))
                                     End If
                                 Next AttNum
@@ -126,7 +133,7 @@ Public Module SecAttrExpImp
                         ' Columns are made wide before the row autofit, and then fitted to their
                         ' content.
                         For ColInd As Integer = 1 To XLS.UsedRange.Columns.Count
-                            XL.ActiveSheet.Columns(ColInd).ColumnWidth = 100
+                            XLS.UsedRange.Columns(ColInd).ColumnWidth = 100
                         Next
                         XL.ActiveSheet.UsedRange.Select
                         XL.ActiveSheet.UsedRange.Rows.AutoFit
