@@ -41,6 +41,7 @@ Public Module SecLayerReport
             ' Get the LayerTable and LineTypeTable for the active database
             Dim lt As LayerTable
             lt = ActDbs.LayerTableId.GetObject(OpenMode.ForRead)
+            lt.GenerateUsageData()
             Dim ltt As LinetypeTable
             ltt = ActDbs.LinetypeTableId.GetObject(OpenMode.ForRead)
 
@@ -66,7 +67,7 @@ Public Module SecLayerReport
                 LayerDataRow = LayerDataTable.Rows.Add()
                 LayerDataRow(0) = ltr.IsUsed
                 LayerDataRow(1) = ltr.Name
-                LayerDataRow(2) = ltr.IsOff
+                LayerDataRow(2) = Not ltr.IsOff
                 LayerDataRow(3) = ltr.IsFrozen
                 LayerDataRow(4) = ltr.IsLocked
                 LayerDataRow(5) = ltr.Color.ToString
