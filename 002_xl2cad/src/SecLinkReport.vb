@@ -113,10 +113,9 @@ Public Module SecLinkReport
                         Dim obj As Entity = tr.GetObject(objId, OpenMode.ForRead)
                         If TypeOf obj Is MText Or TypeOf obj Is DBText Then
                             If obj.GetXDataForApplication("DSTP_XLIMPORT") IsNot Nothing Then
-                                ' DSTP_XLIMPORT only selects the entity. The positions below count
-                                ' from the start of all xdata on the entity, not from the
-                                ' DSTP_XLIMPORT group.
-                                Dim db2 As ResultBuffer = obj.XData
+                                ' This buffer holds only the DSTP_XLIMPORT xdata, so the positions
+                                ' below count from its application name, which is the first entry.
+                                Dim db2 As ResultBuffer = obj.GetXDataForApplication("DSTP_XLIMPORT")
                                 If db2 IsNot Nothing Then
                                     ' Read the stuff just for output for now
                                     Dim iDb2 As Integer = 0
