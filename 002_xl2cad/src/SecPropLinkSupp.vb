@@ -63,7 +63,7 @@ Public Module SecPropLinkSupp
 				Dim SetInf As PromptSelectionResult = ActEdt().SelectAll(FltTbl)
 				If SetInf.Status = PromptStatus.OK Then
 					Dim WrkVal As Double = 0
-					Using eWrk = Application.DocumentManager.MdiActiveDocument.Database
+					Dim eWrk = Application.DocumentManager.MdiActiveDocument.Database
 						Using tr As Transaction = eWrk.TransactionManager.StartTransaction()
 							For Each ObjId As ObjectId In SetInf.Value.GetObjectIds()
 								Dim WrkEnt As Entity = DirectCast(tr.GetObject(ObjId, OpenMode.ForRead), Entity)
@@ -76,7 +76,6 @@ Public Module SecPropLinkSupp
 								End Try
 							Next
 						End Using
-					End Using
 					EvalExpression = WrkVal
 				End If
 
@@ -93,6 +92,7 @@ Public Module SecPropLinkSupp
 					Dim ResBuf() As Object = Nothing
 					' The loop does not stop at the first match, so the last tagged object with
 					' this key supplies the value.
+					Using tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
 					For Each ObjId As ObjectId In SetInf.Value.GetObjectIds()
 						Dim ObjRef As Entity = DirectCast(ObjId.GetObject(OpenMode.ForRead), Entity)
 						' The second XData value holds the tag key.
@@ -112,6 +112,7 @@ Public Module SecPropLinkSupp
 							End Select
 						End If
 					Next
+					End Using
 				End If
 
 		End Select
@@ -121,7 +122,7 @@ Public Module SecPropLinkSupp
 
 		WrkCol.Clear()
 
-		Using eWrk = Application.DocumentManager.MdiActiveDocument.Database
+		Dim eWrk = Application.DocumentManager.MdiActiveDocument.Database
 			Using tr As Transaction = eWrk.TransactionManager.StartTransaction()
 				Using ExpMdl As DBDictionary = tr.GetObject(eWrk.NamedObjectsDictionaryId, OpenMode.ForRead)
 					If ExpMdl.Contains(DicNam) Then
@@ -149,7 +150,6 @@ Public Module SecPropLinkSupp
 					End If
 				End Using
 			End Using
-		End Using
 
 		If WrkCol.Count > 0 Then
 			Dim eXls As Object = Nothing
