@@ -292,6 +292,7 @@ Public Module SupExtObjectId
                 Using objMLead As MLeader = ChkOid.GetObject(OpenMode.ForWrite)
                     objMLead.SetFirstVertex(0, PntLst(0))
                 End Using
+                bRtn = True
             Case "AcDbMline"
                 Using objMline As Mline = ChkOid.GetObject(OpenMode.ForWrite)
                     For i As Integer = 0 To objMline.NumberOfVertices - 1
@@ -360,8 +361,8 @@ Public Module SupExtObjectId
                             Using v2d As Vertex2d = vId.GetObject(OpenMode.ForWrite)
                                 v2d.Position = PntLst(pIdx)
                             End Using
+                            pIdx += 1
                         End If
-                        pIdx += 1
                     Next
                     objPoly.ConstantWidth = objPoly.ConstantWidth * AvgScl
                 End Using
@@ -374,8 +375,8 @@ Public Module SupExtObjectId
                             Using v3d As PolylineVertex3d = vId.GetObject(OpenMode.ForWrite)
                                 v3d.Position = PntLst(pIdx)
                             End Using
+                            pIdx += 1
                         End If
-                        pIdx += 1
                     Next
                 End Using
                 bRtn = True
