@@ -385,7 +385,7 @@ Module PriSupport
                                         ' Hatches are appended to the block at once, so they sit
                                         ' below the solids, borders and text appended after the
                                         ' loop.
-                                        Dim TmpHtc As Hatch = SupExtBlockRec.AddHatch(BlkRec, PntLst, PatNam, PatScl, PatAng, PatFlg, False)
+                                        Dim TmpHtc As Hatch = SupExtBlockRec.AddHatch(BlkRec, PntLst, PatNam, PatScl, SupGenMath.Deg2Rad(PatAng), PatFlg, False)
                                         Dwgext.AddExtents(TmpHtc.GeometricExtents)
                                         TmpHtc.EvaluateHatch(False)
                                     End If
@@ -468,7 +468,7 @@ Module PriSupport
                                         TxtOfX = CurWid - BrdOfs
                                         TxtOfY = CurHgt * 0.5
                                     Case 7 'BottomLeft
-                                        TxtOfX = 0
+                                        TxtOfX = BrdOfs
                                         TxtOfY = CurHgt - BrdOfs
                                     Case 8 'BottomCenter
                                         TxtOfX = CurWid * 0.5
@@ -693,6 +693,7 @@ Module PriSupport
                                                             LnePly.SetPointAt(0, ChkPt0)
                                                             DupList.Add(IdxChk)
                                                         ElseIf PlyPt0.Equals(ChkPt0) Then
+                                                            If PlyPt0.GetDistanceTo(ChkPt1) > PlyPt0.GetDistanceTo(PlyPt1) Then LnePly.SetPointAt(1, ChkPt1)
                                                             DupList.Add(IdxChk)
                                                         End If
                                                     End If
@@ -824,6 +825,7 @@ Module PriSupport
                                                 Dim BlkOid As ObjectId = InsRef.BlockTableRecord
                                                 Dim BlkRec As BlockTableRecord = BlkOid.GetObject(OpenMode.ForWrite)
                                                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing Range (" & LnkDat.LnkNam & ") ...", False)
+                                                ExlOld = True
                                                 Dim TmpImg As String = ExcOle.RangeToFile(LnkDat.SclFac)
                                                 If SupExtStrings.IsValid(TmpImg) Then
                                                     If DrawToBlock(TmpImg, BlkRec.ObjectId) Then ExlOld = False
