@@ -116,10 +116,9 @@ Public Module SecLinkReport
                         If TypeOf ent Is MText Or TypeOf ent Is DBText Then
                             'Get Xdata
 							If ent.GetXDataForApplication("DSTP_XLIMPORT") IsNot Nothing Then
-								' This reads the entity's full xdata, not only the DSTP_XLIMPORT
-								' group, so the positions below count from whichever group comes
-								' first.
-								Dim xda As ResultBuffer = ent.XData
+								' This reads only the DSTP_XLIMPORT group, so the positions below
+								' count from that group's application name.
+								Dim xda As ResultBuffer = ent.GetXDataForApplication("DSTP_XLIMPORT")
 								Dim ldt As New AppSupport.LinkDataType
 								If xda IsNot Nothing Then
 									'Will always start with DSTP_APPLICATION followed by the data
