@@ -34,6 +34,7 @@ Public Class AppStartup
             ' assembly.
             objUsrReg.SetValue("LOADCTRLS", 2, RegistryValueKind.DWord)
             objUsrReg.SetValue("MANAGED", 1, RegistryValueKind.DWord)
+            objUsrReg.Close()
             strDscStr = vbCr & "*** " & AppKey & " Registered for Autoloading ***" & vbCrLf
             Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(strDscStr)
         Else
@@ -46,6 +47,7 @@ Public Class AppStartup
                 Dim strRegStr = vbCr & "*** " & AppKey & " Autoloading Registration Updated ***" & vbCrLf
                 Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(strRegStr)
             End If
+            objUsrReg.Close()
         End If
 
         Dim strCtrNam As String = My.Application.Info.ProductName
@@ -84,7 +86,7 @@ Public Class AppStartup
     Private Sub CheckUpdate()
         ' Needs an active document; the flags are read again from the registry on every call, so a
         ' changed option applies to the next drawing opened.
-        If Not Application.DocumentManager.MdiActiveDocument.Database Is Nothing Then
+        If Application.DocumentManager.MdiActiveDocument IsNot Nothing AndAlso Not Application.DocumentManager.MdiActiveDocument.Database Is Nothing Then
             ' The drawing update runs before xrefs and annotation or property links are refreshed.
             If RegGetValue(AppKey, "Defaults", "UpdOpn", True) Then PriSupport.UpdateDrawing(True)
             If RegGetValue(AppKey, "Defaults", "UpdXrf", False) Then PriUpdXrefs.ProcessCollection()
