@@ -108,7 +108,7 @@ Public Module AppSupport
 
     Public Function FindStyleByName(ByVal BasNam As String, ByVal FilExt As String) As String
         Dim strRetPth As String = ""
-        Dim lstFilLst As List(Of String) = FindStylesAll("XSF")
+        Dim lstFilLst As List(Of String) = FindStylesAll(FilExt)
 
         For Each filEnm As String In lstFilLst
             ' Matches the base name without case, and the first hit in search order wins. Returns
@@ -123,7 +123,7 @@ Public Module AppSupport
         Dim blnHasVal As Boolean = False
 
         If PrcDic.ContainsKey(KeyNam) Then
-            If IsValid(PriSupport.StySet(KeyNam)) Then blnHasVal = True
+            If IsValid(PrcDic(KeyNam)) Then blnHasVal = True
         End If
 
         Return blnHasVal
@@ -207,7 +207,7 @@ Public Module AppSupport
             If IO.File.Exists(FilNam) Then
                 Using filStrEdt As New IO.FileStream(FilNam, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
                     Using strRdtr As New IO.StreamReader(filStrEdt)
-                        Do
+                        Do Until strRdtr.EndOfStream
                             ' The file holds alternating key and value lines, so the Version pair
                             ' written by SettingsWrite comes back as an ordinary entry.
                             Dim strKey As String = strRdtr.ReadLine()
@@ -215,7 +215,7 @@ Public Module AppSupport
                             ' A repeated key throws. The error is echoed and the partly filled
                             ' dictionary is returned without the ImageMeth default.
                             dicSetRet.Add(strKey, strVal)
-                        Loop Until strRdtr.EndOfStream
+                        Loop
                         strRdtr.Close()
                     End Using
                     If Not dicSetRet.ContainsKey("ImageMeth") Then dicSetRet.Add("ImageMeth", "1")
