@@ -28,7 +28,7 @@ Public Class ExcelComDriver
     Public Sub AutoFit()
 
         For ColInd As Integer = 1 To _ExlApp.ActiveSheet.UsedRange.Columns.Count
-            _ExlApp.ActiveSheet.Columns(ColInd).ColumnWidth = 100
+            _ExlApp.ActiveSheet.UsedRange.Columns(ColInd).ColumnWidth = 100
         Next
 
         _ExlApp.ActiveSheet.UsedRange.Select()
@@ -122,6 +122,7 @@ Public Class ExcelComDriver
         Next
 
         AutoFit()
+        RetVal = True
 
         Return RetVal
     End Function
@@ -129,7 +130,8 @@ Public Class ExcelComDriver
     Public Function FileClose() As Boolean
         Dim RetVal As Boolean
 
-        _ExlApp.Workbooks.Close(False)
+        _ExlApp.Workbooks.Close()
+        RetVal = True
 
         Return RetVal
     End Function
@@ -194,6 +196,7 @@ Public Class ExcelComDriver
             Catch ex As Exception
                 _ExlApp = CreateObject("Excel.Application")
                 _ExlApp.Visible = ShoVis
+                _ExlOpn = True
             End Try
         Else
             Try
