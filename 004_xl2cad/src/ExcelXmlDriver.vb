@@ -211,12 +211,12 @@ Module ExcelXmlDriver
 
                                             Dim BrdLst As List(Of Border) = Borders(MrgCel)
                                             If IsNothing(BrdLst) = False Then
+                                                If IsNothing(CelDat.BrdCol) Then CelDat.BrdCol = New List(Of Border)
                                                 For Each CurBrd As Border In BrdLst
-                                                    ' Borders from other member cells are added only
-                                                    ' when the first cell already has a list, because
-                                                    ' Borders returns Nothing for a cell with no
-                                                    ' borders. For each side, the first border found
-                                                    ' wins.
+                                                    ' Borders from other member cells are added to a
+                                                    ' list created on first need, because Borders
+                                                    ' returns Nothing for a cell with no borders. For
+                                                    ' each side, the first border found wins.
                                                     If IsNothing(CelDat.BrdCol) = False Then
                                                         Dim DupFlg As Boolean = False
                                                         For Each DupBrd In CelDat.BrdCol
@@ -311,19 +311,28 @@ Module ExcelXmlDriver
 
                 Dim DrwDat As New Dictionary(Of String, String)
 
-                ' The lookup chain is sheet name, then r:id, then relationship target, then the
-                ' number StripNonNumber returns for that target. The drawing file is then named by
-                ' that number, so a sheet and its drawing must share it. All keys were uppercased,
+                ' The lookup chain is sheet name, then r:id, then relationship target. The sheet's
+                ' own relationship part then names its drawing file. All keys were uppercased,
                 ' which makes the sheet-name lookup case-insensitive.
-                Dim ShtVal As String = SupExtStrings.StripNonNumber(RelDat(ShtDat(TblDat.ShtNam.ToUpper)), False)
+                Dim ShtVal As String = Path.GetFileName(RelDat(ShtDat(TblDat.ShtNam.ToUpper)))
+                Dim ShtRel As String = "xl/worksheets/_rels/" & ShtVal & ".rels"
 
-                Dim DrwFil As String = "xl/drawings/drawing" & ShtVal & ".xml"
+                Dim DrwFil As String = ""
+                If Zip.ContainsEntry(ShtRel) Then
+                    LoadXmlFile(Zip, ShtRel)
+                    Elems = XmlDoc.DocumentElement.GetElementsByTagName("Relationship")
+                    For Each curNod As XmlNode In Elems
+                        If curNod.Attributes.Item("Type").InnerText.EndsWith("/drawing") Then
+                            DrwFil = "xl/drawings/" & Path.GetFileName(curNod.Attributes.Item("Target").InnerText)
+                        End If
+                    Next
+                End If
                 ' A sheet with no drawing part gets no images, text or vectors.
                 If Zip.ContainsEntry(DrwFil) Then
                     Dim RelFil As String = ""
 
                     For Each CurEnt As ZipEntry In Zip.Entries
-                        If CurEnt.FileName.StartsWith("xl/drawings/_rels/") Then
+                        If String.Equals(CurEnt.FileName, "xl/drawings/_rels/" & Path.GetFileName(DrwFil) & ".rels", StringComparison.OrdinalIgnoreCase) Then
                             RelFil = CurEnt.FileName
                             Exit For
                         End If
@@ -386,15 +395,13 @@ Module ExcelXmlDriver
 
                                     FroCofs = SupExtStrings.ToInteger(CurNod.Item("xdr:colOff").InnerText)
                                     FroRofs = SupExtStrings.ToInteger(CurNod.Item("xdr:rowOff").InnerText)
-                                    If FroCol > 1 OrElse FroRow > 1 Then
-                                        ' Anchor offsets are in EMUs, 12700 per point, so the
-                                        ' running row offset and the scaled column offset are
-                                        ' converted before being added. Example: rowOff 25400 on a
-                                        ' row that starts 60 down the range gives 25400 + 60 ×
-                                        ' 12700 = 787400.
-                                        FroCofs += (ColPos(FroCol + 1) * 12700)
-                                        FroRofs += (RowPos(FroRow + 1) * 12700)
-                                    End If
+                                    ' Anchor offsets are in EMUs, 12700 per point, so the
+                                    ' running row offset and the scaled column offset are
+                                    ' converted before being added. Example: rowOff 25400 on a
+                                    ' row that starts 60 down the range gives 25400 + 60 ×
+                                    ' 12700 = 787400.
+                                    FroCofs += (ColPos(FroCol + 1) * 12700)
+                                    FroRofs += (RowPos(FroRow + 1) * 12700)
                                 Case "xdr:to"
                                     ToxCol = SupExtStrings.ToInteger(CurNod.Item("xdr:col").InnerText)
                                     ToxRow = SupExtStrings.ToInteger(CurNod.Item("xdr:row").InnerText)
@@ -403,10 +410,8 @@ Module ExcelXmlDriver
 
                                     ToxCofs = SupExtStrings.ToInteger(CurNod.Item("xdr:colOff").InnerText)
                                     ToxRofs = SupExtStrings.ToInteger(CurNod.Item("xdr:rowOff").InnerText)
-                                    If ToxCol > 1 OrElse ToxRow > 1 Then
-                                        ToxCofs += (ColPos(ToxCol + 1) * 12700)
-                                        ToxRofs += (RowPos(ToxRow + 1) * 12700)
-                                    End If
+                                    ToxCofs += (ColPos(ToxCol + 1) * 12700)
+                                    ToxRofs += (RowPos(ToxRow + 1) * 12700)
                                 Case "xdr:pic"
                                     ' Both ends are checked again because a failed from or to
                                     ' check skips only its own child node. This relies on xdr:from
@@ -426,12 +431,15 @@ Module ExcelXmlDriver
                                     ZpnEnt.Extract(ImgDat)
                                     ImgDat.Seek(0, SeekOrigin.Begin)
                                     Dim ImgBmp As New Bitmap(ImgDat)
-                                    ' A failed save is ignored. The image entry below is added
-                                    ' either way.
+                                    ' A failed save skips this picture unless the file already
+                                    ' exists, as an earlier copy may be locked and is then used.
                                     Try
                                         ImgBmp.Save(ImgFil)
                                     Catch ex As System.Exception
-
+                                        If Not File.Exists(ImgFil) Then Continue For
+                                    Finally
+                                        ImgBmp.Dispose()
+                                        ImgDat.Dispose()
                                     End Try
 
                                     Dim CurImg As New ImageData
@@ -486,7 +494,7 @@ Module ExcelXmlDriver
                                     End If
 
                                     Dim LinPrp As XmlNode = SpnPrp.Item("a:ln")
-                                    If LinPrp.Attributes.Count > 0 Then
+                                    If LinPrp IsNot Nothing AndAlso LinPrp.Attributes.Count > 0 Then
                                         For Each curAtr As XmlAttribute In LinPrp.Attributes
                                             Select Case curAtr.Name
                                                 Case "w"
@@ -508,7 +516,7 @@ Module ExcelXmlDriver
                                     Dim TxtXml As XmlNode = CurNod.Item("xdr:txBody")
                                     If TxtXml IsNot Nothing Then
                                         Dim TxtItm As XmlNode = TxtXml.Item("a:p")
-                                        For Each curItm As XmlNode In TxtItm.ChildNodes
+                                        For Each curItm As XmlNode In TxtXml.ChildNodes
                                             Select Case curItm.Name
                                                 Case "a:bodyPr"
                                                 Case "a:r"
@@ -518,7 +526,9 @@ Module ExcelXmlDriver
                                                     TxtLst.Add(curItm.InnerText)
                                             End Select
                                         Next
-                                        VecTxt = TxtItm.Item("a:r").Item("a:t").InnerText
+                                        If TxtItm.Item("a:r") IsNot Nothing Then
+                                            VecTxt = TxtItm.Item("a:r").Item("a:t").InnerText
+                                        End If
                                     End If
 
                                     ' Only these four preset names are drawn as shapes. Every
@@ -598,7 +608,7 @@ Module ExcelXmlDriver
                                         ' Head and tail ends and the line colour come from the
                                         ' children of a:ln. A colour set this way reaches both the
                                         ' arrowhead strings and the line string.
-                                        If LinPrp.HasChildNodes Then
+                                        If LinPrp IsNot Nothing AndAlso LinPrp.HasChildNodes Then
                                             For Each curItm As XmlNode In LinPrp.ChildNodes
                                                 Select Case curItm.LocalName
                                                     Case "headEnd"
@@ -943,11 +953,11 @@ Module ExcelXmlDriver
                 ElseIf NumFmt = 37 Then
                     RetVal = TmpVal.ToString("#,##0 ;(#,##0)")
                 ElseIf NumFmt = 38 Then
-                    RetVal = TmpVal.ToString("#,##0 ;[Red](#,##0)")
+                    RetVal = TmpVal.ToString("#,##0 ;(#,##0)")
                 ElseIf NumFmt = 39 Then
                     RetVal = TmpVal.ToString("#,##0.00;(#,##0.00)")
                 ElseIf NumFmt = 40 Then
-                    RetVal = TmpVal.ToString("#,##0.00;[Red](#,##0.00)")
+                    RetVal = TmpVal.ToString("#,##0.00;(#,##0.00)")
                 ElseIf NumFmt = 45 Then
                     RetVal = TmpVal.ToString("mm:ss")
                 ElseIf NumFmt = 46 Then
@@ -957,7 +967,7 @@ Module ExcelXmlDriver
                 ElseIf NumFmt = 48 Then
                     RetVal = TmpVal.ToString("##0.0E+0")
                 ElseIf NumFmt = 49 Then
-                    RetVal = TmpVal.ToString("@")
+                    RetVal = TmpVal.ToString
                 End If
             End If
         Catch ex As System.Exception
@@ -1068,6 +1078,7 @@ Module ExcelXmlDriver
 
             'Saving to the path
             CurWrk.SaveAs(XlsFil)
+            RetVal = True
         End Using
 
         'Showing The Result With excel
