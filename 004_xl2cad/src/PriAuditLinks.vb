@@ -171,7 +171,7 @@ Public Class PriAuditLinks
 
             For Each CadFil As String In CadOpn.FileNames
 
-                If SupExtEditor.DwgVersInt(CadFil) > SupExtEditor.DwgVersMax() Then
+                If SupExtEditor.DwgVersInt(CadFil) <= SupExtEditor.DwgVersMax() Then
 
                     Using Dbs As New Database(False, True)
 
