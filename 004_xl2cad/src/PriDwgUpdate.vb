@@ -312,6 +312,7 @@ Public Class PriDwgUpdate
             ' Late-bound COM instance, kept hidden. Closing with True saves each drawing, which
             ' refreshes its tables.
             Dim appObj As Object = CreateObject(SupExtEditor.ComAppString(SupExtEditor.ActEdt))
+            Try
             appObj.Visible = False
 
             Dim InxPrc As Integer
@@ -330,9 +331,11 @@ Public Class PriDwgUpdate
                 ProLbl.Text = PctPrc.ToString & "%"
             Next
 
+            Finally
             appObj.Quit()
             appObj = Nothing
             Me.Cursor = Cursors.Default
+            End Try
             SupGenSystem.DoEvents()
         End If
     End Sub
