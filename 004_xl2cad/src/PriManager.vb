@@ -266,8 +266,8 @@ Public Class PriManager
         If WrkGrd.SelectedRows.Count = 1 Then
             '-2-Get Info For This Instance
             Dim InfMsg As String = ""
-            ' The data is read from the current cell's row.
-            Dim ObjID As ObjectId = WrkGrd.Rows(WrkGrd.CurrentCell.RowIndex).Tag
+            ' The data is read from the selected row.
+            Dim ObjID As ObjectId = WrkGrd.SelectedRows(0).Tag
             Dim sinAry(7) As Short
             Dim vinAry(7) As Object
 
@@ -301,8 +301,8 @@ Public Class PriManager
     Private Sub OptRun_Click(sender As Object, e As EventArgs) Handles OptRun.Click
         If WrkGrd.SelectedRows.Count = 1 Then
             '-2-Get Info For This Instance
-            Dim ActLnk As String = WrkGrd.Item("FilLnk", WrkGrd.CurrentCell.RowIndex).Value
-            Dim ActVal As String = WrkGrd.Item("LnkNam", WrkGrd.CurrentCell.RowIndex).Value
+            Dim ActLnk As String = WrkGrd.Item("FilLnk", WrkGrd.SelectedRows(0).Index).Value
+            Dim ActVal As String = WrkGrd.Item("LnkNam", WrkGrd.SelectedRows(0).Index).Value
             '-3-Make Sure Data Is Good
             Dim FulLnk As String = ActualFileName(ActLnk)
             If File.Exists(FulLnk) = False Then Exit Sub
@@ -329,6 +329,7 @@ Public Class PriManager
     End Sub
 
     Private Sub OptZom_Click(sender As Object, e As EventArgs) Handles OptZom.Click
+        If WrkGrd.CurrentCell Is Nothing Then Exit Sub
         '-2-Get Info For This Instance
         Dim ObjID As ObjectId = WrkGrd.Rows(WrkGrd.CurrentCell.RowIndex).Tag
         Using TR As Transaction = ActDbs.TransactionManager.StartTransaction
