@@ -64,6 +64,7 @@ Part2:
             ' this command.
             Dim Acd As Object = CreateObject(ComAppString(ActEdt()), "")
             Acd.Visible = False
+            Try
 
             For Each Fil As String In ModFiles
                 If IO.File.Exists(Fil) Then
@@ -78,8 +79,10 @@ Part2:
                 End If
             Next
 
-            Acd.Quit()
-            Acd = Nothing
+            Finally
+                Acd.Quit()
+                Acd = Nothing
+            End Try
 
         End If
 
