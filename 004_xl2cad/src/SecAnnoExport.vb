@@ -143,7 +143,7 @@ Public Module SecAnnoExport
                                 wks.Cell(RowNdx + 1, ColNdx + 1).Style.Alignment.SetTextRotation(CInt(ExpTbl(ColNdx, RowNdx).Tag))
                                 ' Only rotated cells that hold line breaks mark their column for
                                 ' widening.
-                                If ExpTbl(ColNdx, RowNdx).Value.ToString.Contains(vbCrLf) Then
+                                If ExpTbl(ColNdx, RowNdx).Value.ToString.Contains(vbCrLf) AndAlso Not WrapCols.Contains(ColNdx) Then
                                     WrapCols.Add(ColNdx)
                                 End If
                             End If
