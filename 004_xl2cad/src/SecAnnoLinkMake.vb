@@ -172,6 +172,7 @@ Public Class SecAnnoLinkMake
                 '
                 '   Loop Through All The Matches
                 '
+                Dim UsdCel As New List(Of String)
                 Using AcTrans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                     For Each CurLst As String In MulRecLst
                         Dim LstSpl As List(Of String) = New List(Of String)(CurLst.Split("¦"c))
@@ -206,10 +207,11 @@ Public Class SecAnnoLinkMake
                                         WasFnd = (CelTxt.ToUpper.EndsWith(tmpTxt.ToUpper))
                                 End Select
                                 '
-                                If WasFnd = True Then
+                                If WasFnd = True AndAlso Not UsdCel.Contains(CntRow.ToString & "," & CntCol.ToString) Then
                                     CelRow = CntRow
                                     CelCol = CntCol
                                     FndFlg = True
+                                    UsdCel.Add(CntRow.ToString & "," & CntCol.ToString)
                                     ' This only leaves the column loop. The check after it leaves
                                     ' the row loop, so the first match in row-major order wins.
                                     Exit For
@@ -263,7 +265,7 @@ Public Class SecAnnoLinkMake
                 '
                 xlsApp = Nothing
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
             End Try
             '
             SupExtEditor.Redraw(SupExtEditor.ActEdt, Nothing, 1)
@@ -366,14 +368,18 @@ Public Class SecAnnoLinkMake
             '
             Dim tmpNam As String = "XLTOOL_" & SupExtDateTime.DateTimeKey(Nothing)
             '
-            Dim xlsApp As Object = GetObject(, "Excel.Application")
+            Dim xlsApp As Object = Nothing
             '
             Try
+                xlsApp = GetObject(, "Excel.Application")
                 ' The name is attached to whatever is selected in Excel at this moment. If adding
-                ' it fails, the xdata below is still written with this name.
+                ' it fails, no xdata is written and the dialog is shown again.
                 xlsApp.Names.Add(tmpNam, xlsApp.Selection)
             Catch ex As Exception
-
+                xlsApp = Nothing
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
+                SupExtEditor.FormShow(SupExtEditor.ActEdt, Me, False)
+                Exit Sub
             End Try
             '
             xlsApp = Nothing
