@@ -182,7 +182,7 @@ Public Module SecAttrExpImp
                         ' against wide columns. The column AutoFit afterwards narrows them to
                         ' their contents.
                         For lIdx As Integer = 1 To CInt(lSht.UsedRange.Columns.Count())
-                            lApp.ActiveSheet.Columns(lIdx).ColumnWidth = 100
+                            lSht.UsedRange.Columns(lIdx).ColumnWidth = 100
                         Next
                         ' This replaces the user's selection, and the column AutoFit below acts on
                         ' it.
@@ -276,7 +276,7 @@ Public Module SecAttrExpImp
             Dim lRowCnt = CInt(lSel.Rows.Count())
             Dim lColCnt = CInt(lSel.Columns.Count())
             ' Start Counter
-            SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Retrieving Data", lRowCnt)
+            SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Retrieving Data", lRowCnt * lColCnt)
             ' Collect Values
             For lRow = 0 To lRowCnt - 1
                 ' Extract Each Column Value
@@ -309,7 +309,7 @@ Public Module SecAttrExpImp
                 ' Each entry runs in its own transaction, so entries already committed stay in the
                 ' drawing if a later one throws into the Catch.
                 For Each lLin In lList
-                    Dim lArr = lLin.Split("¦"c)
+                    Dim lArr = lLin.Split(New Char() {"¦"c}, 3)
                     Dim lTag = lArr(1)
                     Dim lVal = lArr(2)
                     ' A handle that does not resolve in this drawing is skipped without a message.
