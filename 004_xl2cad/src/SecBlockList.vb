@@ -18,8 +18,9 @@ Module SecBlockList
                 ' from BlockList.
                 BlkDic.Add(BlkDef.Name, BlkDef.Comments)
                 ' Blocks without a preview get no entry, and their Preview cell is left empty.
-                If BlkDef.PreviewIcon IsNot Nothing Then
-                    PrvDic.Add(BlkDef.Name, BlkDef.PreviewIcon)
+                Dim BlkIcon As Bitmap = BlkDef.PreviewIcon
+                If BlkIcon IsNot Nothing Then
+                    PrvDic.Add(BlkDef.Name, BlkIcon)
                 End If
                 NamLen = Math.Max(NamLen, BlkDef.Name.Length)
                 CmtLen = Math.Max(CmtLen, BlkDef.Comments.Length)  ' find max comment length
@@ -93,7 +94,7 @@ Module SecBlockList
                     ' Centred horizontally in the Preview cell, 2 points below its top. Size
                     ' is scaled by 0.75, pixels to points at 96 DPI, so a 32 px icon becomes
                     ' 24 pt.
-                    EXC.ActiveSheet.Shapes.AddPicture(tmpImgFile, False, True, EXC.ActiveCell.Left + EXC.ActiveCell.Width / 2 - PrvImg.Width / 2, EXC.ActiveCell.Top + 2, PrvImg.Width * 0.75, PrvImg.Height * 0.75)
+                    EXC.ActiveSheet.Shapes.AddPicture(tmpImgFile, False, True, EXC.ActiveCell.Left + EXC.ActiveCell.Width / 2 - PrvImg.Width * 0.75 / 2, EXC.ActiveCell.Top + 2, PrvImg.Width * 0.75, PrvImg.Height * 0.75)
                     ' Row height is 0.9 × the pixel height, e.g. 28.8 pt for a 32 px icon.
                     ' That fits the 24 pt picture plus its 2 pt offset.
                     EXC.ActiveCell.RowHeight = PrvImg.Height * 0.9
@@ -131,6 +132,10 @@ Module SecBlockList
                 EXC.ScreenUpdating = True
                 ExcelStop(EXC)
             End If
+            For Each Icon As Bitmap In PrvDic.Values
+                Icon.Dispose()
+            Next
+            PrvDic.Clear()
         End Try
     End Sub
     '---------------------------
