@@ -155,6 +155,7 @@ Public Class SecBlokCount
         Dim Pmr As PromptSelectionResult = ActEdt.GetSelection(SelFlt)
         If Pmr.Status = PromptStatus.OK Then
             OidLst = New List(Of ObjectId)(Pmr.Value.GetObjectIds)
+            BlkLst.Items.Clear()
             ObjRes.Text = "(" + OidLst.Count.ToString + ") Objects Selected"
             Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
                 For Each Oid As ObjectId In OidLst
