@@ -28,7 +28,7 @@ Public Class SecBlokPlace
                     ' 1.5708.
                     Dim BraVal As Double = Me.BlkRot.Text.ToDouble.ToRadians
                     Dim YlyTxt As String = Me.BlkLay.Text
-                    Dim YacVal As Integer = 0
+                    Dim YacVal As Integer = 256
                     ' A value in brackets names a header column, matched as "[" & header & "]".
                     ' Any other text is a fixed value used for every row. If no header matches,
                     ' the typed text is kept.
@@ -112,6 +112,8 @@ Public Class SecBlokPlace
                                     Exit For
                                 End If
                             Next
+                        Else
+                            YacVal = Me.BlkCol.Text.String2Index
                         End If
                         ' Attribute values come from columns whose header equals the tag name,
                         ' ignoring case. The first matching column wins. Tags with no matching
@@ -131,6 +133,7 @@ Public Class SecBlokPlace
                         Dim InsBtr As BlockTableRecord = BlockRecByName(ActDbs, BnmTxt, OpenMode.ForWrite)
                         Dim InsRef As BlockReference = AddInsert(ActSpc, InsBtr, InsPnt, BscVal, BraVal, AtbDic)
                         InsRef.ColorIndex = YacVal
+                        InsRef.Layer = YlyTxt
                     End If
                 Next
                 ' There is a single commit after all rows. An exception on any row leaves the
@@ -163,8 +166,8 @@ Public Class SecBlokPlace
                 Me.SprRow.Text = XlaSel.Rows.Count
                 Me.SprCol.Text = XlaSel.Columns.Count
                 DoEvents()
-                ' This only catches a selection of exactly 65536 rows by 256 columns.
-                If Me.SprRow.Text = "65536" And Me.SprCol.Text = "256" Then
+                ' This catches a selection that covers every row and every column of the sheet.
+                If XlaSel.Rows.Count = XlaSht.Rows.Count And XlaSel.Columns.Count = XlaSht.Columns.Count Then
                     MsgBox("Notice: Entire sheet is selected!  Select only the portion" & vbCrLf &
                            "of the sheet containing data you wish to process," & vbCrLf &
                            "then choose the checkmark button to try again.")
@@ -197,6 +200,7 @@ Public Class SecBlokPlace
                    "return to AutoCAD and choose the 'Check' button" & vbCrLf &
                    "in the upper left corner of the dialog.", MsgBoxStyle.Exclamation)
         End Try
+        Me.Cursor = Cursors.Default
         ' The lists are rebuilt on every refresh, even when reading Excel failed. In that case
         ' WrkArr keeps whatever it held before.
         Me.BlkNam.Items.Clear()
