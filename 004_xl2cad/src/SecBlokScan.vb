@@ -17,7 +17,7 @@ Public Class SecBlokScan
         Try
             Dim ProcessedBlocks As New List(Of String)
             ' Attaches to an already running Excel. If none is running, GetObject throws and the
-            ' empty Catch ends the run with nothing written.
+            ' Catch reports the error and ends the run with nothing written.
             Dim MyBook As Object = GetObject(Nothing, "Excel.Application")
             ' Excel sheet indexes start at 1. Existing sheet names are collected so that a block
             ' whose name matches a sheet appends to that sheet instead of adding a duplicate.
@@ -33,7 +33,7 @@ Public Class SecBlokScan
                 End If
                 ' No default drawing is built because ReadDwgFile fills the database. The drawing
                 ' is never opened as a document in the editor.
-                Dim BlkDat As New Database(False, True)
+                Using BlkDat As New Database(False, True)
                 Using blockTrans As Transaction = BlkDat.TransactionManager.StartTransaction
                     BlkDat.ReadDwgFile(FileName, FileShare.ReadWrite, True, "")
                     Dim blkTable As BlockTable = BlkDat.BlockTableId.GetObject(OpenMode.ForRead)
@@ -92,6 +92,7 @@ Public Class SecBlokScan
                                     ProcessedBlocks.Add(SheetName)
                                 Else
                                     NewSheet = MyBook.ActiveWorkbook.WorkSheets(SheetName)
+                                    NewSheet.Activate()
                                 End If
                                 Dim CurRow As Integer = MyBook.Selection.Row
                                 ' Add DWG ID and Block Name
@@ -145,12 +146,14 @@ NextObjID:
                         Next objId
                     Next block
                 End Using
+                End Using
 NextFile:
             Next FileName
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
-        ' Any exception goes to the empty Catch above. The run stops at the failing block, and
-        ' rows already written stay in the workbook.
+        ' Any exception goes to the Catch above, which shows its message. The run stops at the
+        ' failing block, and rows already written stay in the workbook.
         Cursor = Cursors.Default
         DoEvents()
 Finish:
