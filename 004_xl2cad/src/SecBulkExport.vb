@@ -68,6 +68,7 @@ Public Class SecBulkExport
                     '------CAD READ 
 
                     Dim ExcNam As String = Path.ChangeExtension(SupGenSystem.FileNameAppended(DrwNam, " (Attrib)", ""), ".xlsx")
+                    Try
                     Using AcaDwg As New Database(False, False)
                         Using ExcWbk As Object = New ClosedXML.Excel.XLWorkbook
                             ' The database was built without a default drawing, as ReadDwgFile
@@ -147,6 +148,9 @@ Public Class SecBulkExport
                             ExcWbk.SaveAs(ExcNam)
                         End Using
                     End Using
+                    Catch ex As Exception
+                        ErrInf = "Skipped, " & ex.Message
+                    End Try
 
                 End If
 
