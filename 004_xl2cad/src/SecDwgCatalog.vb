@@ -137,7 +137,7 @@ Public Class SecDwgCatalog
                                 ' Picture width and height are given in points, and 0.75 converts
                                 ' pixels at 96 DPI: 100x75 px becomes 75x56.25 pt. The top sits 2
                                 ' points below the cell edge.
-                                xlApp.ActiveSheet.Shapes.AddPicture(PrvFSpc, False, True, xlApp.ActiveCell.Left + (xlApp.ActiveCell.Width / 2) - (wid / 2), xlApp.ActiveCell.Top + 2, wid * 0.75, hgt * 0.75)
+                                xlApp.ActiveSheet.Shapes.AddPicture(PrvFSpc, False, True, xlApp.ActiveCell.Left + (xlApp.ActiveCell.Width / 2) - (wid * 0.75 / 2), xlApp.ActiveCell.Top + 2, wid * 0.75, hgt * 0.75)
                                 ' A 75 px image gives a 67.5 pt row, taller than the 56.25 pt
                                 ' picture plus its 2 pt offset.
                                 xlApp.ActiveCell.RowHeight = hgt * 0.9 'from pixels to points
