@@ -111,6 +111,7 @@ Partial Public Class SecLayerImport
                         ' layer.
                         LtbRcd.IsLocked = IIf(str = "Y" Or str = "L", True, False)
 
+                        str = ""
                         If LayCol.Text.StartsWith("[") Then
                             For k As Integer = 0 To kMax - 1
                                 If "[" & WrkArr(0, k) & "]" = LayCol.Text Then
