@@ -33,6 +33,7 @@ Public Module SecLayerReport
             Dim dictLayerNames As New SortedDictionary(Of String, ObjectId)
             'Open the Layer and Linetype Table
             Dim lyrTab As LayerTable = SupExtDatabase.ActDbs.LayerTableId.GetObject(OpenMode.ForRead)
+            lyrTab.GenerateUsageData()
             Dim ltpTab As LinetypeTable = SupExtDatabase.ActDbs.LinetypeTableId.GetObject(OpenMode.ForRead)
 
             'Iterate through the Layer table and add to the Dictionary
