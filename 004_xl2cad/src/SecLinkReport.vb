@@ -128,7 +128,7 @@ Public Module SecLinkReport
                             'Check the xdata
                             If Not ent.GetXDataForApplication("DSTP_XLIMPORT") Is Nothing Then
                                 'If the the xdata contains info, then ..
-                                Dim ResBfr As ResultBuffer = ent.XData
+                                Dim ResBfr As ResultBuffer = ent.GetXDataForApplication("DSTP_XLIMPORT")
                                 If Not ResBfr Is Nothing Then
                                     'Setup Counters
                                     Dim junkCounter As Integer = 0
