@@ -187,8 +187,10 @@ Public Class SecPathReplace
                 Call DoEvents()
 
                 Dim InsDwg As Integer = 0
+                Dim DwgArr(SrcLst.Items.Count - 1) As Object
+                SrcLst.Items.CopyTo(DwgArr, 0)
 
-                For Each SrcDwg As String In SrcLst.Items
+                For Each SrcDwg As String In DwgArr
 
                     'Flag for a modified drawing
                     Dim SavDwg As Boolean = False
@@ -201,6 +203,7 @@ Public Class SecPathReplace
                     ' run ends.
                     PrcFrm.Text = "Processing [" & Path.GetFileName(SrcDwg) & "]"
 
+                    Try
                     If DwgVersInt(SrcDwg) <= DwgVersMax() Then
                         ' A side database with no document, filled by ReadDwgFile, so drawings are
                         ' edited without being opened in the editor.
@@ -234,7 +237,7 @@ Public Class SecPathReplace
                                                                     ' count 1 and text compare changes only that leading
                                                                     ' match. For example, old C:\Data and new D:\Share
                                                                     ' turn c:\data\Book.xlsx into D:\Share\Book.xlsx.
-                                                                    If CurDat.ToUpper.StartsWith(PthOld.Text.ToUpper) Then
+                                                                    If PthUnderOld(CurDat) Then
                                                                         CurDat = Replace(CurDat, PthOld.Text, PthNew.Text, 1, 1, CompareMethod.Text)
                                                                     End If
                                                                 End If
@@ -284,7 +287,7 @@ Public Class SecPathReplace
                                                                             ' xdata are candidates, not only those of one
                                                                             ' application.
                                                                             If CurTyp = 1000 Then
-                                                                                If CurDat.ToUpper.StartsWith(PthOld.Text.ToUpper) Then
+                                                                                If PthUnderOld(CurDat) Then
                                                                                     CurDat = Replace(CurDat, PthOld.Text, PthNew.Text, 1, 1, CompareMethod.Text)
                                                                                 End If
                                                                             End If
@@ -314,7 +317,7 @@ Public Class SecPathReplace
                                                                             Dim CurTyp As Short = CurVal.TypeCode
                                                                             Dim CurDat As Object = CurVal.Value
                                                                             If CurTyp = 1000 Then
-                                                                                If CurDat.ToUpper.StartsWith(PthOld.Text.ToUpper) Then
+                                                                                If PthUnderOld(CurDat) Then
                                                                                     CurDat = Replace(CurDat, PthOld.Text, PthNew.Text, 1, 1, CompareMethod.Text)
                                                                                 End If
                                                                             End If
@@ -376,12 +379,15 @@ Public Class SecPathReplace
                         ' counted for progress.
                         EchoString(ActEdt, "[" & Path.GetFileName(SrcDwg) & "] Incompatible Drawing!", True)
                     End If
+                    Catch ex As System.Exception
+                        EchoString(ActEdt, "[" & Path.GetFileName(SrcDwg) & "] " & ex.Message, True)
+                    End Try
 
                     '----------------------------------------------------------------------------------------------------------
                     InsDwg = InsDwg + 1
                     ' The list is never empty here, because of the check above. CInt rounds halves
                     ' to even: 3 of 8 gives 37.5, shown as 38, and 1 of 8 gives 12.5, shown as 12.
-                    Dim ProVal As Integer = CInt((InsDwg / SrcLst.Items.Count) * 100)
+                    Dim ProVal As Integer = CInt((InsDwg / DwgArr.Length) * 100)
                     SetValue(ProBar, ProVal)
                     ProLbl.Text = ProVal.ToString & "%"
                     Call DoEvents()
@@ -402,6 +408,20 @@ Public Class SecPathReplace
 
         '======================================================================================
     End Sub
+    '======================================================================================
+    Private Function PthUnderOld(ByVal CurPth As String) As Boolean
+        '======================================================================================
+        'True when the path is the old folder itself or lies inside it (case ignored)
+        '======================================================================================
+
+        Dim OldPth As String = PthOld.Text.ToUpper
+        If CurPth.ToUpper.StartsWith(OldPth) = False Then Return False
+        If CurPth.Length = OldPth.Length OrElse OldPth.EndsWith("\") OrElse OldPth.EndsWith("/") Then Return True
+        Dim NxtChr As Char = CurPth(OldPth.Length)
+        Return NxtChr = "\"c OrElse NxtChr = "/"c
+
+        '======================================================================================
+    End Function
     '======================================================================================
     Private Sub Help_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShoHlp.Click
         '======================================================================================
