@@ -104,8 +104,8 @@ Public Class SecPropLinkMgr
 
         'Default Excel Cell Name
         If CelNam.Text = "" Then
-            ExcApp = GetObject(, "Excel.Application")
             Try   'get current Excel location
+                ExcApp = GetObject(, "Excel.Application")
                 CelNam.Text = ExcApp.ActiveCell.Name.Name
             Catch ex As Exception
                 ' ActiveCell.Name throws when the cell has no defined name. In that case a
@@ -126,6 +126,10 @@ Public Class SecPropLinkMgr
         TmpRec.XlsFil = FileName.Text
         TmpRec.XlsCel = CelNam.Text
         TmpRec.FacOpt = FactorOption.SelectedIndex
+        If Not IsNumeric(FactorValue.Text) Then
+            MsgBox("Please enter a numeric factor value.", vbExclamation, Me.Text)
+            Exit Sub
+        End If
         TmpRec.FacVal = CSng(FactorValue.Text)
 
         'Display expression value on worksheet.
@@ -234,7 +238,8 @@ Public Class SecPropLinkMgr
         TmpRec = WrkCol.Item(ExpLst.SelectedIndex)
         ' A rule has the form TYPE.PROP or TYPE(KEY).PROP. Element 0 holds the type with its
         ' optional key, and element 1 holds the property.
-        ExpArr = TmpRec.ExpRul.Split(".") 'extract ACAD object and property
+        ExpArr = {TmpRec.ExpRul.Substring(0, TmpRec.ExpRul.LastIndexOf(".")),
+                  TmpRec.ExpRul.Substring(TmpRec.ExpRul.LastIndexOf(".") + 1)} 'extract ACAD object and property
         ObjTyp = ExpArr(0)
         ObjPrp = ExpArr(1)
         ObjKey = ""
@@ -278,6 +283,10 @@ Public Class SecPropLinkMgr
         TmpRec.XlsFil = FileName.Text
         TmpRec.XlsCel = CelNam.Text
         TmpRec.FacOpt = FactorOption.SelectedIndex
+        If Not IsNumeric(FactorValue.Text) Then
+            MsgBox("Please enter a numeric factor value.", vbExclamation, Me.Text)
+            Exit Sub
+        End If
         TmpRec.FacVal = FactorValue.Text
         ' WrkData is a structure, so TmpRec holds a copy of the list entry, and the edited copy
         ' must be stored back into the list or the change is lost.
@@ -450,7 +459,7 @@ Public Class SecPropLinkMgr
                             ' as the key. Otherwise a new date-time key is generated and attached
                             ' to the entity.
                             If XdataGet(ActObj,
-                                       "DSTP_XL2CAD",
+                                       "DSAC_SRCKEY",
                                        RetTyp,
                                        RetDat) = True Then
                                 ObjKey = RetDat(1)
@@ -498,7 +507,7 @@ Public Class SecPropLinkMgr
         'Read XRecord into internal variables.
         WrkCol.Clear()
         '
-        Using ActDbs As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim ActDbs As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 Using ActDic As DBDictionary = ActTrn.GetObject(ActDbs.NamedObjectsDictionaryId,
                                                                 OpenMode.ForRead)
@@ -531,12 +540,11 @@ Public Class SecPropLinkMgr
                     End If
                 End Using
             End Using
-        End Using
     End Sub
 
     Private Sub XRecordWrite()
         'Write internal variables back to XRecord.
-        Using ActDbs As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim ActDbs As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 Using ActDic As DBDictionary = ActTrn.GetObject(ActDbs.NamedObjectsDictionaryId,
                                                                 OpenMode.ForWrite)
@@ -577,6 +585,5 @@ Public Class SecPropLinkMgr
                 End Using
                 ActTrn.Commit()
             End Using
-        End Using
     End Sub
 End Class
