@@ -74,7 +74,7 @@ Public Module SecPropLinkSupp
                 Dim PmtRes As PromptSelectionResult = SupExtEditor.ActEdt.SelectAll(FltObj)
                 If PmtRes.Status = PromptStatus.OK Then
                     Dim TtlDst As Double = 0
-                    Using SrcDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+                    Dim SrcDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
                         Using SrcTrn As Transaction = SrcDbs.TransactionManager.StartTransaction
                             For Each SrcId As ObjectId In PmtRes.Value.GetObjectIds
                                 Dim SrcEnt As Entity = SrcTrn.GetObject(SrcId, OpenMode.ForRead)
@@ -85,7 +85,6 @@ Public Module SecPropLinkSupp
                                 End Try
                             Next
                         End Using
-                    End Using
                     RetVal = TtlDst
                 End If
             ' The key is ignored. The returned value's type decides how UpdateAll formats it.
@@ -102,6 +101,7 @@ Public Module SecPropLinkSupp
                 If PmtRes.Status = PromptStatus.OK Then
                     Dim SrcIdx() As Short = Nothing
                     Dim DatArr() As Object = Nothing
+                    Using SrcTrn As Transaction = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction
                     For Each SrcId As ObjectId In PmtRes.Value.GetObjectIds
                         Dim SrcEnt As Entity = SrcId.GetObject(OpenMode.ForRead)
                         If XdataGet(SrcEnt, "DSAC_SRCKEY", SrcIdx, DatArr) Then
@@ -121,6 +121,7 @@ Public Module SecPropLinkSupp
                             End Select
                         End If
                     Next
+                    End Using
                 End If
         End Select
         Return RetVal
@@ -137,7 +138,8 @@ Public Module SecPropLinkSupp
         '~ Retrieve Loop Data from Dictionary
         '---------------------------------------------
 
-        Using ActDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+        WrkCol.Clear()
+        Dim ActDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction()
                 Using ActDic As DBDictionary = ActTrn.GetObject(ActDbs.NamedObjectsDictionaryId, OpenMode.ForRead)
                     If ActDic.Contains(DicNam) Then
@@ -175,7 +177,6 @@ Public Module SecPropLinkSupp
                     End If
                 End Using
             End Using
-        End Using
 
         If WrkCol.Count > 0 Then
 
@@ -214,7 +215,7 @@ Public Module SecPropLinkSupp
                         ValStr = Format(ValObj, "0.000000000000000")
                     Case VariantType.Boolean
                         '* NO CODE *
-                    Case VariantType.Integer, VariantType.Long
+                    Case VariantType.Short, VariantType.Integer, VariantType.Long
                         ValStr = Format(ValObj, "0")
                     Case VariantType.String
                         ValStr = CStr(ValObj)
