@@ -304,7 +304,7 @@ Public Class SecPropLinkUpd
 
         WrkCol.Clear()
 
-        Using AcaDbs As Database = DocumentManager.MdiActiveDocument.Database
+        Dim AcaDbs As Database = DocumentManager.MdiActiveDocument.Database
 
             Using AcaTrn As Transaction = AcaDbs.TransactionManager.StartTransaction
 
@@ -350,8 +350,6 @@ Public Class SecPropLinkUpd
                 End Using
 
             End Using
-
-        End Using
 
     End Sub
 
