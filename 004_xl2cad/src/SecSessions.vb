@@ -15,6 +15,7 @@ Friend Module SecSessions
                 SubPss.Kill()
                 KilCtr += 1
             End If
+            SubPss.Dispose()
         Next
         SupExtEditor.ActEdt.EchoString("DS> Terminated (" & KilCtr & ") Untitled Excel Sessions", True)
     End Sub
@@ -29,6 +30,7 @@ Friend Module SecSessions
 
         For Each SubPss As Diagnostics.Process In Diagnostics.Process.GetProcessesByName("EXCEL")
             PssLst.Add("{" & SubPss.Id.ToString & "} " & SubPss.MainWindowTitle)
+            SubPss.Dispose()
         Next
 
         If PssLst.Count > 0 Then
@@ -37,6 +39,7 @@ Friend Module SecSessions
                 For Each VarStr As String In New List(Of String)(SelTmp.Split(CChar("¦")))
                     Dim XlsPss As Diagnostics.Process = Diagnostics.Process.GetProcessById(VarStr.Extract("{", "}").ToInteger)
                     XlsPss.CloseMainWindow()
+                    XlsPss.Dispose()
                 Next
             End If
         Else
