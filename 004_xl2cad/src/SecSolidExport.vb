@@ -1,4 +1,5 @@
 Imports System.Data
+Imports System.Globalization
 Imports System.IO
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.ApplicationServices
@@ -52,14 +53,14 @@ Public Module SecSolidExport
                     DstRow(0) = CStr(SolObj.ObjectId.Handle.Value)
                     DstRow(1) = CInt(SolObj.NumChanges)
                     DstRow(2) = CDbl(SolObj.Area)
-                    ' Points are written as X,Y,Z with three decimals. N3 also adds the current
-                    ' culture's group separator, so 1234.5 becomes "1,234.500" under en-US.
-                    DstRow(3) = CStr(SolObj.MassProperties.Centroid.X.ToString("N3") & "," & SolObj.MassProperties.Centroid.Y.ToString("N3") & "," & SolObj.MassProperties.Centroid.Z.ToString("N3"))
-                    DstRow(4) = CStr(SolObj.MassProperties.Extents.MinPoint.X.ToString("N3") & "," & SolObj.MassProperties.Extents.MinPoint.Y.ToString("N3") & "," & SolObj.MassProperties.Extents.MinPoint.Z.ToString("N3"))
-                    DstRow(5) = CStr(SolObj.MassProperties.Extents.MaxPoint.X.ToString("N3") & "," & SolObj.MassProperties.Extents.MaxPoint.Y.ToString("N3") & "," & SolObj.MassProperties.Extents.MaxPoint.Z.ToString("N3"))
-                    DstRow(6) = CStr(SolObj.MassProperties.MomentsOfIntertia.X.ToString("N3") & "," & SolObj.MassProperties.MomentsOfIntertia.Y.ToString("N3") & "," & SolObj.MassProperties.MomentsOfIntertia.Z.ToString("N3"))
-                    DstRow(7) = CStr(SolObj.MassProperties.ProductsOfIntertia.X.ToString("N3") & "," & SolObj.MassProperties.ProductsOfIntertia.Y.ToString("N3") & "," & SolObj.MassProperties.ProductsOfIntertia.Z.ToString("N3"))
-                    DstRow(8) = CStr(SolObj.MassProperties.RadiiOfGyration.X.ToString("N3") & "," & SolObj.MassProperties.RadiiOfGyration.Y.ToString("N3") & "," & SolObj.MassProperties.RadiiOfGyration.Z.ToString("N3"))
+                    ' Points are written as X,Y,Z with three decimals. A point is the decimal
+                    ' mark and there is no group separator, so 1234.5 becomes "1234.500".
+                    DstRow(3) = CStr(SolObj.MassProperties.Centroid.X.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.Centroid.Y.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.Centroid.Z.ToString("F3", CultureInfo.InvariantCulture))
+                    DstRow(4) = CStr(SolObj.MassProperties.Extents.MinPoint.X.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.Extents.MinPoint.Y.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.Extents.MinPoint.Z.ToString("F3", CultureInfo.InvariantCulture))
+                    DstRow(5) = CStr(SolObj.MassProperties.Extents.MaxPoint.X.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.Extents.MaxPoint.Y.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.Extents.MaxPoint.Z.ToString("F3", CultureInfo.InvariantCulture))
+                    DstRow(6) = CStr(SolObj.MassProperties.MomentsOfIntertia.X.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.MomentsOfIntertia.Y.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.MomentsOfIntertia.Z.ToString("F3", CultureInfo.InvariantCulture))
+                    DstRow(7) = CStr(SolObj.MassProperties.ProductsOfIntertia.X.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.ProductsOfIntertia.Y.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.ProductsOfIntertia.Z.ToString("F3", CultureInfo.InvariantCulture))
+                    DstRow(8) = CStr(SolObj.MassProperties.RadiiOfGyration.X.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.RadiiOfGyration.Y.ToString("F3", CultureInfo.InvariantCulture) & "," & SolObj.MassProperties.RadiiOfGyration.Z.ToString("F3", CultureInfo.InvariantCulture))
                     DstRow(9) = CDbl(SolObj.MassProperties.Volume)
 
                 Next
