@@ -15,6 +15,7 @@ Public Class SecTableExport
         ' An empty list only shows a message and leaves the form open.
         If PrcGrd.Rows.Count > 0 Then
             Me.Cursor = Cursors.WaitCursor : DoEvents()
+            Accept.Enabled = False : AddClr.Enabled = False
             ProgressInit(ActEdt, "Processing:", PrcGrd.Rows.Count)
             For Itm As Integer = 0 To PrcGrd.Rows.Count - 1
                 Dim Res As String = ""
@@ -25,7 +26,7 @@ Public Class SecTableExport
                 Dim PrcNam As String = PrcGrd.Rows(Itm).Cells(0).Value
                 If Not System.IO.File.Exists(PrcNam) Then
                     Res = "Skipped, Drawing File Missing!"
-                ElseIf System.IO.File.Exists(Replace(PrcNam.ToLower, "dwg", "dwl")) Then
+                ElseIf System.IO.File.Exists(System.IO.Path.ChangeExtension(PrcNam, ".dwl")) Then
                     Res = "Skipped, Drawing Lock Found!"
                 ElseIf (System.IO.File.GetAttributes(PrcNam) And System.IO.FileAttributes.ReadOnly) _
                     = System.IO.FileAttributes.ReadOnly Then
@@ -106,6 +107,7 @@ Public Class SecTableExport
                 ProgressBump(ActEdt)
             Next
             Me.Cursor = Cursors.Default : DoEvents()
+            Accept.Enabled = True : AddClr.Enabled = True
             ProgressStop(ActEdt)
             Me.Close()
         Else
@@ -150,6 +152,7 @@ Public Class SecTableExport
             Else
                 Me.Cursor = Cursors.WaitCursor : DoEvents()
                 Dim mainDirectory As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(Fol2Add)
+                Drw2Add = Directory.GetFiles(Fol2Add, "*.dwg", SearchOption.TopDirectoryOnly)
                 ' A subfolder's attributes must equal one of these values exactly. Any other
                 ' combination skips that subfolder and everything below it.
                 Dim ValAtr As List(Of Integer) = _
@@ -161,8 +164,8 @@ Public Class SecTableExport
                         ' their attributes are.
                         Dim PrcFil As String() = Directory.GetFiles(subDirectory.FullName, "*.dwg", SearchOption.AllDirectories)
                         Dim TmpLst As New List(Of String)
-                        ' Drw2Add stays Nothing until the first matching subfolder, so the merge
-                        ' checks it first.
+                        ' Drw2Add already holds the chosen folder's own drawings, and the merge
+                        ' still checks it first.
                         If Drw2Add IsNot Nothing Then TmpLst.AddRange(Drw2Add)
                         TmpLst.AddRange(PrcFil)
                         Drw2Add = TmpLst.ToArray
@@ -170,7 +173,7 @@ Public Class SecTableExport
                 Next
                 Me.Cursor = Cursors.Default : DoEvents()
             End If
-            ' Drw2Add is still Nothing when no subfolder matched.
+            ' Drw2Add is checked before use.
             If Drw2Add IsNot Nothing Then
                 For Each FilNam As String In Drw2Add
                     Add2Grid(FilNam)
