@@ -68,6 +68,9 @@ Public Class SortedPointList
     Public Function IndexOf(ByVal FndPnt As AcGe.Point3d) As Integer
         ' BinarySearch only works if the list is sorted by this same XY order, which Audit does.
         ' Any negative result means not found.
+        If _DatMod Then
+            Audit()
+        End If
         Return _DatLst.BinarySearch(FndPnt, New Compare3dByXY())
     End Function
 
