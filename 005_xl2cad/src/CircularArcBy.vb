@@ -116,9 +116,9 @@ Public Module CircularArcBy
         If ChkVal > 0 Then
             Dim IntAng, ArcAng, RadVal, RadLen As Double
             ArcAng = SupGenMath.Angle3P(RsltInt, ChdBeg, ChdEnd, True)
-            ' ArcAng is used as the included angle, folded into 0..180 before the same radius and
-            ' sagitta steps as ChordBulge.
-            ArcAng = IIf(ArcAng > 180, ArcAng - 180, ArcAng)
+            ' The angle at the PI is turned into the included angle (its supplement), within 0..180,
+            ' before the same radius and sagitta steps as ChordBulge.
+            ArcAng = IIf(ArcAng > 180, ArcAng - 180, 180 - ArcAng)
             IntAng = SupGenDouble.ToRadians(ArcAng)
             RadLen = ChdLen / (2 * Math.Sin(IntAng / 2))
             RadVal = RadLen * (1 - Math.Cos(IntAng / 2))
