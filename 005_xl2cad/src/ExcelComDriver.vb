@@ -20,9 +20,11 @@ Public Class ExcelComDriver : Implements IDisposable
             Catch ex As Exception ' Launch a New Session 
                 _ExlApp = CreateObject("Excel.Application")
                 _ExlApp.Visible = ShoVis
+                _ExlOpn = True
             End Try
-            ' Mode 1 returns here and leaves _ExlOpn False, so Dispose never quits a session that
-            ' was reclaimed or launched this way.
+            ' Mode 1 returns here. Dispose quits a session launched this way unless ExcelOpened is
+            ' set False, and never one that was reclaimed.
+            _ExlVis = ShoVis
             Exit Sub ' !!!
         End If
         Try
@@ -124,7 +126,8 @@ Public Class ExcelComDriver : Implements IDisposable
         AppActivate(_ExlApp.Caption)
     End Sub
     Public Function FileClose() As Boolean
-        _ExlApp.Workbooks.Close(False)
+        _ExlApp.Workbooks.Close()
+        Return True
     End Function
     Public Function FileName() As String ' Active Workbook 
         Return _ExlApp.ActiveWorkbook.FullName
@@ -239,7 +242,7 @@ Public Class ExcelComDriver : Implements IDisposable
         ' Columns are widened first so row heights are fitted to unwrapped text, then columns are
         ' shrunk to fit.
         For ColInd = 1 To _ExlApp.ActiveSheet.UsedRange.Columns.Count
-            _ExlApp.ActiveSheet.Columns(ColInd).ColumnWidth = 100
+            _ExlApp.ActiveSheet.UsedRange.Columns(ColInd).ColumnWidth = 100
         Next
         _ExlApp.ActiveSheet.UsedRange.Select()
         _ExlApp.ActiveSheet.UsedRange.Rows.AutoFit()
@@ -280,6 +283,7 @@ Public Class ExcelComDriver : Implements IDisposable
             RowInd = RowInd + 1
         Next
         AutoFit()
+        Return True
     End Function
     Public Function RangeToFile(UseScl As Single) As String
 
