@@ -34,7 +34,9 @@ Public Class PriDwgUpdate
             If Not IncSub.Checked Then
                 arrFiles = Directory.GetFiles(strSlctPath, "*.dwg", SearchOption.TopDirectoryOnly)
             Else
-                arrFiles = Directory.GetFiles(strSlctPath, "*.dwg", SearchOption.AllDirectories)
+                Dim lstFiles As New List(Of String)
+                AddDwgFiles(strSlctPath, lstFiles)
+                arrFiles = lstFiles.ToArray()
             End If
             For Each Dwg As String In arrFiles
                 If Not SrcLst.Items.Contains(Dwg) Then
@@ -42,6 +44,15 @@ Public Class PriDwgUpdate
                 End If
             Next
         End If
+    End Sub
+    Private Sub AddDwgFiles(ByVal strPath As String, ByVal lstFiles As List(Of String))
+        Try
+            lstFiles.AddRange(Directory.GetFiles(strPath, "*.dwg", SearchOption.TopDirectoryOnly))
+            For Each strDir As String In Directory.GetDirectories(strPath)
+                AddDwgFiles(strDir, lstFiles)
+            Next
+        Catch ex As UnauthorizedAccessException
+        End Try
     End Sub
     Private Sub AddSavList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SavLst.Click
         Dim Dailog As New SaveFileDialog()
@@ -104,7 +115,9 @@ Public Class PriDwgUpdate
             DoEvents()
             Dim intCount1, intCount2 As Integer
             intCount1 = 0
-            For Each DwgName As String In SrcLst.Items
+            Dim arrDwgs(SrcLst.Items.Count - 1) As String
+            SrcLst.Items.CopyTo(arrDwgs, 0)
+            For Each DwgName As String In arrDwgs
                 Dim Scanned As Boolean = False
                 ' Stop is only checked here, between drawings. A drawing that has started scanning
                 ' is always finished first.
@@ -113,6 +126,7 @@ Public Class PriDwgUpdate
                 ' Drawings newer than the highest version this host can read are not opened. They
                 ' are only reported as incompatible.
                 If DwgVersInt(DwgName) <= DwgVersMax() Then
+                    Try
                     Using DwgObj As New Database(False, True)
                         Using DwgTrans As Transaction = DwgObj.TransactionManager.StartTransaction
                             ' FileShare.ReadWrite lets the file be read while another program
@@ -178,6 +192,9 @@ Public Class PriDwgUpdate
                             End Using
                         End Using
                     End Using
+                    Catch
+                        EchoString(ActEdt(), "[" & Path.GetFileName(DwgName) & "] Unreadable Drawing!", True)
+                    End Try
                 Else
                     EchoString(ActEdt(), "[" & Path.GetFileName(DwgName) & "] Incompatible Drawing!", True)
                 End If
@@ -188,7 +205,7 @@ Public Class PriDwgUpdate
                 intCount1 += 1
                 ' The division is done in floating point, then rounded into an Integer. For
                 ' example, 1 of 3 gives 33 and 2 of 3 gives 67.
-                intCount2 = (intCount1 / SrcLst.Items.Count) * 100
+                intCount2 = (intCount1 / arrDwgs.Length) * 100
                 ProBar.Value = intCount2
                 ProLbl.Text = intCount2.ToString & "%"
                 DoEvents()
@@ -265,8 +282,12 @@ Public Class PriDwgUpdate
                 If ResLst.GetItemChecked(IrtCnt) Then
                     Dim strPath As String = ResLst.Items(IrtCnt)
                     PrcFrm.Text = "Processing [" & strPath & "]"
-                    Dim AcadDocm As Object = AcadApp.Documents.Open(strPath)
-                    AcadDocm.Close(True)
+                    Try
+                        Dim AcadDocm As Object = AcadApp.Documents.Open(strPath)
+                        AcadDocm.Close(True)
+                    Catch
+                        EchoString(ActEdt(), "[" & Path.GetFileName(strPath) & "] Update Failed!", True)
+                    End Try
                 End If
                 ' Unchecked rows also advance the progress, so the bar reaches 100 at the last
                 ' row.
