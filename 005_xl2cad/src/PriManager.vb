@@ -305,7 +305,7 @@ Public Class PriManager
 
     If WrkGrd.SelectedRows.Count = 1 Then
       BlkInf = ""
-      InsIdb = CType(WrkGrd.Rows(WrkGrd.CurrentCell.RowIndex).Tag, ObjectId)
+      InsIdb = CType(WrkGrd.SelectedRows(0).Tag, ObjectId)
       ReDim AryTyp(7)
       ReDim AryVal(7)
       Using InfStx As Transaction = ActDbs.TransactionManager.StartTransaction
@@ -343,8 +343,8 @@ Public Class PriManager
       Dim SprFil As String
       Dim LnkTab As String
       Dim DocFul As String
-      SprFil = CStr(WrkGrd.Item("FilLnk", WrkGrd.CurrentCell.RowIndex).Value)
-      LnkTab = CStr(WrkGrd.Item("LnkNam", WrkGrd.CurrentCell.RowIndex).Value)
+      SprFil = CStr(WrkGrd.Item("FilLnk", WrkGrd.SelectedRows(0).Index).Value)
+      LnkTab = CStr(WrkGrd.Item("LnkNam", WrkGrd.SelectedRows(0).Index).Value)
       DocFul = ActualFileName(SprFil)
       If File.Exists(DocFul) Then
         ' "ActiveX" opens the workbook through Excel and shows the linked range, and "Direct"
