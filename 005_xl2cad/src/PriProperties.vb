@@ -58,7 +58,6 @@ Public Class PriProperties
             '
         Else
             MsgBox("Designated File Does Not Exist! ", MsgBoxStyle.Exclamation, "XL2CAD Error")
-            AppPrcLst.Clear()
         End If
     End Sub
     Private Sub Cancel_Click(sender As Object, e As EventArgs) Handles Cancel.Click
