@@ -417,8 +417,11 @@ Module PriSupport
                         For ColSpn As Integer = 1 To CelObj.ColSpn
                             ' RowPos and ColPos in the cells are 1-based, while ColWid and RowHgt
                             ' are zero-based lists, hence the -2. For example, a cell in column 3
-                            ' spanning 2 columns sums ColWid(2) + ColWid(3).
-                            CelExtWid = CelExtWid + TblDat.ColWid.Item(ColCnt + ColSpn - 2)
+                            ' spanning 2 columns sums ColWid(2) + ColWid(3). Columns spanned beyond
+                            ' the last column of the range add no width, as rows do below.
+                            If (ColCnt + ColSpn - 2) < TblDat.ColWid.Count Then
+                                CelExtWid = CelExtWid + TblDat.ColWid.Item(ColCnt + ColSpn - 2)
+                            End If
                         Next
 
                         Dim CelExtHgt As Double = 0
@@ -548,7 +551,7 @@ Module PriSupport
                                     ' gets no fill at all.
                                     If HatPat.IsValid Then
 
-                                        Dim HatObj As Hatch = SupExtBlockRec.AddHatch(BlkTabRec, FilCol, HatPat, HatSca, HatAng, HatAss, False)
+                                        Dim HatObj As Hatch = SupExtBlockRec.AddHatch(BlkTabRec, FilCol, HatPat, HatSca, SupGenMath.Deg2Rad(HatAng), HatAss, False)
                                         BkgExt.AddExtents(HatObj.GeometricExtents)
 
                                         HatObj.EvaluateHatch(False)
@@ -673,7 +676,7 @@ Module PriSupport
                                     TxtWid = CelExtWid - ValBak
                                     TxtHgt = CelExtHgt * 0.5
                                 Case 7
-                                    TxtWid = 0
+                                    TxtWid = ValBak
                                     TxtHgt = CelExtHgt - ValBak
                                 Case 8
                                     TxtWid = CelExtWid * 0.5
@@ -915,6 +918,7 @@ Module PriSupport
                                                         PliObj1.SetPointAt(0, p10)
                                                         PliDel.Add(PliCnt2)
                                                     ElseIf p00.Equals(p10) Then
+                                                        If p00.GetDistanceTo(p11) > p00.GetDistanceTo(p01) Then PliObj1.SetPointAt(1, p11)
                                                         PliDel.Add(PliCnt2)
                                                     End If
                                                 End If
