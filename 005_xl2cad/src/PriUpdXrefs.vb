@@ -56,6 +56,7 @@ Module PriUpdXrefs
             ' path was found.
             Dim xlApp As Object = CreateObject(SupExtEditor.ComAppString(SupExtEditor.ActEdt), "")
             xlApp.Visible = False
+            Try
             For Each strPth As String In colStr
                 ' A missing file is reported and skipped, and the loop goes on to the next path.
                 If System.IO.File.Exists(strPth) = True Then
@@ -71,8 +72,10 @@ Module PriUpdXrefs
                     SupGenSystem.DoEvents()
                 End If
             Next
+            Finally
             xlApp.Quit()
             xlApp = Nothing
+            End Try
         End If
 
     End Sub
