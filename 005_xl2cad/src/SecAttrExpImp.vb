@@ -46,9 +46,11 @@ Public Module SecAttrExpImp
                     MyTrs.Commit()
                 End Using
                 If Not HitOne Then
-                    Dim ExcObj As Object = GetObject(, "Excel.Application")
-                    Dim ActShe As Object = ExcObj.ActiveSheet : Dim ActSel As Object = ExcObj.Selection
+                    Dim ExcObj As Object = Nothing
+                    Dim ActShe As Object = Nothing : Dim ActSel As Object = Nothing
                     Try
+                        ExcObj = GetObject(, "Excel.Application")
+                        ActShe = ExcObj.ActiveSheet : ActSel = ExcObj.Selection
                         ' The sheet takes the block name; a name Excel rejects raises and ends in
                         ' the Catch message.
                         ActShe.Name = BlkHit
@@ -75,7 +77,9 @@ Public Module SecAttrExpImp
                                         ' no comment, so Recall ignores it.
                                         ExcObj.Cells(StrRow + Yax + BumOfs, StrCol + Xax).Activate : ExcObj.ActiveCell.Value = AtrDat(AtrLst.Item(Xax))
                                         ' The "handle¦tag" comment is the only link back to the
-                                        ' drawing; Highlight and Recall both parse it.
+                                        ' drawing; Highlight and Recall both parse it. A comment
+                                        ' left by an earlier export is replaced.
+                                        If ExcObj.ActiveCell.Comment IsNot Nothing Then ExcObj.ActiveCell.Comment.Delete()
                                         ExcObj.ActiveCell.AddComment(SupExtObjectId.HandleString(NodRec.NodOid) & "¦" & AtrLst.Item(Xax))
                                     End If
                                 Next
@@ -83,12 +87,12 @@ Public Module SecAttrExpImp
                             MyTrs.Commit()
                         End Using
                         'autofit columns
-                        For Xax As Integer = 1 To ActShe.UsedRange.Columns.Count : ExcObj.ActiveSheet.Columns(Xax).ColumnWidth = 100 : Next
+                        For Xax As Integer = 1 To ActShe.UsedRange.Columns.Count : ActShe.UsedRange.Columns(Xax).ColumnWidth = 100 : Next
                         ExcObj.ActiveSheet.UsedRange.Select : ExcObj.ActiveSheet.UsedRange.Rows.AutoFit : ExcObj.Selection.Columns.AutoFit
                     Catch ex As Exception
                         MsgBox("Excel Does Not Appear Ready", vbOKOnly + vbExclamation, "XL2CAD Block Export")
                     Finally
-                        ExcObj.DisplayAlerts = True : ExcObj.Interactive = True : ExcObj.Calculation = -4105 : ExcObj.ScreenUpdating = True
+                        If ExcObj IsNot Nothing Then ExcObj.DisplayAlerts = True : ExcObj.Interactive = True : ExcObj.Calculation = -4105 : ExcObj.ScreenUpdating = True
                         ActSel = Nothing : ActShe = Nothing : ExcObj = Nothing
                     End Try
                 Else
@@ -131,7 +135,7 @@ Public Module SecAttrExpImp
             Dim UpdLst As New List(Of String)
             Dim ExcObj As Object = GetObject(, "Excel.Application") : Dim ActShe As Object = ExcObj.ActiveSheet : Dim ActSel As Object = ExcObj.Selection
             Dim SelRow As Integer = ActSel.Rows.Count : Dim SelCol As Integer = ActSel.Columns.Count
-            SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Retrieving Data", SelRow)
+            SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Retrieving Data", SelRow * SelCol)
             Dim ValStr As String : Dim CmtObj As Object : Dim CmtStr As String : Dim CelObj As Object
             For X As Integer = 0 To SelRow - 1
                 For Y As Integer = 0 To SelCol - 1
@@ -155,7 +159,7 @@ Public Module SecAttrExpImp
             If UpdLst.Count > 0 Then
                 SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Updating Inserts", UpdLst.Count)
                 For Each UpdStr In UpdLst
-                    Dim SplStr() As String = UpdStr.Split("¦")
+                    Dim SplStr() As String = UpdStr.Split(New Char() {"¦"c}, 3)
                     Dim UpdAtr As String = SplStr(1) : Dim UpdVal As String = SplStr(2)
                     Dim UpdOid As ObjectId = SupExtObjectId.ObjMix2Oid(SplStr(0))
                     If UpdOid.IsValid Then
