@@ -24,7 +24,8 @@ Module SecBlockList
                 Dim tmpBtr As BlockTableRecord = BlockRecByName(ActDbs, BlockName, OpenMode.ForRead)
                 ' Add throws on a repeated name, and this loop runs outside the Try.
                 BlockTmp.Add(tmpBtr.Name, tmpBtr.Comments)
-                If tmpBtr.PreviewIcon IsNot Nothing Then BlockTmp_preViewIcon.Add(tmpBtr.Name, tmpBtr.PreviewIcon)
+                Dim tmpIcon As Bitmap = tmpBtr.PreviewIcon
+                If tmpIcon IsNot Nothing Then BlockTmp_preViewIcon.Add(tmpBtr.Name, tmpIcon)
                 maxLength = Math.Max(maxLength, tmpBtr.Name.Length)
                 maxLength_s = Math.Max(maxLength_s, tmpBtr.Comments.Length)
             Next
@@ -34,13 +35,15 @@ Module SecBlockList
 
         '******* Write to Excel
         Dim XlObj As Object = Nothing
+        Dim savedCalc As Object = Nothing
         Try
             XlObj = ExcelStart()
             ' Output starts at the selected cell: al holds its row and Drow its column.
             al = CInt(XlObj.Selection.Row)
             Drow = CInt(XlObj.Selection.Column)
-            ' Calculation is set to manual here, and the Finally block always sets it back to
-            ' automatic, whatever the mode was before.
+            ' The current calculation mode is saved and set to manual here, and the Finally
+            ' block restores the saved mode.
+            savedCalc = XlObj.Calculation
             XlObj.Calculation = -4135
             XlObj.ScreenUpdating = False
             XlObj.Interactive = False
@@ -79,8 +82,9 @@ Module SecBlockList
                 .NumberFormat = "@"
                 .Font.Bold = True
                 .Value = "Comment"
-                ' If every comment is empty, the width is 0 and the column is hidden.
-                .ColumnWidth = maxLength_s
+                ' The width is at least the header length, so the column stays visible when every
+                ' comment is empty.
+                .ColumnWidth = Math.Max(maxLength_s, "Comment".Length)
                 .VerticalAlignment = -4160
             End With
 
@@ -103,7 +107,7 @@ Module SecBlockList
                     ' Size is scaled by 0.75 to turn pixels into points, so a 32-pixel icon is
                     ' placed as 24 points. The picture is embedded rather than linked, so
                     ' overwriting the temp file for the next block does not change it.
-                    XlObj.ActiveSheet.Shapes.AddPicture(fileName, False, True, XlObj.ActiveCell.Left + XlObj.ActiveCell.Width / 2 - template.Width / 2, XlObj.ActiveCell.Top + 2, template.Width * 0.75, template.Height * 0.75)
+                    XlObj.ActiveSheet.Shapes.AddPicture(fileName, False, True, XlObj.ActiveCell.Left + XlObj.ActiveCell.Width / 2 - template.Width * 0.75 / 2, XlObj.ActiveCell.Top + 2, template.Width * 0.75, template.Height * 0.75)
 
 
                     ' The row is set to 0.9 of the pixel height. A 32-pixel icon gives a
@@ -142,11 +146,16 @@ Module SecBlockList
         Catch ex As System.Exception
             Call EchoString(ActEdt, ex.ToString, True)
         Finally
-            XlObj.DisplayAlerts = True
-            XlObj.Interactive = True
-            XlObj.Calculation = -4105
-            XlObj.ScreenUpdating = True
-            ExcelStop(XlObj)
+            If XlObj IsNot Nothing Then
+                XlObj.DisplayAlerts = True
+                XlObj.Interactive = True
+                If savedCalc IsNot Nothing Then XlObj.Calculation = savedCalc
+                XlObj.ScreenUpdating = True
+                ExcelStop(XlObj)
+            End If
+            For Each bmp As Bitmap In BlockTmp_preViewIcon.Values
+                bmp.Dispose()
+            Next
 
         End Try
 
