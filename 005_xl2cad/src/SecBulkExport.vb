@@ -41,6 +41,7 @@ Public Class SecBulkExport
                     Msg = "Skipped, Drawing Version Higher!"
                 End If
                 '
+                Try
                 If Msg.Length = 0 Then
                     Dim CntAll As Integer = 0
                     Dim CntBlk As Integer = 0
@@ -85,14 +86,13 @@ Public Class SecBulkExport
                                             CntBlk += 1
                                             For Each Oid As ObjectId In Bid
                                                 Dim Bre As BlockReference = Oid.GetObject(OpenMode.ForWrite)
-                                                Wks.Cell(CntBlk, 1).Value = Bre.Position.X
-                                                Wks.Cell(CntBlk, 2).Value = Bre.Position.Y
-                                                Wks.Cell(CntBlk, 3).Value = Bre.Position.Z
                                                 CntAtt = 4
                                                 Dim Dic As Dictionary(Of String, String) = GetAttributes(Bre)
-                                                ' Only inserts that carry attributes move on to the
-                                                ' next row.
+                                                ' Only inserts that carry attributes get a row.
                                                 If Bre.AttributeCollection.Count > 0 Then
+                                                    Wks.Cell(CntBlk, 1).Value = Bre.Position.X
+                                                    Wks.Cell(CntBlk, 2).Value = Bre.Position.Y
+                                                    Wks.Cell(CntBlk, 3).Value = Bre.Position.Z
                                                     For Each Att As String In Col
                                                         Dim Val As String = ""
                                                         ' A tag missing from this insert leaves an empty
@@ -118,6 +118,9 @@ Public Class SecBulkExport
                         End Using
                     End Using
                 End If
+                Catch Ex As System.Exception
+                    Msg = "Error, " & Ex.Message
+                End Try
                 '
                 PrcGrd.Rows(D).Cells(1).Value = Msg
                 ' This runs for skipped rows too, so the count reaches the total set in
@@ -162,6 +165,7 @@ Public Class SecBulkExport
             Else
                 Me.Cursor = Cursors.WaitCursor : DoEvents()
                 Dim Dir As New DirectoryInfo(BFS)
+                FLS = IO.Directory.GetFiles(BFS, "*.dwg", SearchOption.TopDirectoryOnly)
                 ' These are exact FileAttributes sums: 16 Directory, 17 plus ReadOnly, 48 plus
                 ' Archive, and 8192 NotContentIndexed combined with Directory, Hidden (2) or
                 ' Archive (32).
