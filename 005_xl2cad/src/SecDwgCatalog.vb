@@ -30,6 +30,7 @@ Public Class SecDwgCatalog
 
             ' Get The Excel Object
             Dim oSht As Object = Nothing
+            Dim Prg As Boolean = False
             ' Any exception is echoed to the editor, the Excel object is still released in
             ' Finally, and the dialog closes either way.
             Try
@@ -47,7 +48,7 @@ Public Class SecDwgCatalog
                 ' With calculation set to manual (-4135, xlCalculationManual) and screen updating,
                 ' interaction and alerts off, the per-cell writes below run without recalculating
                 ' or redrawing. Automatic calculation comes back further down, on the success
-                ' path.
+                ' path, and in the Catch block when an exception occurs.
                 oSht.ScreenUpdating = False
                 oSht.Interactive = False
                 oSht.DisplayAlerts = False
@@ -175,6 +176,7 @@ Public Class SecDwgCatalog
 
                 ' Setup And Start The Progress Box
                 ProgressInit(ActEdt(), "Processing: ", Cnt)
+                Prg = True
 
                 ' Write All The Rows To The Excel Sheet
                 Dim k As Integer, Nam As String, Dir As String, Fil As String
@@ -235,7 +237,7 @@ Public Class SecDwgCatalog
 
                                 ' Add The Image To The Spreadsheet
                                 oSht.ActiveSheet.Shapes.AddPicture(Fln, False, True,
-                                    oSht.ActiveCell.Left + (oSht.ActiveCell.Width / 2) - (Wth / 2),
+                                    oSht.ActiveCell.Left + (oSht.ActiveCell.Width / 2) - (Wth * 0.75 / 2),
                                     oSht.ActiveCell.Top + 2, (Wth * 0.75), (Hit * 0.75))
 
                                 ' Size The Row To Fit The Image
@@ -345,6 +347,13 @@ Public Class SecDwgCatalog
 
             Catch ex As Exception
                 EchoString(ActEdt(), ex.ToString, True)
+                If (Prg) Then ProgressStop(ActEdt())
+                If Not (oSht Is Nothing) Then
+                    oSht.DisplayAlerts = True
+                    oSht.Interactive = True
+                    oSht.Calculation = -4105
+                    oSht.ScreenUpdating = True
+                End If
             Finally
                 ' Discard The Object
                 ExcelStop(oSht)
