@@ -38,6 +38,7 @@ Public Class SecLayerImport
         ' dialog stays open.
         If UBound(WrkArr) > 0 Then
             ProgressInit(ActEdt(), "Processing:", RowCnt)
+            Try
             Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim acLyrTbl As LayerTable = ActDbs.LayerTableId.GetObject(OpenMode.ForWrite)
                 ' Starts at 1 so the header row is never turned into a layer.
@@ -114,6 +115,7 @@ Public Class SecLayerImport
                         ' Empty cells are passed over here, so a blank colour cell does not reset
                         ' the colour.
                         If LayCol.Text.StartsWith("[") Then
+                            strTmp = ""
                             For j = 0 To ColCnt - 1
                                 If "[" & WrkArr(0, j) & "]" = LayCol.Text Then
                                     If WrkArr(i, j) <> "" Then
@@ -274,7 +276,9 @@ Public Class SecLayerImport
                 ' transaction and discards all rows.
                 ActTrn.Commit()
             End Using
-            ProgressStop(ActEdt)
+            Finally
+                ProgressStop(ActEdt)
+            End Try
             Me.Close()
         End If
     End Sub
@@ -319,15 +323,18 @@ Public Class SecLayerImport
             objEx = GetObject(, "Excel.Application")
             ' Version is a string such as "16.0", and Val/Int reduce it to 16. The message below
             ' treats 9 as Excel 2000.
-            If Int(Val(objEx.Version)) >= 9 Then
+            If objEx.ActiveWorkbook Is Nothing Then
+                MsgBox("No Microsoft Excel workbook is open." & vbCrLf &
+                       "Open a spreadsheet file, then choose the checkmark button to try again.", vbExclamation)
+            ElseIf Int(Val(objEx.Version)) >= 9 Then
                 objSh = objEx.ActiveSheet
                 objSl = objEx.Selection
                 ProcFile.Text = objEx.ActiveWorkbook.FullName
                 ProcSheet.Text = objEx.ActiveWorkbook.ActiveSheet.Name
                 TotRows.Text = objSl.Rows.Count
                 TotCols.Text = objSl.Columns.Count
-                ' Compares against the whole-sheet size of a 65536-row, 256-column grid.
-                If TotRows.Text = "65536" And TotCols.Text = "256" Then
+                ' Compares against the whole-sheet size of the active sheet's grid.
+                If TotRows.Text = CStr(objSh.Rows.Count) And TotCols.Text = CStr(objSh.Columns.Count) Then
                     MsgBox("Notice: Entire sheet is selected!  Select only the portion" & vbCrLf &
                            "of the sheet containing data you wish to process," & vbCrLf &
                            "then choose the checkmark button to try again.")
