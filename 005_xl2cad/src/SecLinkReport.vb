@@ -69,9 +69,9 @@ Public Module SecLinkReport
                                         End Select
                                         myCount += 1
                                     Next
-                                    myHtml.AppendLine("<td>" & myData.LnkNam & "</td>")
-                                    myHtml.AppendLine("<td>" & myData.FilAct & "</td>")
-                                    myHtml.AppendLine("<td>" & myData.OrgDat & "</td>")
+                                    myHtml.AppendLine("<td>" & System.Net.WebUtility.HtmlEncode(myData.LnkNam) & "</td>")
+                                    myHtml.AppendLine("<td>" & System.Net.WebUtility.HtmlEncode(myData.FilAct) & "</td>")
+                                    myHtml.AppendLine("<td>" & System.Net.WebUtility.HtmlEncode(myData.OrgDat) & "</td>")
                                     myHtml.AppendLine("</tr>")
                                 End If
                             End If
@@ -92,17 +92,14 @@ Public Module SecLinkReport
                         Dim xlEnt As Entity = xlTrans.GetObject(xlObjId, OpenMode.ForRead)
                         If TypeOf (xlEnt) Is MText Or TypeOf (xlEnt) Is DBText Then
                             ' DSTP_XLIMPORT xdata marks text as imported. The row is then read
-                            ' from the entity's whole XData, not only from that application's
-                            ' part.
+                            ' from that application's xdata only.
                             If Not xlEnt.GetXDataForApplication("DSTP_XLIMPORT") Is Nothing Then
-                                Dim myBuff As ResultBuffer = xlEnt.XData
+                                Dim myBuff As ResultBuffer = xlEnt.GetXDataForApplication("DSTP_XLIMPORT")
                                 If Not myBuff Is Nothing Then
                                     Dim myCount As Integer = 0
                                     Dim myData As LinkDataType = Nothing
                                     myHtml.AppendLine("<tr>")
-                                    ' Positions count from the start of all xdata on the entity.
-                                    ' Any other application's xdata stored ahead of DSTP_XLIMPORT
-                                    ' shifts them.
+                                    ' Positions count from the start of the DSTP_XLIMPORT xdata.
                                     For Each tv As TypedValue In myBuff
                                         Dim typ As Int16 = tv.TypeCode
                                         Dim val As Object = tv.Value
@@ -116,9 +113,9 @@ Public Module SecLinkReport
                                         End Select
                                         myCount += 1
                                     Next
-                                    myHtml.AppendLine("<td>" & myData.LnkNam & "</td>")
-                                    myHtml.AppendLine("<td>" & myData.FilAct & "</td>")
-                                    myHtml.AppendLine("<td>" & myData.OrgDat & "</td>")
+                                    myHtml.AppendLine("<td>" & System.Net.WebUtility.HtmlEncode(myData.LnkNam) & "</td>")
+                                    myHtml.AppendLine("<td>" & System.Net.WebUtility.HtmlEncode(myData.FilAct) & "</td>")
+                                    myHtml.AppendLine("<td>" & System.Net.WebUtility.HtmlEncode(myData.OrgDat) & "</td>")
                                     myHtml.AppendLine("</tr>")
                                 End If
                             End If
