@@ -160,9 +160,11 @@ Partial Public Class SecPathReplace
 
                 'Iterate through files
                 Dim x As Integer = 0
-                ' SrcLst.Items is enumerated directly while DoEvents lets other buttons run. The
-                ' list must stay unchanged until this loop finishes.
-                For Each SrcFil As String In SrcLst.Items
+                ' A copy of SrcLst.Items is enumerated, so the list may change while DoEvents lets
+                ' other buttons run.
+                Dim SrcArr(SrcLst.Items.Count - 1) As Object
+                SrcLst.Items.CopyTo(SrcArr, 0)
+                For Each SrcFil As String In SrcArr
 
                     'Set declarations
                     Dim ProVal As Integer
@@ -175,6 +177,7 @@ Partial Public Class SecPathReplace
                     PrcFrm.Text = "Processing [" & Path.GetFileName(SrcFil) & "]"
 
                     'Process file if drawing format less than or equal to current version
+                    Try
                     If DwgVersInt(SrcFil) <= DwgVersMax() Then
 
                         'Open drawing
@@ -193,9 +196,8 @@ Partial Public Class SecPathReplace
                                             'Process DSXLTOOL3EXP items
                                             Using XD As DBDictionary = t.GetObject(NOD.GetAt("DSXLTOOL3EXP"), OpenMode.ForRead)
                                                 For Each dbe As DBDictionaryEntry In XD
-                                                    ' DwgUpd is set for every entry read here, whether
-                                                    ' or not a value changed. Any drawing that holds
-                                                    ' DSXLTOOL3EXP entries is therefore saved.
+                                                    ' DwgUpd is set only when a path value in an
+                                                    ' entry read here is rewritten.
                                                     Using XR As Xrecord = t.GetObject(XD.GetAt(dbe.Key), OpenMode.ForRead, False)
                                                         Using ndb As New ResultBuffer
 
@@ -208,17 +210,19 @@ Partial Public Class SecPathReplace
 
                                                                 'Main processor
                                                                 If tcv = 301 Then
-                                                                    ' The test is a case-insensitive prefix match on
-                                                                    ' plain text, with no check for a folder boundary.
-                                                                    ' For example, old "C:\Data" also matches
-                                                                    ' "C:\DataOld\a.xlsx".
-                                                                    If ocv.ToUpper.StartsWith(PthOld.Text.ToUpper) Then
+                                                                    ' The test is a case-insensitive prefix match that
+                                                                    ' must end at a folder boundary. For example, old
+                                                                    ' "C:\Data" does not match "C:\DataOld\a.xlsx".
+                                                                    If PthMatch(ocv) Then
                                                                         ' Start 1, count 1 and vbTextCompare replace only
                                                                         ' the first occurrence, ignoring case. The prefix
                                                                         ' test guarantees that occurrence is at position 1.
                                                                         ' Example: old "C:\Data", new "D:\Share", value
                                                                         ' "c:\data\book.xlsx" gives "D:\Share\book.xlsx".
                                                                         ocv = Replace(ocv, PthOld.Text, PthNew.Text, 1, 1, vbTextCompare)
+
+                                                                        'Flags drawing update
+                                                                        DwgUpd = True
                                                                     End If
                                                                 End If
 
@@ -232,9 +236,6 @@ Partial Public Class SecPathReplace
                                                             ' copied across in its original order, so only code
                                                             ' 301 strings can differ.
                                                             XR.Data = ndb
-
-                                                            'Flags drawing update
-                                                            DwgUpd = True
                                                         End Using
                                                     End Using
                                                 Next
@@ -282,8 +283,11 @@ Partial Public Class SecPathReplace
                                                                             'Main processor
                                                                             If tcv = 1000 Then
 
-                                                                                If ocv.ToUpper.StartsWith(PthOld.Text.ToUpper) Then
+                                                                                If PthMatch(ocv) Then
                                                                                     ocv = Replace(ocv, PthOld.Text, PthNew.Text, 1, 1, vbTextCompare)
+
+                                                                                    'Flags drawing update
+                                                                                    DwgUpd = True
                                                                                 End If
                                                                             End If
 
@@ -297,9 +301,6 @@ Partial Public Class SecPathReplace
                                                                         ' application. Because the buffer was rebuilt from
                                                                         ' all of them, no application's data is dropped.
                                                                         Ent.XData = endb
-
-                                                                        'Flags drawing update
-                                                                        DwgUpd = True
                                                                     End Using
                                                                 End If
                                                             End Using
@@ -328,8 +329,11 @@ Partial Public Class SecPathReplace
                                                                             'Main processor
                                                                             If tcv = 1000 Then
 
-                                                                                If ocv.ToUpper.StartsWith(PthOld.Text.ToUpper) Then
+                                                                                If PthMatch(ocv) Then
                                                                                     ocv = Replace(ocv, PthOld.Text, PthNew.Text, 1, 1, vbTextCompare)
+
+                                                                                    'Flags drawing update
+                                                                                    DwgUpd = True
                                                                                 End If
                                                                             End If
 
@@ -340,9 +344,6 @@ Partial Public Class SecPathReplace
                                                                         'Update Xdata
                                                                         Ent.UpgradeOpen()
                                                                         Ent.XData = endb
-
-                                                                        'Flags drawing update
-                                                                        DwgUpd = True
                                                                     End Using
                                                                 End If
                                                             End Using
@@ -398,12 +399,16 @@ Partial Public Class SecPathReplace
                         'Incompatible drawing file
                         EchoString(ActEdt, "[" & System.IO.Path.GetFileName(SrcFil) & "] Incompatible Drawing!", True)
                     End If
+                    Catch ex As Exception
+                        'Report the drawing and carry on with the rest
+                        EchoString(ActEdt, "[" & System.IO.Path.GetFileName(SrcFil) & "] " & ex.Message, True)
+                    End Try
 
                     'Set counter
                     x += 1
 
                     'Calculate processing percent
-                    ProVal = (CInt((x / SrcLst.Items.Count) * 100))
+                    ProVal = (CInt((x / SrcArr.Length) * 100))
 
                     'Update progress
                     SetValue(ProBar, ProVal)
@@ -423,6 +428,13 @@ Partial Public Class SecPathReplace
             MsgBox("Old/New paths are not specified!  ", MsgBoxStyle.Exclamation, Me.Text)
         End If
     End Sub
+
+    Private Function PthMatch(ByVal Val As String) As Boolean
+        'True when Val is the old folder itself or a path inside it
+        Dim OldPth As String = PthOld.Text
+        If Not Val.ToUpper.StartsWith(OldPth.ToUpper) Then Return False
+        Return OldPth.EndsWith("\") OrElse OldPth.EndsWith("/") OrElse Val.Length = OldPth.Length OrElse "\/".Contains(Val.Chars(OldPth.Length))
+    End Function
 
     Private Sub SelOld_Click(sender As Object, e As EventArgs) Handles SelOld.Click
         'Select Old path
