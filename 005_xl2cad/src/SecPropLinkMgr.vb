@@ -115,8 +115,9 @@ Public Class SecPropLinkMgr
     End If
 
     If Me.CelNam.Text = "" Then 'No Excel cell specified
-      Dim XLCS As Object = GetObject(, "Excel.Application")
+      Dim XLCS As Object = Nothing
       Try 'Attempt to get current cell name
+        XLCS = GetObject(, "Excel.Application")
         ' Name.Name throws when the active cell or region has no defined name, and that leads into
         ' the temporary name below.
         Dim XLCL As String = XLCS.ActiveCell.Name.Name 'Get active cell (region) name
@@ -141,6 +142,10 @@ Public Class SecPropLinkMgr
     ' FacOpt is the combo index: 0 None, 1 Add, 2 Subtract, 3 Multiply, 4 Divide. This follows the
     ' order in which MainForm_Load adds the items.
     TmpRec.FacOpt = Me.FactorOption.SelectedIndex
+    If Not IsNumeric(Me.FactorValue.Text) Then 'Factor must be a number
+      MsgBox("Please enter a numeric factor value.", vbOKOnly + vbExclamation, Text)
+      Exit Sub
+    End If
     TmpRec.FacVal = CSng(Me.FactorValue.Text)
 
     'Evaluate Value Expression:
@@ -240,6 +245,7 @@ Public Class SecPropLinkMgr
   Private Sub ExpLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ExpLst.SelectedIndexChanged
 
     'Set object values:
+    If ExpLst.SelectedIndex < 0 Then Exit Sub 'No item selected
 
     IsInit = True 'Initialize
     ExpDel.Enabled = True 'Enable button
@@ -247,7 +253,8 @@ Public Class SecPropLinkMgr
 
     TmpRec = WrkCol.Item(ExpLst.SelectedIndex)
     Dim TMP() As String 'Split string
-    TMP = TmpRec.ExpRul.Split("."c)
+    Dim DOT As Integer = TmpRec.ExpRul.LastIndexOf("."c) 'Property follows the last period
+    TMP = {TmpRec.ExpRul.Substring(0, DOT), TmpRec.ExpRul.Substring(DOT + 1)}
     ObjTyp = TMP(0) 'Get type
     ObjPrp = TMP(1) 'Get property
     ObjKey = ""
@@ -301,6 +308,10 @@ Public Class SecPropLinkMgr
     TmpRec.XlsFil = Me.FileName.Text
     TmpRec.XlsCel = Me.CelNam.Text
     TmpRec.FacOpt = Me.FactorOption.SelectedIndex
+    If Not IsNumeric(Me.FactorValue.Text) Then 'Factor must be a number
+      MsgBox("Please enter a numeric factor value.", vbOKOnly + vbExclamation, Text)
+      Exit Sub
+    End If
     TmpRec.FacVal = CSng(Me.FactorValue.Text)
     WrkCol.Item(ExpLst.SelectedIndex) = TmpRec 'Put replacement member
     UpdateList() 'Update list
@@ -535,7 +546,7 @@ Public Class SecPropLinkMgr
   Private Sub XRecordRead()
 
     WrkCol.Clear() 'Reset list
-    Using DB As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    Dim DB As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
       Using TR As Transaction = DB.TransactionManager.StartTransaction
         Using OD As DBDictionary = TR.GetObject(DB.NamedObjectsDictionaryId, OpenMode.ForRead)
           If OD.Contains(DicNam) Then
@@ -562,7 +573,6 @@ Public Class SecPropLinkMgr
           End If
         End Using
       End Using
-    End Using
 
   End Sub
 
@@ -571,7 +581,7 @@ Public Class SecPropLinkMgr
   ''' </summary>
   Private Sub XRecordWrite()
 
-    Using DB As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    Dim DB As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
       Using TR As Transaction = DB.TransactionManager.StartTransaction
         Using OD As DBDictionary = TR.GetObject(DB.NamedObjectsDictionaryId, OpenMode.ForWrite)
           If OD.Contains(DicNam) Then 'Check for dictionary name
@@ -608,7 +618,6 @@ Public Class SecPropLinkMgr
         End Using
         TR.Commit()
       End Using
-    End Using
 
   End Sub
 
