@@ -92,7 +92,7 @@ Public Module SecPropLinkSupp
                 If AcSlcRsp.Status = PromptStatus.OK Then
                     ' Variabili Lavoro
                     Dim TmpVal As Double = 0.0
-                    Using AcCurDat As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+                    Dim AcCurDat As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
                         Using AcTrs As Transaction = AcCurDat.TransactionManager.StartTransaction()
                             For Each AcObjId As ObjectId In AcSlcRsp.Value.GetObjectIds
                                 Dim AcEntTtt As Entity = AcTrs.GetObject(AcObjId, OpenMode.ForRead)
@@ -103,7 +103,6 @@ Public Module SecPropLinkSupp
                                 End Try
                             Next
                         End Using
-                    End Using
                     EvalExpression = TmpVal
                 End If
             Case "SYSVAR"
@@ -125,8 +124,9 @@ Public Module SecPropLinkSupp
                     ' Variabili per Xdata
                     Dim AcXTps() As Short = Nothing
                     Dim AcXDat() As Object = Nothing
+                    Using AcTrs As Transaction = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                     For Each AcObjId As ObjectId In AcSlcRsp.Value.GetObjectIds
-                        Dim AcEnt As Entity = AcObjId.GetObject(OpenMode.ForRead)
+                        Dim AcEnt As Entity = AcTrs.GetObject(AcObjId, OpenMode.ForRead)
                         ' Verifica la coerenza con la chiave
                         If SupExtEntity.XdataGet(AcEnt, "DSAC_SRCKEY", AcXTps, AcXDat) Then
                             ' The loop does not stop on a match, so when several objects carry the
@@ -152,6 +152,7 @@ Public Module SecPropLinkSupp
                             End If
                         End If
                     Next
+                    End Using
                 End If
         End Select
 
@@ -169,7 +170,7 @@ Public Module SecPropLinkSupp
         ' Svuota il Workset Dati
         WrkCol.Clear()
         ' Riversa Xrecord su Workset Dati
-        Using AcCurDat As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Dim AcCurDat As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
             Using AcTrs As Transaction = AcCurDat.TransactionManager.StartTransaction()
                 ' Open the Dictionary
                 Using AcNOD As DBDictionary = AcTrs.GetObject(AcCurDat.NamedObjectsDictionaryId, OpenMode.ForRead)
@@ -207,7 +208,6 @@ Public Module SecPropLinkSupp
                     End If
                 End Using
             End Using
-        End Using
 
         ' Verifica del contenuto di WrkCol
         If WrkCol.Count > 0 Then
@@ -261,7 +261,7 @@ Public Module SecPropLinkSupp
                             End Select
                             EleStr = Format(VarCon, "0.000000000000000")
 
-                        Case vbInteger, vbLong
+                        Case vbInteger, vbLong, VariantType.Short
                             ' Conversione intera
                             EleStr = Format(VarCon, "0")
 
