@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Globalization
 Imports Bricscad.ApplicationServices
 Imports Bricscad.EditorInput
 Imports Teigha.DatabaseServices
@@ -51,26 +52,26 @@ Public Module SecSolidExport
                 row(0) = oSolid.ObjectId.Handle.Value.ToString()
                 row(1) = oSolid.NumChanges
                 row(2) = oSolid.Area
-                ' N3 gives three decimals with the culture's group separator, so 1234.5 becomes
-                ' "1,234.500" under en-US, inside a comma-joined triple.
-                row(3) = oSolid.MassProperties.Centroid.X.ToString("N3") & _
-                         "," & oSolid.MassProperties.Centroid.Y.ToString("N3") & _
-                         "," & oSolid.MassProperties.Centroid.Z.ToString("N3")
-                row(4) = oSolid.MassProperties.Extents.MinPoint.X.ToString("N3") & _
-                         "," & oSolid.MassProperties.Extents.MinPoint.Y.ToString("N3") & _
-                         "," & oSolid.MassProperties.Extents.MinPoint.Z.ToString("N3")
-                row(5) = oSolid.MassProperties.Extents.MaxPoint.X.ToString("N3") & _
-                         "," & oSolid.MassProperties.Extents.MaxPoint.Y.ToString("N3") & _
-                         "," & oSolid.MassProperties.Extents.MaxPoint.Z.ToString("N3")
-                row(6) = oSolid.MassProperties.MomentsOfIntertia.X.ToString("N3") & _
-                         "," & oSolid.MassProperties.MomentsOfIntertia.Y.ToString("N3") & _
-                         "," & oSolid.MassProperties.MomentsOfIntertia.Z.ToString("N3")
-                row(7) = oSolid.MassProperties.ProductsOfIntertia.X.ToString("N3") & _
-                         "," & oSolid.MassProperties.ProductsOfIntertia.Y.ToString("N3") & _
-                         "," & oSolid.MassProperties.ProductsOfIntertia.Z.ToString("N3")
-                row(8) = oSolid.MassProperties.RadiiOfGyration.X.ToString("N3") & _
-                         "," & oSolid.MassProperties.RadiiOfGyration.Y.ToString("N3") & _
-                         "," & oSolid.MassProperties.RadiiOfGyration.Z.ToString("N3")
+                ' F3 with the invariant culture gives three decimals and no group separator, so
+                ' 1234.5 becomes "1234.500" inside a comma-joined triple.
+                row(3) = oSolid.MassProperties.Centroid.X.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.Centroid.Y.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.Centroid.Z.ToString("F3", CultureInfo.InvariantCulture)
+                row(4) = oSolid.MassProperties.Extents.MinPoint.X.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.Extents.MinPoint.Y.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.Extents.MinPoint.Z.ToString("F3", CultureInfo.InvariantCulture)
+                row(5) = oSolid.MassProperties.Extents.MaxPoint.X.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.Extents.MaxPoint.Y.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.Extents.MaxPoint.Z.ToString("F3", CultureInfo.InvariantCulture)
+                row(6) = oSolid.MassProperties.MomentsOfIntertia.X.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.MomentsOfIntertia.Y.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.MomentsOfIntertia.Z.ToString("F3", CultureInfo.InvariantCulture)
+                row(7) = oSolid.MassProperties.ProductsOfIntertia.X.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.ProductsOfIntertia.Y.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.ProductsOfIntertia.Z.ToString("F3", CultureInfo.InvariantCulture)
+                row(8) = oSolid.MassProperties.RadiiOfGyration.X.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.RadiiOfGyration.Y.ToString("F3", CultureInfo.InvariantCulture) & _
+                         "," & oSolid.MassProperties.RadiiOfGyration.Z.ToString("F3", CultureInfo.InvariantCulture)
                 row(9) = oSolid.MassProperties.Volume
             Next
         End Using
