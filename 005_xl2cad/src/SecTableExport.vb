@@ -56,6 +56,7 @@ Public Class SecTableExport
                     'update groupbox text
                     TopFrm.Text = "Processing (" & DwgPth & ")"
                     'establish database
+                    Try
                     Using SecDwg As New Database(False, False)
                         'build list of tables to convert
                         Dim CvtLst As New List(Of ObjectId)
@@ -126,6 +127,9 @@ Public Class SecTableExport
                             SecTrx.Commit()
                         End Using
                     End Using
+                    Catch ex As System.Exception
+                        NewRes = "Failed, " & ex.Message
+                    End Try
                 End If
 
                 'update results
@@ -216,6 +220,8 @@ Public Class SecTableExport
                                                  , IO.FileAttributes.Directory + IO.FileAttributes.NotContentIndexed + IO.FileAttributes.Hidden _
                                                  , IO.FileAttributes.Directory + IO.FileAttributes.NotContentIndexed + IO.FileAttributes.Archive _
                                                   })
+                'start with drawings in the chosen folder itself
+                FilSet = IO.Directory.GetFiles(DirPth, "*.dwg", IO.SearchOption.TopDirectoryOnly)
                 'loop thru sub directories
                 For Each TegDir As IO.DirectoryInfo In TarDir.GetDirectories
                     'continue if dir matches allowed attributes
@@ -224,8 +230,8 @@ Public Class SecTableExport
                         Dim TmpLst() As String = IO.Directory.GetFiles(TegDir.FullName, "*.dwg", IO.SearchOption.AllDirectories)
                         'add files to main list
                         Dim TmpGrp As New List(Of String)
-                        ' FilSet starts as Nothing and is seeded by the first accepted subfolder.
-                        ' If none is accepted it stays Nothing, and the guard below adds nothing.
+                        ' FilSet starts with the drawings directly in the chosen folder, and each
+                        ' accepted subfolder adds its drawings to it.
                         If FilSet IsNot Nothing Then
                             TmpGrp.AddRange(FilSet)
                         End If
