@@ -61,7 +61,7 @@ Public Module SupExtCircularArc
     ''' <returns>Returns the double value of the arc length.</returns>
     <Runtime.CompilerServices.Extension()>
     Public Function ArcLength3D(CirArc As SrvGe.CircularArc3d) As Double
-        Return CirArc.GetLength(0, 1, 0.00000001)
+        Return CirArc.GetLength(CirArc.GetParameterOf(CirArc.StartPoint), CirArc.GetParameterOf(CirArc.EndPoint), 0.00000001)
     End Function
 
     ''' <summary>Returns the point at the middle of the arc's circumference.</summary>
@@ -291,14 +291,16 @@ Public Module SupExtCircularArc
             Dim SumXPnt As Double = 0.0
             Dim SumYPnt As Double = 0.0
             Dim SumZPnt As Double = 0.0
+            Dim SumWgt As Double = 0.0
             For CirIdx As Integer = 0 To CirLst.Count - 1
                 Dim CirObj As SrvGe.CircularArc3d = CirLst(CirIdx)
                 SumXPnt += CirObj.Center.X * WgtLst(CirIdx)
                 SumYPnt += CirObj.Center.Y * WgtLst(CirIdx)
                 SumZPnt += CirObj.Center.Z * WgtLst(CirIdx)
+                SumWgt += WgtLst(CirIdx)
                 RadLst.Add(CirObj.Radius)
             Next
-            Dim TmpSum As Double = SupExtInteger.ToDouble(CirLst.Count)
+            Dim TmpSum As Double = SumWgt
             Dim AveYPnt As Double = SumYPnt / TmpSum
             Dim AveXPnt As Double = SumXPnt / TmpSum
             Dim AveZPnt As Double = SumZPnt / TmpSum
@@ -369,11 +371,11 @@ Public Module SupExtCircularArc
     ''' <param name="TrnDir">The text conversion to an Xl2Cad.TurnDirecton.</param>
     ''' <returns> Returns an Xl2Cad.TurnDirecton.</returns>
     Public Function TurnFromString(TrnDir As String) As TurnDirection
-        ' The comparison is case-sensitive: "R" or "Right" gives Right and only "Left" gives Left.
+        ' The comparison is case-sensitive: "R" or "Right" gives Right and "L" or "Left" gives Left.
         ' Any other text returns 0.
         If TrnDir = "R" OrElse TrnDir = "Right" Then
             Return TurnDirection.Right
-        ElseIf TrnDir = "Left" Then
+        ElseIf TrnDir = "L" OrElse TrnDir = "Left" Then
             Return TurnDirection.Left
         End If
     End Function

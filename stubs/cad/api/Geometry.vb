@@ -755,6 +755,12 @@ Namespace Teigha.Geometry
             Return mCenter + (mRefVec * Math.Cos(param) + Perp * Math.Sin(param)) * mRadius
         End Function
 
+        Public Function GetParameterOf(point As Point3d) As Double
+            Dim Ang As Double = AngleOf(point)
+            If Ang - mStartAngle >= 2 * Math.PI - 0.000000001 Then Ang -= 2 * Math.PI
+            Return Ang
+        End Function
+
         Public Overrides Function GetLength(fromParameter As Double, toParameter As Double, tolerance As Double) As Double
             Return Math.Abs(toParameter - fromParameter) * mRadius
         End Function
