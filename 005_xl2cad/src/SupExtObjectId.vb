@@ -60,7 +60,7 @@ Public Module SupExtObjectId
     End Function
 
     Public Function ToInteger(ByVal PrcOid As ObjectId) As Integer
-        Return Convert.ToInt32(PrcOid)
+        Return CInt(AsString(PrcOid))
     End Function
 
     '7R6("233EA5") => Object ID
@@ -293,6 +293,7 @@ Public Module SupExtObjectId
                 Using MldObj As MLeader = ChkOid.GetObject(OpenMode.ForWrite)
                     MldObj.SetFirstVertex(0, PntLst(0))
                 End Using
+                SetPoints = True
             Case "AcDbMline"
                 Using MlnObj As Mline = ChkOid.GetObject(OpenMode.ForWrite)
                     ' The loop runs over the mline's own vertex count, so PntLst needs at least
@@ -364,8 +365,8 @@ Public Module SupExtObjectId
                             Using VtxObj As Vertex2d = CType(VtxOid.GetObject(OpenMode.ForWrite), Vertex2d)
                                 VtxObj.Position = PntLst(VtxIdx)
                             End Using
+                            VtxIdx += 1
                         End If
-                        VtxIdx += 1
                     Next
                     PlyObj.ConstantWidth = PlyObj.ConstantWidth * AvgScl 'ScaleFactors.X
                 End Using
@@ -378,8 +379,8 @@ Public Module SupExtObjectId
                             Using VtxObj As PolylineVertex3d = CType(VtxOid.GetObject(OpenMode.ForWrite), PolylineVertex3d)
                                 VtxObj.Position = PntLst(VtxIdx)
                             End Using
+                            VtxIdx += 1
                         End If
-                        VtxIdx += 1
                     Next
                 End Using
                 SetPoints = True
