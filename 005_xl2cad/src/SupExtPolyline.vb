@@ -22,7 +22,7 @@ Public Module SupExtPolyline
 		If PlnObD < 0.05 Then
 			' Removing a vertex needs write access, and the caller may have opened the
 			' polyline for read only.
-			PlnObj.UpgradeOpen()
+			If Not PlnObj.IsWriteEnabled Then PlnObj.UpgradeOpen()
 			PlnObj.RemoveVertexAt(PlnObj.NumberOfVertices - 1)
 			PlnObj.Closed = True
 		End If
@@ -148,11 +148,11 @@ Public Module SupExtPolyline
 
 		OrgPnt = PlnObj.StartPoint
 		' The work is done on a clone, and ByRef hands the clone back to the caller, so the
-		' original entity is not changed. After ReverseCurve the old start point is the last
-		' vertex, and SetOrigin makes it vertex 0 again.
+		' original entity is not changed. On a closed polyline, after ReverseCurve the old
+		' start point is the last vertex, and SetOrigin makes it vertex 0 again.
 		PlnObj = PlnObj.Clone
 		PlnObj.ReverseCurve()
-		SetOrigin(PlnObj, OrgPnt)
+		If PlnObj.Closed Then SetOrigin(PlnObj, OrgPnt)
 	End Sub
 
 	'*****************************************************************************
@@ -209,16 +209,17 @@ Public Module SupExtPolyline
 		VerLst = New List(Of Integer)
 		' The first segment's direction is compared against azimuth 0.
 		PrvAzi = 0
-		For VerBeg = 0 To PlnObj.NumberOfVertices - 2
-			VerNxt = IIf(VerBeg < PlnObj.NumberOfVertices, VerBeg + 1, 0)
+		For VerBeg = 0 To PlnObj.NumberOfVertices - If(PlnObj.Closed, 1, 2)
+			VerNxt = IIf(VerBeg < PlnObj.NumberOfVertices - 1, VerBeg + 1, 0)
 			Prv = PlnObj.GetPoint3dAt(VerBeg)
 			Nxt = PlnObj.GetPoint3dAt(VerNxt)
 			NxtAzi = SupGenMath.Azimuth(Prv, Nxt)
 			NxtDis = SupGenMath.Distance(Prv, Nxt, False)
 			' A segment's start vertex is kept if the turn from the last kept direction is at
 			' least DefAng and the segment is at least MinDis long. On a smaller turn it is
-			' kept only if the segment is at least MaxDis long. Every other vertex is removed.
-			If Math.Abs(NxtAzi - PrvAzi) >= DefAng Then
+			' kept only if the segment is at least MaxDis long. Every other vertex, except the
+			' end vertex of an open polyline, is removed.
+			If Math.Min(Math.Abs(NxtAzi - PrvAzi) Mod 360, 360 - Math.Abs(NxtAzi - PrvAzi) Mod 360) >= DefAng Then
 				If NxtDis >= MinDis Then
 					VerLst.Add(VerBeg)
 					PrvAzi = NxtAzi
@@ -230,6 +231,7 @@ Public Module SupExtPolyline
 				End If
 			End If
 		Next
+		If Not PlnObj.Closed Then VerLst.Add(PlnObj.NumberOfVertices - 1)
 
 		'Find vertices for removal.
 		RemLst = New List(Of Integer)
