@@ -56,11 +56,12 @@ Public Module SupExtRasterDef
 			For Each ObjId As ObjectId In SelRes.Value.GetObjectIds
 				Dim ImgObj As RasterImage
 
-				' Every image is opened for write, including those that use other definitions.
+				' Every image is opened for read; only those that use ImgDef are opened for write.
 				' Both display flags are switched off and on so that the images using ImgDef
 				' are redrawn.
-				ImgObj = ObjId.GetObject(OpenMode.ForWrite)
+				ImgObj = ObjId.GetObject(OpenMode.ForRead)
 				If ImgObj.ImageDefId.Equals(ImgDef.ObjectId) Then
+					ImgObj.UpgradeOpen()
 					ImgObj.ShowImage = False
 					ImgObj.Visible = False
 					ImgObj.Visible = True
