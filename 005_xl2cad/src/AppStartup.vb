@@ -31,6 +31,7 @@ Public Class AppStartup
             AutReg.SetValue("LOADER", AutStr & My.Application.Info.AssemblyName & ".dll", Microsoft.Win32.RegistryValueKind.String)
             AutReg.SetValue("LOADCTRLS", 2, Microsoft.Win32.RegistryValueKind.DWord)
             AutReg.SetValue("MANAGED", 1, Microsoft.Win32.RegistryValueKind.DWord)
+            AutReg.Close()
 
             ' Inform the User
 
@@ -53,6 +54,7 @@ Public Class AppStartup
                 Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AutMsg)
 
             End If
+            AutReg.Close()
 
         End If
 
@@ -132,7 +134,7 @@ Public Class AppStartup
 
         ' Do Update Checks for the Current Document as Defined in the Registry Settings...
 
-        If Not Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database Is Nothing Then
+        If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument IsNot Nothing AndAlso Not Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database Is Nothing Then
 
             Dim UpdOpn As Boolean = RegGetValue(AppKey, "Defaults", "UpdOpn", True)
 
