@@ -158,7 +158,7 @@ Public Module AppSupport
         Dim ChkBas As String
         Dim ChkFil As String = ""
 
-        ChkDir = FindStylesAll("XSF")
+        ChkDir = FindStylesAll(FilExt)
 
         For Each ChkNxt As String In ChkDir
 
@@ -286,14 +286,14 @@ Public Module AppSupport
 
                     Using SetRdr As New StreamReader(SetStr)
 
-                        Do
+                        Do Until SetRdr.EndOfStream
 
                             Dim KeyTyp As String = SetRdr.ReadLine
                             Dim KeyVal As String = SetRdr.ReadLine
 
                             SetDic.Add(KeyTyp, KeyVal)
 
-                        Loop Until SetRdr.EndOfStream
+                        Loop
 
                         SetRdr.Close()
 
