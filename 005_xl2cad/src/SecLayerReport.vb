@@ -37,6 +37,8 @@ Public Module SecLayerReport
             ' Sorting by name puts the rows in alphabetical order. Add throws if a name repeats.
             Dim lyeDct As SortedDictionary(Of String, ObjectId) = New SortedDictionary(Of String, ObjectId)
             myDocLyrTbl = myTrans.GetObject(ActDbs.LayerTableId, OpenMode.ForRead)
+            ' IsUsed below is read from the usage data this generates.
+            myDocLyrTbl.GenerateUsageData()
             myDocLinTbl = myTrans.GetObject(ActDbs.LinetypeTableId, OpenMode.ForRead)
             For Each lyID In myDocLyrTbl
                 lyrDef = myTrans.GetObject(lyID, OpenMode.ForRead)

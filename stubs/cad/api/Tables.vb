@@ -90,6 +90,10 @@ Namespace Teigha.DatabaseServices
 
     Public Class LayerTable
         Inherits SymbolTable
+
+        ' The stand-in works IsUsed out whenever it is read, so there is no usage data to prepare.
+        Public Sub GenerateUsageData()
+        End Sub
     End Class
 
     Public Class LinetypeTable
