@@ -148,9 +148,9 @@ Public Class SecBlokCount
         Dim SelFil As New SelectionFilter(TvList.ToArray)
         Dim ErgPmt As PromptSelectionResult = SupExtEditor.ActEdt().GetSelection(SelFil)
         If ErgPmt.Status = PromptStatus.OK Then
-            ' Replaces the previous pick, while names already in the list are kept and match only
-            ' inserts from this pick.
+            ' Replaces the previous pick, and the block list is rebuilt from this pick.
             Me.OidLst = New List(Of ObjectId)(ErgPmt.Value.GetObjectIds)
+            Me.BlkLst.Items.Clear()
             'REPORT ENTITY COUNT
             Me.ObjRes.Text = "(" & OidLst.Count.ToString & ") Objects Selected"
             'ITERATE SELECTION SET TO POPULATE BLOCKS
