@@ -14,7 +14,8 @@ Public Class SecBlokScan
             DoEvents()
 
             ' Any exception ends the whole run at the first failure, including when no Excel
-            ' instance or workbook is available. The cursor is still reset afterwards.
+            ' instance or workbook is available, and its message is shown. The cursor is still
+            ' reset afterwards.
             Try
 
                 Dim objItm As String
@@ -38,7 +39,7 @@ Public Class SecBlokScan
                     ' command line and the run continues with the next file.
                     If SupExtEditor.DwgVersInt(objItm) <= SupExtEditor.DwgVersMax Then
 
-                        Dim dbFile As New BrxDb.Database(False, True)
+                        Using dbFile As New BrxDb.Database(False, True)
                         Using tmpTra As BrxDb.Transaction = dbFile.TransactionManager.StartTransaction
                             ' FileShare.ReadWrite lets drawings that are open elsewhere still be
                             ' read.
@@ -175,6 +176,7 @@ Public Class SecBlokScan
                             Next
 
                         End Using
+                        End Using
                     Else
                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "[" & System.IO.Path.GetFileName(objItm) & "] Incompatible Drawing!", True)
                     End If
@@ -182,6 +184,7 @@ Public Class SecBlokScan
 
 
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
 
             Me.Cursor = Cursors.Default
