@@ -260,6 +260,8 @@ Public Class SecAnnoLinkMake
                 '   * LOOP THROUGH LIST AND UPDATE EACH CELL. *
                 '   *******************************************
                 '
+                ' Cells claimed in this run, so a shorter text cannot take a longer text's cell.
+                Dim UsdCel As New List(Of String)
                 Using Tra As Transaction = ActDbs.TransactionManager.StartTransaction
 
                     For Each CurStr As String In SrtLst
@@ -278,8 +280,8 @@ Public Class SecAnnoLinkMake
                         Dim ColIdx As Integer
 
                         ' Scan is row by row from the selection's top-left cell, and the first
-                        ' cell that satisfies the rule wins. The Exit For below only leaves the
-                        ' column loop, so the FndFnd check is what stops the row loop.
+                        ' unclaimed cell that satisfies the rule wins. The Exit For below only
+                        ' leaves the column loop, so the FndFnd check is what stops the row loop.
                         For RowIdx = 0 To RowCnt - 1
 
                             For CurCol = 0 To ColCnt - 1
@@ -304,7 +306,7 @@ Public Class SecAnnoLinkMake
                                         RulFnd = (CelVal.ToUpper.EndsWith(WrdDat.ToUpper))
                                 End Select
 
-                                If RulFnd = True Then
+                                If RulFnd = True AndAlso Not UsdCel.Contains(RowIdx.ToString & "," & CurCol.ToString) Then
                                     '
                                     '   *********************************************
                                     '   * IF MATCH, SAVE WHERE AND SET FIND TO TRUE *
@@ -312,6 +314,7 @@ Public Class SecAnnoLinkMake
                                     CelIdx = RowIdx
                                     ColIdx = CurCol
                                     FndFnd = True
+                                    UsdCel.Add(RowIdx.ToString & "," & CurCol.ToString)
                                     Exit For
 
                                 End If
@@ -390,9 +393,7 @@ Public Class SecAnnoLinkMake
                 AppXls = Nothing
 
             Catch ex As System.Exception
-                '
-                '   Prompt not needed bc no Excel file will not raise error.
-                '
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, Text)
             End Try
 
             ' Redraw runs even when the linking above failed part way.
@@ -538,12 +539,16 @@ Public Class SecAnnoLinkMake
             Dim AppXls  As Object
 
             DrwNam = "XLTOOL_" & DateTimeKey(Nothing)
-            AppXls = GetObject(, "Excel.Application")
 
             Try
-                ' A failure to add the name is ignored, and the link xdata below is still written.
+                AppXls = GetObject(, "Excel.Application")
+                ' If adding the name fails, no link xdata is written and the dialog is shown again.
                 AppXls.Names.Add(DrwNam, AppXls.Selection)
             Catch ex As System.Exception
+                AppXls = Nothing
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, Text)
+                FormShow(ActEdt, Me, False)
+                Exit Sub
             End Try
 
             AppXls = Nothing
