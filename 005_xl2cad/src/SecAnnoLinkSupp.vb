@@ -155,6 +155,7 @@ Public Module SecAnnoLinkSupp
                     XlsApp.Application.Visible = False
                     AppAlready = True
                 End Try
+                Try
                 Dim BkIdx As Integer = -1
                 Dim XlsWks As Object = XlsApp.Workbooks
                 For I As Integer = 1 To XlsWks.Count
@@ -183,6 +184,7 @@ Public Module SecAnnoLinkSupp
                         If XdataGet(Ent, "DSTP_XLIMPORT", Xvi, Xvo) Then
                             If Not Xvo(2).ToString.ToUpper = XlsFil.ToUpper Then Continue For
                             XfRng = Xvo(4)
+                            Dim RngSel As Boolean = False
                             Try
                                 Dim RefTo As String = XlsApp.Names(XfRng).RefersTo
                                 ' RefersTo looks like "='Sheet 1'!$B$4". Drop the "=", split at
@@ -195,10 +197,13 @@ Public Module SecAnnoLinkSupp
                                     ' Selecting the range makes its top-left cell the ActiveCell
                                     ' read below.
                                     XlsApp.Names(XfRng).RefersToRange.Select()
+                                    RngSel = True
                                 End If
                             Catch ex As Exception
                                 EchoString(ActEdt, "DS> Range Name (" & XfRng & ") Not Found !!!", True)
                             End Try
+                            ' Without the range selected, ActiveCell is unrelated; leave the entity.
+                            If Not RngSel Then Continue For
                             ' Text returns the cell as displayed, with its number format, rather
                             ' than the raw value.
                             Dim Val As String = XlsApp.ActiveCell.Text
@@ -227,6 +232,14 @@ Public Module SecAnnoLinkSupp
                     XlsApp = Nothing
                     Trn.Commit()
                 End Using
+                Finally
+                    ' On an error, a hidden Excel started here is quit too.
+                    If AppAlready AndAlso XlsApp IsNot Nothing Then
+                        XlsApp.DisplayAlerts = False
+                        XlsApp.Quit()
+                        XlsApp = Nothing
+                    End If
+                End Try
             Next
         End If
 
