@@ -28,15 +28,15 @@ Public Module SecPropLinkSupp
     Private WrkCol As New List(Of WrkData)
 
     ''' <summary>
-    ''' Expressions read "TYPE(KEY).PROPERTY". Text before the first dot is the type, with an
-    ''' optional key in parentheses. Text after the first dot is the property, and anything past a
-    ''' second dot is ignored. An expression without a dot throws on NamTok(1). Returns Nothing when
-    ''' the selection fails or nothing matches.
+    ''' Expressions read "TYPE(KEY).PROPERTY". Text before the last dot is the type, with an
+    ''' optional key in parentheses that may hold dots. Text after the last dot is the property. An
+    ''' expression without a dot throws. Returns Nothing when the selection fails or nothing
+    ''' matches.
     ''' </summary>
     Function EvalExpression(SrcExp As String) As Object
 
         Dim RetVal As Object = Nothing
-        Dim NamTok() As String = SrcExp.Split(CChar("."))
+        Dim NamTok() As String = {SrcExp.Substring(0, SrcExp.LastIndexOf(".")), SrcExp.Substring(SrcExp.LastIndexOf(".") + 1)}
         Dim ObjTyp As String = NamTok(0)
         Dim ObjPrp As String = NamTok(1)
         Dim OpnPrn, ClsPrn As Integer

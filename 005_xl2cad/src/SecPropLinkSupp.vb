@@ -29,8 +29,8 @@ Public Module SecPropLinkSupp
 
     ''' <summary>
     ''' Rule syntax is TYPE(PARAM).PROP, e.g. "BLOCK(DOOR).COUNT" gives type BLOCK, parameter DOOR
-    ''' and property COUNT. A dot is required, because element 1 of the split is read
-    ''' unconditionally.
+    ''' and property COUNT. The property follows the last dot, so a parameter may hold dots. A dot
+    ''' is required.
     ''' </summary>
     Public Function EvalExpression(ByVal SrcExp As String) As Object
 
@@ -45,7 +45,7 @@ Public Module SecPropLinkSupp
         EvalExpression = Nothing
 
         TmpRsp = SrcExp
-        TmpLst = TmpRsp.Split("."c)
+        TmpLst = {TmpRsp.Substring(0, TmpRsp.LastIndexOf("."c)), TmpRsp.Substring(TmpRsp.LastIndexOf("."c) + 1)}
         TmpTyp = TmpLst(0)
         TmpPrp = TmpLst(1)
 
