@@ -287,7 +287,6 @@ Public Class SecPropLinkUpd
         WrkCol.Clear()
 
         DocDbs = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
-        Using DocDbs
             DbsTrn = DocDbs.TransactionManager.StartTransaction
             Using DbsTrn
                 DbsDic = DbsTrn.GetObject(DocDbs.NamedObjectsDictionaryId, OpenMode.ForRead)
@@ -330,7 +329,6 @@ Public Class SecPropLinkUpd
                     End If
                 End Using
             End Using
-        End Using
 
     End Sub
 
