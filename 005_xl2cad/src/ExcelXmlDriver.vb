@@ -300,6 +300,9 @@ Module ExcelXmlDriver
 											'' check if any found
 											If MrgBrd IsNot Nothing Then
 
+												'' create master list on first need
+												If NewCel.BrdCol Is Nothing Then NewCel.BrdCol = New List(Of Border)
+
 												'' cycle around
 												For Each CurBrd As Border In MrgBrd
 
@@ -318,9 +321,9 @@ Module ExcelXmlDriver
 																' A side already on the first cell keeps its own
 																' style. Member cells only add the missing sides,
 																' such as a bottom border stored on the merge's
-																' bottom row. This happens only when the first cell
-																' has a border of its own, since Borders returns
-																' Nothing when a cell has none.
+																' bottom row. The master list is created on first
+																' need, since Borders returns Nothing when the first
+																' cell has none.
 																AddLst = True
 
 															End If
@@ -423,8 +426,8 @@ Module ExcelXmlDriver
 
 				' XmlDoc is one shared document and each load replaces it. Each node list must
 				' therefore be fully read before the next load. The three lookups chain: sheet
-				' name to relationship id, id to sheet target, and the target's digits to the
-				' drawing file name.
+				' name to relationship id, id to sheet target, and the sheet's own relationship
+				' part to the drawing file name.
 				LoadXmlFile(CurZip:=ArcFil, SubFil:="xl/_rels/workbook.xml.rels")
 
 				'' get list of sheet relationships
@@ -484,11 +487,38 @@ Module ExcelXmlDriver
 
 				Next
 
-				'' get sheet number
-				Dim RelNam As String = SupExtStrings.StripNonNumber(ShtIdx(key:=WrkBok(key:=RetVal.ShtNam.ToUpper)), False)
+				'' get sheet file name
+				Dim RelNam As String = Path.GetFileName(ShtIdx(key:=WrkBok(key:=RetVal.ShtNam.ToUpper)))
 
-				'' create relationship name
-				Dim DrwTyp As String = "xl/drawings/drawing" & RelNam & ".xml"
+				'' create sheet relationship name
+				Dim ShtRel As String = "xl/worksheets/_rels/" & RelNam & ".rels"
+
+				'' assume no drawing
+				Dim DrwTyp As String = ""
+
+				'' check for sheet relationships
+				If ArcFil.ContainsEntry(ShtRel) Then
+
+					'' open sheet relationship file
+					LoadXmlFile(CurZip:=ArcFil, SubFil:=ShtRel)
+
+					'' get list of matching nodes
+					XmlLst = XmlDoc.DocumentElement.GetElementsByTagName("Relationship")
+
+					'' cycle round nodes
+					For Each FndNod As Xml.XmlNode In XmlLst
+
+						'' check for drawing type
+						If FndNod.Attributes("Type").InnerText.EndsWith("/drawing") Then
+
+							'' create drawing name
+							DrwTyp = "xl/drawings/" & Path.GetFileName(FndNod.Attributes("Target").InnerText)
+
+						End If
+
+					Next
+
+				End If
 
 				'' check for file existence
 				If ArcFil.ContainsEntry(DrwTyp) Then
@@ -499,12 +529,12 @@ Module ExcelXmlDriver
 					'' define rels path
 					Dim RelPth As String = ""
 
-					' Only the first entry found under the drawing relationship folder is used,
-					' whichever drawing it belongs to.
+					' Only the relationship entry named after this drawing is used, matched without
+					' regard to case.
 					For Each TstEnt As ZipEntry In ArcFil.Entries
 
 						'' check for match
-						If TstEnt.FileName.StartsWith("xl/drawings/_rels/") Then
+						If String.Equals(TstEnt.FileName, "xl/drawings/_rels/" & Path.GetFileName(DrwTyp) & ".rels", StringComparison.OrdinalIgnoreCase) Then
 
 							'' get file name
 							RelPth = TstEnt.FileName
@@ -594,18 +624,14 @@ Module ExcelXmlDriver
 										CofFrm = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
 
 										'' adjust offset values
-										If ColFrm > 1 OrElse RowFrm > 1 Then
-
-											' Drawing offsets are in EMU, at 12700 per point, so
-											' the running point offset of the anchor cell is
-											' scaled up and added. The result is measured from the
-											' range's top-left corner rather than from the cell.
-											' RofFrm holds the horizontal value and CofFrm the
-											' vertical one.
-											RofFrm += (ColHrz(ColFrm + 1) * 12700)
-											CofFrm += (RowVrt(RowFrm + 1) * 12700)
-
-										End If
+										' Drawing offsets are in EMU, at 12700 per point, so
+										' the running point offset of the anchor cell is
+										' scaled up and added. The result is measured from the
+										' range's top-left corner rather than from the cell.
+										' RofFrm holds the horizontal value and CofFrm the
+										' vertical one.
+										RofFrm += (ColHrz(ColFrm + 1) * 12700)
+										CofFrm += (RowVrt(RowFrm + 1) * 12700)
 
 									End If
 
@@ -630,12 +656,8 @@ Module ExcelXmlDriver
 										CofTo = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
 
 										'' adjust offset values
-										If ColTo > 1 OrElse RowTo > 1 Then
-
-											RofTo += (ColHrz(ColTo + 1) * 12700)
-											CofTo += (RowVrt(RowTo + 1) * 12700)
-
-										End If
+										RofTo += (ColHrz(ColTo + 1) * 12700)
+										CofTo += (RowVrt(RowTo + 1) * 12700)
 
 									End If
 
@@ -688,19 +710,29 @@ Module ExcelXmlDriver
 											'' create bitmap in memory
 											Dim MemBmp As Bitmap = New Bitmap(MemStr)
 
-											' A failed save is ignored and the entry below is
-											' still added with this path. Dividing by 12700 turns
-											' EMU into points, and Y is negated because rows grow
-											' downward. For example, a top of 254000 and a bottom
-											' of 635000 give InsVer -20 and height 30. After
-											' subtracting the height, InsVer becomes -50, so the
-											' insertion point is the lower-left corner.
+											' A failed save skips this picture unless the file
+											' already exists, as an earlier copy may be locked and
+											' is then used. Dividing by 12700 turns EMU into points,
+											' and Y is negated because rows grow downward. For
+											' example, a top of 254000 and a bottom of 635000 give
+											' InsVer -20 and height 30. After subtracting the height,
+											' InsVer becomes -50, so the insertion point is the
+											' lower-left corner.
 											Try
 
 												'' save bitmap object to temp directory
 												MemBmp.Save(ImgTmp)
 
 											Catch ex As System.Exception
+
+												'' skip picture when no file exists
+												If Not File.Exists(ImgTmp) Then Continue For
+
+											Finally
+
+												'' release bitmap and stream
+												MemBmp.Dispose()
+												MemStr.Dispose()
 
 											End Try
 
@@ -837,14 +869,14 @@ Module ExcelXmlDriver
 											Dim TxtPar As Xml.XmlNode = TxtPrp("a:p")
 
 											'' interrogate nodes
-											For Each NodPar As Xml.XmlNode In TxtPar
+											For Each NodPar As Xml.XmlNode In TxtPrp
 
 												'' check type
 												Select Case NodPar.Name
 
-													' TxtStr only collects children named a:p found
-													' inside the first paragraph. TxtLin separately
-													' takes the text of that paragraph's first run.
+													' TxtStr collects the text of each a:p paragraph
+													' of the text body. TxtLin separately takes the
+													' text of the first paragraph's first run.
 													Case "a:bodyPr"
 
 														'' ignore
@@ -1765,8 +1797,8 @@ Module ExcelXmlDriver
 
 					Case 38
 
-						'#,##0 ;[Red](#,##0) =  #,##0 ;[Red](#,##0)
-						Formatted = DblTmp.ToString("#,##0 ;[Red](#,##0)")
+						'#,##0 ;[Red](#,##0) =  #,##0 ;(#,##0)
+						Formatted = DblTmp.ToString("#,##0 ;(#,##0)")
 						Return Formatted
 
 					Case 39
@@ -1777,8 +1809,8 @@ Module ExcelXmlDriver
 
 					Case 40
 
-						'#,##0.00;[Red](#,##0.00)  =  #,##0.00;[Red](#,##0.00)
-						Formatted = DblTmp.ToString("#,##0.00;[Red](#,##0.00)")
+						'#,##0.00;[Red](#,##0.00)  =  #,##0.00;(#,##0.00)
+						Formatted = DblTmp.ToString("#,##0.00;(#,##0.00)")
 						Return Formatted
 
 					Case 45
@@ -1809,8 +1841,8 @@ Module ExcelXmlDriver
 					' set.
 					Case 49
 
-						'@
-						Formatted = DblTmp.ToString("@")
+						'@ =  No specific format
+						Formatted = DblTmp.ToString()
 
 				End Select
 
@@ -2010,6 +2042,9 @@ Module ExcelXmlDriver
 
 			'' save and dispose of workbook
 			WrkXls.SaveAs(XlsFil)
+
+			'' set result
+			ExportTable = True
 
 		End Using
 
