@@ -13,6 +13,7 @@ Module SecSessions
                 ps.Kill()
                 term += 1
             End If
+            ps.Dispose()
         Next
         ActEdt.EchoString("DS> Terminated (" & term & ") Untitled Excel Sessions", True)
     End Sub
@@ -23,6 +24,7 @@ Module SecSessions
         For Each pr As Process In lp
             ' The id sits between braces so Display can read it back out of the picked text.
             lst.Add("{" + pr.Id.ToString + "} " + pr.MainWindowTitle)
+            pr.Dispose()
         Next
         If lst.Count > 0 Then
             Dim sel As String = SelectItem("Select Sessions To Terminate", lst, True)
@@ -36,6 +38,7 @@ Module SecSessions
                     ' This throws if the process has exited since it was listed.
                     p = Process.GetProcessById(num.ToInteger)
                     p.CloseMainWindow()
+                    p.Dispose()
                 Next
             End If
         Else

@@ -86,6 +86,10 @@ Friend Class Process
         _Proc.Kill()
     End Sub
 
+    Public Sub Dispose()
+        _Proc.Dispose()
+    End Sub
+
     ' Brings the EXCEL stand-in's window to the front (showing it again activates it).
     Friend Sub ActivateWindow()
         Dim App As ExcelStub.ExlApplication = ExcelApp()
