@@ -19,6 +19,8 @@ Public Class SecBulkExport
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
         If PrcGrd.Rows.Count > 0 Then
             Me.Cursor = Cursors.WaitCursor : DoEvents() : ProgressInit(ActEdt, "Processing:", PrcGrd.Rows.Count)
+            ' The rows must stay as they are while DoEvents runs, and the dialog closes at the end.
+            Accept.Enabled = False : AddClr.Enabled = False
             For D As Integer = 0 To PrcGrd.Rows.Count - 1
                 '
                 Dim Msg As String = ""

@@ -22,6 +22,8 @@ Public Class SecTableExport
             Call SupGenSystem.DoEvents()
             'set processing bar
             Call SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing:", PrcGrd.Rows.Count)
+            ' The rows must stay as they are while DoEvents runs, and the dialog closes at the end.
+            Accept.Enabled = False : AddClr.Enabled = False
 
             ' There is one pass per grid row. Every row gets a result, skipped or not, and the
             ' progress bar is bumped once per row so it ends at the count given to ProgressInit.
