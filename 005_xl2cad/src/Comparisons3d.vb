@@ -3,7 +3,7 @@ Imports Teigha.Geometry
 
 ''' <summary>
 ''' Points can be added in any order and with repeats. The list is sorted and de-duplicated only
-''' when Points or Extents is next read after a change.
+''' when Points, Extents or IndexOf is next used after a change.
 ''' </summary>
 Public Class SortedPointList
 	Implements System.IDisposable
@@ -62,8 +62,11 @@ Public Class SortedPointList
 	Public Function IndexOf(FndPnt As Point3d) As Integer
 		Dim CmpObj As New Compare3dByXY()
 
-		' This reads the list as it stands and does not call Audit, so it is only reliable
-		' when no additions are pending. A negative result means the point was not found.
+		' Pending additions are sorted in first, as for Points and Extents. A negative result
+		' means the point was not found.
+		If _DatMod Then
+			Audit()
+		End If
 		Return _DatLst.BinarySearch(FndPnt, CmpObj)
 	End Function
 
