@@ -364,7 +364,7 @@ Partial Class AppDefaults
         Me.ShoHlp.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.ShoHlp.BackColor = System.Drawing.SystemColors.Control
         Me.ShoHlp.Cursor = System.Windows.Forms.Cursors.Default
-        Me.ShoHlp.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.ShoHlp.DialogResult = System.Windows.Forms.DialogResult.None
         Me.ShoHlp.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
         Me.ShoHlp.ForeColor = System.Drawing.SystemColors.ControlText
         Me.ShoHlp.Location = New System.Drawing.Point(71, 2)
