@@ -47,16 +47,16 @@ Public Module SecAttrExpImp
                 End Using
                 If Not HitOne Then
                     Dim ExcObj As Object = Nothing
-                    Dim ActShe As Object = Nothing : Dim ActSel As Object = Nothing
+                    Dim ActShe As Object = Nothing : Dim ActSel As Object = Nothing : Dim ExcCal As Object = Nothing
                     Try
-                        ExcObj = GetObject(, "Excel.Application")
+                        ExcObj = GetObject(, "Excel.Application") : ExcCal = ExcObj.Calculation
                         ActShe = ExcObj.ActiveSheet : ActSel = ExcObj.Selection
                         ' The sheet takes the block name; a name Excel rejects raises and ends in
                         ' the Catch message.
                         ActShe.Name = BlkHit
                         Dim StrRow As Integer = ActSel.Row : Dim StrCol As Integer = ActSel.Column
-                        ' -4135 sets manual calculation; the Finally restores automatic (-4105)
-                        ' and the other flags even when the export fails.
+                        ' -4135 sets manual calculation; the Finally restores the mode found at
+                        ' the start and the other flags even when the export fails.
                         ExcObj.Calculation = -4135 : ExcObj.ScreenUpdating = False : ExcObj.Interactive = False : ExcObj.DisplayAlerts = False
                         VecLst.Sort(AddressOf CompNode)
                         Using MyTrs As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
@@ -92,7 +92,7 @@ Public Module SecAttrExpImp
                     Catch ex As Exception
                         MsgBox("Excel Does Not Appear Ready", vbOKOnly + vbExclamation, "XL2CAD Block Export")
                     Finally
-                        If ExcObj IsNot Nothing Then ExcObj.DisplayAlerts = True : ExcObj.Interactive = True : ExcObj.Calculation = -4105 : ExcObj.ScreenUpdating = True
+                        If ExcObj IsNot Nothing Then ExcObj.DisplayAlerts = True : ExcObj.Interactive = True : ExcObj.Calculation = ExcCal : ExcObj.ScreenUpdating = True
                         ActSel = Nothing : ActShe = Nothing : ExcObj = Nothing
                     End Try
                 Else

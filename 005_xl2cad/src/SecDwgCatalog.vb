@@ -31,6 +31,7 @@ Public Class SecDwgCatalog
             ' Get The Excel Object
             Dim oSht As Object = Nothing
             Dim Prg As Boolean = False
+            Dim Cal As Object = Nothing
             ' Any exception is echoed to the editor, the Excel object is still released in
             ' Finally, and the dialog closes either way.
             Try
@@ -44,11 +45,12 @@ Public Class SecDwgCatalog
                 y = CInt(oSht.Selection.Column)
 
                 ' Got It So Start Modifying It Directly
+                Cal = oSht.Calculation
                 oSht.Calculation = -4135
                 ' With calculation set to manual (-4135, xlCalculationManual) and screen updating,
                 ' interaction and alerts off, the per-cell writes below run without recalculating
-                ' or redrawing. Automatic calculation comes back further down, on the success
-                ' path, and in the Catch block when an exception occurs.
+                ' or redrawing. The calculation mode saved here comes back further down, on the
+                ' success path, and in the Catch block when an exception occurs.
                 oSht.ScreenUpdating = False
                 oSht.Interactive = False
                 oSht.DisplayAlerts = False
@@ -341,8 +343,7 @@ Public Class SecDwgCatalog
                 ' Set Our Changes Back To Visible
                 oSht.DisplayAlerts = True
                 oSht.Interactive = True
-                ' -4105 is xlCalculationAutomatic.
-                oSht.Calculation = -4105
+                oSht.Calculation = Cal
                 oSht.ScreenUpdating = True
 
             Catch ex As Exception
@@ -351,7 +352,7 @@ Public Class SecDwgCatalog
                 If Not (oSht Is Nothing) Then
                     oSht.DisplayAlerts = True
                     oSht.Interactive = True
-                    oSht.Calculation = -4105
+                    If Cal IsNot Nothing Then oSht.Calculation = Cal
                     oSht.ScreenUpdating = True
                 End If
             Finally
