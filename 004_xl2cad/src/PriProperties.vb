@@ -49,7 +49,6 @@ Public Class PriProperties
         Else
 
             MsgBox("Designated File Does Not Exist! ", MsgBoxStyle.Exclamation, "XL2CAD Error")
-            AppPrcLst.Clear()
 
         End If
 
