@@ -1134,8 +1134,11 @@ Module PriSupport
                                                                                   (PolCrnB)
                                                 ElseIf PolPt11.Equals(PolPt21) Then
                                                     ' Same direction from the same start point drops the
-                                                    ' second edge, and the first keeps its own end
-                                                    ' point.
+                                                    ' second edge, and the first takes the second's end
+                                                    ' point when that is farther.
+                                                    If PolPt11.GetDistanceTo(PolPt22) > _
+                                                       PolPt11.GetDistanceTo(PolPt12) Then _
+                                                        PolObj1.SetPointAt(1, PolPt22)
                                                     Call _
                                                                        PolIdx.Add _
                                                                                   (PolCrnB)
