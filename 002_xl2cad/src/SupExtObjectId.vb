@@ -51,7 +51,7 @@ Public Module SupExtObjectId
 
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ToInteger(ByVal PrcOid As ObjectId) As Integer
-        Return Convert.ToInt32(PrcOid)
+        Return CInt(AsString(PrcOid))
     End Function
 
     ''' <summary>
