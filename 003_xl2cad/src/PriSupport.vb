@@ -263,10 +263,11 @@ Module PriSupport
                             Dim CurWid As Double = 0
                             ' Widths are summed from the zero-based ColWid starting at ColPos - 1.
                             ' With ColPos 2, ColSpn 3 and widths 1,2,3,4 this gives 2 + 3 + 4 = 9.
-                            ' There is no bound check here, so ColPos + ColSpn - 1 must not exceed
-                            ' the column count.
+                            ' Columns spanned past the last column add nothing, as rows do below.
                             For I As Integer = 1 To CelDat.ColSpn
-                                CurWid += TblDat.ColWid.Item(ColIdx + I - 2)
+                                If ColIdx + I - 2 < TblDat.ColWid.Count Then
+                                    CurWid += TblDat.ColWid.Item(ColIdx + I - 2)
+                                End If
                             Next
                             'rowspan calc
                             Dim CurHgt As Double = 0
