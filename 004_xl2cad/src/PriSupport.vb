@@ -268,8 +268,11 @@ Module PriSupport
                         For ColOfs As Integer = 1 To CelDat.ColSpn
                             ' ColTdx + ColOfs - 2 turns a 1-based column plus a 1-based offset
                             ' into a 0-based index. For example, ColTdx 3 with ColSpn 2 sums
-                            ' widths 2 and 3.
-                            ColWid += TblDat.ColWid.Item(ColTdx + ColOfs - 2)
+                            ' widths 2 and 3. Columns past the last one are skipped, as rows
+                            ' are below.
+                            If (ColTdx + ColOfs - 2) < TblDat.ColWid.Count Then
+                                ColWid += TblDat.ColWid.Item(ColTdx + ColOfs - 2)
+                            End If
                         Next
                         Dim RowHgt As Double = 0
                         For RowOfs As Integer = 1 To CelDat.RowSpn
@@ -366,7 +369,7 @@ Module PriSupport
                                 If IsValid(FilPat) Then
                                     ' Hatches are appended right away, before the merged fills,
                                     ' borders and text. They still count toward LclExt.
-                                    Dim NewHat As Hatch = AddHatch(BlkRec, FilLst, FilPat, FilSca, FilAng, FilDbl, False)
+                                    Dim NewHat As Hatch = AddHatch(BlkRec, FilLst, FilPat, FilSca, Deg2Rad(FilAng), FilDbl, False)
                                     LclExt.AddExtents(NewHat.GeometricExtents)
                                     NewHat.PatternDouble = FilDbl
                                     NewHat.EvaluateHatch(False)
@@ -454,7 +457,7 @@ Module PriSupport
                                     TxtRotX = ColWid - FntPad
                                     TxtRotY = RowHgt * 0.5
                                 Case AttachmentPoint.BottomLeft
-                                    TxtRotX = 0.0
+                                    TxtRotX = FntPad
                                     TxtRotY = RowHgt - FntPad
                                 Case AttachmentPoint.BottomCenter
                                     TxtRotX = ColWid * 0.5
@@ -657,7 +660,8 @@ Module PriSupport
             Dim ErsLst As New List(Of Integer)
             If EntRecLst.Count > 1 Then
                 ' Only two-vertex borders of equal width and colour are compared. Exact
-                ' duplicates, including same-start overlaps on the same heading, are dropped.
+                ' duplicates are dropped, and of two same-start overlaps on the same heading the
+                ' kept one takes the longer end.
                 ' Segments with the same direction that meet end to start become one: (0,0)-(1,0)
                 ' and (1,0)-(2,0) give (0,0)-(2,0). Reversed segments differ in angle by pi and
                 ' are not joined.
@@ -690,7 +694,8 @@ Module PriSupport
                                                     LasPly.SetPointAt(0, TstSt2d)
                                                     ErsLst.Add(TstTdx)
                                                 ElseIf LasSt2d.Equals(TstSt2d) Then
-                                                    ' Duplicate Lines
+                                                    ' Overlapping Lines
+                                                    If LasSt2d.GetDistanceTo(TstEn2d) > LasSt2d.GetDistanceTo(LasEn2d) Then LasPly.SetPointAt(1, TstEn2d)
                                                     ErsLst.Add(TstTdx)
                                                 End If
                                             End If
