@@ -46,13 +46,25 @@ Public Class PriDwgUpdate
             If IncSub.Checked = False Then
                 AryDwgs = Directory.GetFiles(FirNam, "*.dwg", SearchOption.TopDirectoryOnly)
             Else
-                AryDwgs = Directory.GetFiles(FirNam, "*.dwg", SearchOption.AllDirectories)
+                Dim LstDwgs As New List(Of String)
+                AddDwgFiles(FirNam, LstDwgs)
+                AryDwgs = LstDwgs.ToArray
             End If
 
             For Each FilNam As String In AryDwgs
                 If SrcLst.Items.Contains(FilNam) = False Then SrcLst.Items.Add(FilNam)
             Next
         End If
+    End Sub
+
+    Private Sub AddDwgFiles(FolNam As String, LstDwgs As List(Of String))
+        Try
+            LstDwgs.AddRange(Directory.GetFiles(FolNam, "*.dwg", SearchOption.TopDirectoryOnly))
+            For Each SubNam As String In Directory.GetDirectories(FolNam)
+                AddDwgFiles(SubNam, LstDwgs)
+            Next
+        Catch ex As UnauthorizedAccessException
+        End Try
     End Sub
 
     Private Sub AddSavList_Click(sender As Object, e As EventArgs) Handles SavLst.Click
@@ -126,7 +138,9 @@ Public Class PriDwgUpdate
             Dim PrcCnt As Integer = 0
             Dim PrcPct As Integer
 
-            For Each SrcNam As String In SrcLst.Items
+            Dim AryDwgs(SrcLst.Items.Count - 1) As String
+            SrcLst.Items.CopyTo(AryDwgs, 0)
+            For Each SrcNam As String In AryDwgs
                 Dim InfFnd As Boolean = False
 
                 ' A stop only takes effect between drawings. A drawing already being read is
@@ -139,6 +153,7 @@ Public Class PriDwgUpdate
                 ' Drawings newer than DwgVersMax are not opened. They are reported and still count
                 ' toward progress.
                 If SupExtEditor.DwgVersInt(SrcNam) <= SupExtEditor.DwgVersMax Then
+                    Try
                     ' Builds an empty database with no document, as ReadDwgFile needs.
                     Using CurDwg As Database = New Database(False, True)
                         Using DwgTrans As Transaction = CurDwg.TransactionManager.StartTransaction()
@@ -218,6 +233,9 @@ Public Class PriDwgUpdate
                             End Using
                         End Using
                     End Using
+                    Catch
+                        SupExtEditor.EchoString(SupExtEditor.ActEdt, "[" & Path.GetFileName(SrcNam) & "] Unreadable Drawing!", True)
+                    End Try
                 Else
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "[" & Path.GetFileName(SrcNam) & "] Incompatible Drawing!", True)
                 End If
@@ -230,7 +248,7 @@ Public Class PriDwgUpdate
                 PrcCnt = PrcCnt + 1
                 ' The division yields a Double that is rounded when assigned. With 3 files: 33.3
                 ' gives 33, and 66.7 gives 67.
-                PrcPct = (PrcCnt / SrcLst.Items.Count) * 100
+                PrcPct = (PrcCnt / AryDwgs.Length) * 100
                 ProBar.Value = PrcPct
                 ProLbl.Text = PrcPct.ToString & "%"
 
