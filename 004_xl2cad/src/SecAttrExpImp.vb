@@ -101,14 +101,21 @@ Public Module SecAttrExpImp
                 ' Sanity Check
                 If lBlkOnl = False Then
                     ' Attach To Running EXCEL
-                    Dim lApp = GetObject(, "Excel.Application")
+                    Dim lApp As Object
+                    Try
+                        lApp = GetObject(, "Excel.Application")
+                    Catch lEx As System.Exception
+                        MsgBox("Excel Does Not Appear Ready", MsgBoxStyle.Exclamation, "XL2CAD Block Export")
+                        Return
+                    End Try
                     ' Get The ActiveSheet
                     Dim lSht = lApp.ActiveSheet
                     ' Get The Selection
                     Dim lSel = lApp.Selection
+                    ' Get The Calculation Mode
+                    Dim lCal = lApp.Calculation
                     ' Any exception inside lands in the Catch, for example a sheet name Excel
-                    ' rejects or AddComment on a cell that already has a comment. Cells written
-                    ' before the failure stay in the sheet.
+                    ' rejects. Cells written before the failure stay in the sheet.
                     Try
                         ' Set The Name Of The Sheet To The Block Name
                         lSht.Name = lBlkNam
@@ -168,7 +175,9 @@ Public Module SecAttrExpImp
                                         lApp.Cells(lRow + lIdx + lInc, lCol + lPosIdx).Activate()
                                         ' Place The Value
                                         lApp.ActiveCell.Value = lTagTxt(lLis(lPosIdx))
-                                        ' Place A Note With The HandleID
+                                        ' Place A Note With The HandleID, replacing one left by an
+                                        ' earlier export
+                                        If lApp.ActiveCell.Comment IsNot Nothing Then lApp.ActiveCell.Comment.Delete()
                                         lApp.ActiveCell.AddComment( _
                                             SupExtObjectId.HandleString(lVecPnt.NodOid) & _
                                             "¦" & lLis(lPosIdx))
@@ -198,9 +207,8 @@ Public Module SecAttrExpImp
                         ' Show UI
                         lApp.DisplayAlerts = True
                         lApp.Interactive = True
-                        ' Calculation always returns to automatic here, whatever mode Excel had
-                        ' before.
-                        lApp.Calculation = -4105
+                        ' Calculation returns to the mode Excel had before.
+                        lApp.Calculation = lCal
                         lApp.ScreenUpdating = True
                         ' Release COM Objects
                         lSel = Nothing
