@@ -76,6 +76,7 @@ Public Module SecAttrExpImp
                     End Try
                     Dim XLS = XL.ActiveSheet
                     Dim XLC = XL.Selection
+                    Dim XLM = XL.Calculation
                     Dim IniRow As Integer
                     Dim IniCol As Integer
                     Try
@@ -86,7 +87,7 @@ Public Module SecAttrExpImp
                         IniCol = XLC.Column
                         ' Recalculation, redraw, input and alerts are switched off while cells are
                         ' written one by one. The Finally block always turns them back on, even
-                        ' after a failure.
+                        ' after a failure, with calculation in the mode Excel had before.
                         XL.Calculation = -4135 'xlCalculationManual
                         XL.ScreenUpdating = False
                         XL.Interactive = False
@@ -143,7 +144,7 @@ Public Module SecAttrExpImp
                     Finally
                         XL.DisplayAlerts = True 'Leave excel down in a user friendly state
                         XL.Interactive = True
-                        XL.Calculation = -4105 'xlCalculationAutomatic
+                        XL.Calculation = XLM
                         XL.ScreenUpdating = True
                         XLC = Nothing
                         XLS = Nothing
