@@ -31,6 +31,7 @@ Module SecBlockList
         '   Write to Excel
         '-----------------------------------
         Dim EXC = Nothing
+        Dim CalMod = Nothing
         Dim xlRow As Integer, xlCol As Integer
         Dim RowOff As Integer, ColOff As Integer
         Try
@@ -39,7 +40,9 @@ Module SecBlockList
             xlRow = EXC.Selection.Row
             xlCol = EXC.Selection.Column
             ' Recalculation, redraw, input and alerts are off while writing. The Finally block
-            ' always turns them back on, even after an error.
+            ' always turns them back on, even after an error; calculation goes back to the mode
+            ' saved here.
+            CalMod = EXC.Calculation
             EXC.Calculation = -4135  ' xlCalculationManual
             EXC.ScreenUpdating = False
             EXC.Interactive = False
@@ -73,7 +76,7 @@ Module SecBlockList
             EXC.ActiveCell.NumberFormat = "@"  ' Text
             EXC.ActiveCell.Font.Bold = True
             EXC.ActiveCell.Value = "Comment"
-            EXC.ActiveCell.ColumnWidth = CmtLen
+            EXC.ActiveCell.ColumnWidth = Math.Max(CmtLen, "Comment".Length)
             EXC.ActiveCell.VerticalAlignment = -4160  ' xlTop
             ColOff += 1
             RowOff += 1
@@ -128,7 +131,7 @@ Module SecBlockList
             If EXC IsNot Nothing Then
                 EXC.DisplayAlerts = True
                 EXC.Interactive = True
-                EXC.Calculation = -4105  ' xlCalculationAutomatic
+                If CalMod IsNot Nothing Then EXC.Calculation = CalMod
                 EXC.ScreenUpdating = True
                 ExcelStop(EXC)
             End If
