@@ -31,6 +31,8 @@ Public Class SecBulkExport
             ' Lets the wait cursor appear before the long loop starts.
             DoEvents()
             SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Processing:", PrcGrd.Rows.Count)
+            ' The rows must stay as they are while DoEvents runs, and the form closes at the end.
+            Accept.Enabled = False : AddClr.Enabled = False
 
             For RowPtr As Integer = 0 To PrcGrd.Rows.Count - 1
 
@@ -112,18 +114,15 @@ Public Class SecBulkExport
                                         'GET ATTRIBUTES
                                         For Each BrfId As ObjectId In CadRefIds
                                             Dim BlkRef As BlockReference = BrfId.GetObject(OpenMode.ForWrite)
-                                            ExcSht.Cell(RowInd, 1).Value = BlkRef.Position.X
-                                            ExcSht.Cell(RowInd, 2).Value = BlkRef.Position.Y
-                                            ExcSht.Cell(RowInd, 3).Value = BlkRef.Position.Z
                                             ColInd = 4
 
                                             Dim DctAtr As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(BlkRef)
 
-                                            ' The row only advances for a reference that has
-                                            ' attributes. A reference without them is overwritten
-                                            ' by the next one, and if it is the last it stays in
-                                            ' the final row.
+                                            ' Only a reference that has attributes gets a row.
                                             If BlkRef.AttributeCollection.Count > 0 Then
+                                                ExcSht.Cell(RowInd, 1).Value = BlkRef.Position.X
+                                                ExcSht.Cell(RowInd, 2).Value = BlkRef.Position.Y
+                                                ExcSht.Cell(RowInd, 3).Value = BlkRef.Position.Z
                                                 For Each AtrTag As String In XcaAtrLst
                                                     Dim AtrVal As String = ""
                                                     ' A tag the reference lacks gets an empty cell, so
