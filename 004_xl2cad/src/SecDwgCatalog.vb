@@ -25,6 +25,8 @@ Public Class SecDwgCatalog
             End If
             Dim r As Integer = 0
             Dim xlApp As Object = Nothing
+            Dim PrgOn As Boolean = False
+            Dim CalMod As Object = Nothing
             Try
                 xlApp = ExcelStart()
                 ' The header row goes at the current selection, and drawing rows start one row
@@ -32,6 +34,8 @@ Public Class SecDwgCatalog
                 ' header lands in the selected column.
                 Dim nextRow As Integer = xlApp.Selection.Row
                 Dim nextCol As Integer = xlApp.Selection.Column
+                ' The calculation mode is saved here and put back on success and in the Catch.
+                CalMod = xlApp.Calculation
                 xlApp.Calculation = -4135
                 xlApp.ScreenUpdating = False
                 xlApp.Interactive = False
@@ -100,6 +104,7 @@ Public Class SecDwgCatalog
                 'Process files
                 r += 1
                 ProgressInit(ActEdt, "Processing: ", Rows)
+                PrgOn = True
                 For y As Integer = 0 To Rows - 1
                     ' Cols is reset for every drawing so each row starts again at the first
                     ' catalog column.
@@ -186,10 +191,17 @@ Public Class SecDwgCatalog
                 xlApp.Cells(nextRow + r, 1).Activate()
                 xlApp.DisplayAlerts = True
                 xlApp.Interactive = True
-                xlApp.Calculation = -4105
+                xlApp.Calculation = CalMod
                 xlApp.ScreenUpdating = True
             Catch ex As Exception
                 EchoString(ActEdt, ex.ToString, True)
+                If PrgOn Then ProgressStop(ActEdt)
+                If xlApp IsNot Nothing Then
+                    xlApp.DisplayAlerts = True
+                    xlApp.Interactive = True
+                    If CalMod IsNot Nothing Then xlApp.Calculation = CalMod
+                    xlApp.ScreenUpdating = True
+                End If
             Finally
                 ExcelStop(xlApp)
             End Try
