@@ -337,8 +337,12 @@ Partial Public Class SecLayerImport
             DoEvents()
             'Connect to an instance of the Excel application
             Dim APP2 As Object : APP2 = GetObject(, "Excel.Application")
+            'Make sure a workbook is open
+            If APP2.ActiveWorkbook Is Nothing Then
+                MsgBox("No Microsoft Excel workbook is open." _
+                         & vbCrLf & "Open a spreadsheet file, then choose the checkmark button to try again.", vbExclamation)
             'Make sure we are communicating with XL 2000 or above
-            If Int(Val(APP2.Version)) >= 9 Then
+            ElseIf Int(Val(APP2.Version)) >= 9 Then
                 'Get a reference to the active worksheet
                 Dim Prp2 As Object : Prp2 = APP2.ActiveSheet
                 'Find the selected range
@@ -349,7 +353,7 @@ Partial Public Class SecLayerImport
                 TotRows.Text = Sel2.Rows.Count
                 TotCols.Text = Sel2.Columns.Count
                 'Check to see if entire sheet is selected
-                If TotRows.Text = "65536" And TotCols.Text = "256" Then
+                If TotRows.Text = CStr(Prp2.Rows.Count) And TotCols.Text = CStr(Prp2.Columns.Count) Then
                     'Tell user to select only the data
                     MsgBox("Notice: Entire sheet is selected!  Select only the portion" _
                                 & vbCrLf & "of the sheet containing data you wish to process," _
