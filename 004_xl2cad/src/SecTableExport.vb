@@ -39,6 +39,7 @@ Public Class SecTableExport
                     Dim TblHit As Integer = 0 'Count Tables
                     Dim WksHit As Integer = 0 'Count Bookmarks
                     TopFrm.Text = "Processing (" + PrcNam + ")"
+                    Try
                     ' This is a separate database with no document, so the drawing is read without
                     ' opening it in the editor.
                     Using DwgDbase As New Autodesk.AutoCAD.DatabaseServices.Database(False, False)
@@ -101,6 +102,9 @@ Public Class SecTableExport
                             End If
                             DwgTrans.Commit()
                         End Using : End Using
+                    Catch ex As Exception
+                        Res = "Failed, " & ex.Message
+                    End Try
                 End If
                 ' Column 1 holds the outcome for every row, whether it was skipped or exported.
                 PrcGrd.Rows(Itm).Cells(1).Value = Res
