@@ -128,16 +128,20 @@ Public Class JobsAnnoPropTests
         Dim bk As String = Book(h)
         Dim a As String = h.WriteFile("a.dwg", Dwg(
             Obj("DBText 100", {"TextString = old"}.Concat(Link(bk, "XLTOOL_A")).ToArray),
+            Obj("DBText 101", {"TextString = kept"}.Concat(Link(bk, "XLTOOL_GONE")).ToArray),
             Obj("BlockTableRecord 200", "Name = TAG"),
             Obj("BlockReference 210", {"Name = TAG", "Position = 10,10,0"}.Concat(Link(bk, "XLTOOL_B")).ToArray),
             Obj("AttributeReference 211 owner=210", {"Tag = QTY", "TextString = 0"}.Concat(Link(bk, "XLTOOL_B")).ToArray)))
         Try
             h.RunHost(Nothing, NoUpdates)
-            h.RunHost(a, "XL2CADTLU", "100 210", "QSAVE", "QUIT")
+            h.RunHost(a, "XL2CADTLU", "100 101 210", "QSAVE", "QUIT")
             Dim t As String = Saved(a, "OBJECT DBText 100")
             Assert.Contains("TextString = Main Door 90", t)
             Assert.DoesNotContain("2020-01-01", t)
             Assert.Contains("TextString = 42", Saved(a, "OBJECT AttributeReference 211"))
+            ' A text whose range name is gone from the book keeps its text and its time.
+            Assert.Contains("TextString = kept", Saved(a, "OBJECT DBText 101"))
+            Assert.Contains("2020-01-01", Saved(a, "OBJECT DBText 101"))
             ' The hidden EXCEL it started is quit again.
             Assert.True(Threading.SpinWait.SpinUntil(Function() h.ExcelProcesses.Count = 0, 10000))
         Finally

@@ -127,6 +127,7 @@ END
 OBJECT Xrecord 61 owner=60 key=R1
   Data = 301 C:\Data\b.xlsx
   Data = 301 E:\Other\c.xlsx
+  Data = 301 C:\DataOld\s.xlsx
 END
 OBJECT BlockTableRecord 20
   Name = XL2CAD_1
@@ -153,7 +154,18 @@ END
         Dim newer As String = h.WriteFile("new.dwg", "STANDIN-DRAWING 1
 Version = AC1040
 ")
+        ' A drawing whose links all lie outside the old folder is left as it is.
+        Dim other As String = h.WriteFile("g.dwg", "STANDIN-DRAWING 1
+Version = AC1024
+OBJECT DBDictionary 60 key=DSXLTOOL3EXP
+END
+OBJECT Xrecord 61 owner=60 key=R1
+  Data = 301 E:\Other\c.xlsx
+END
+")
+        Dim untouched As String = File.ReadAllText(other)
         Dim output As String = h.RunHost(Nothing, "XL2CADTFR", "!click AddFiles", "!file " & f, "!click AddFiles", "!file " & newer,
+                                         "!click AddFiles", "!file " & other,
                                          "!set PthOld C:\Data", "!set PthNew D:\Share", "!check DwgBak 1", "!check PreDat 1",
                                          "!click StartStop", "!close", "QUIT")
         Assert.Contains("[new.dwg] Incompatible Drawing!", output)
@@ -161,12 +173,15 @@ Version = AC1040
         Dim saved As String = File.ReadAllText(f)
         Assert.Contains("Data = 301 D:\Share\b.xlsx", saved)
         Assert.Contains("Data = 301 E:\Other\c.xlsx", saved)
+        Assert.Contains("Data = 301 C:\DataOld\s.xlsx", saved)
         Assert.Contains("XData = 1000 D:\Share\sub\t.xlsx", saved)
         Assert.Contains("XData = 1000 D:\Share\n.xlsx", saved)
         Assert.Contains("XData = 1000 C:\Data\n.xlsx", saved)
         Assert.Contains("Version = AC1032", saved)
         Assert.Equal(old, File.ReadAllText(Path.Combine(h.Work, "f.bak")))
         Assert.Equal(stamp, File.GetLastWriteTime(f))
+        Assert.Equal(untouched, File.ReadAllText(other))
+        Assert.False(File.Exists(Path.Combine(h.Work, "g.bak")))
     End Sub
 
     ' An Excel workbook with one sheet, open in the EXCEL stand-in with a cell selected.

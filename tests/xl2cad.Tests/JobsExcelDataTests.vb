@@ -204,6 +204,9 @@ Public Class JobsExcelDataTests
         Try
             Host(h, a, "XL2CADTBE", "300 301", "Yes", "QUIT")
             Dim xl As Object = Harness.ExcelApp(p)
+            ' A second export over the same cells replaces the comments of the first.
+            xl.ActiveSheet.Range("B2").Select()
+            Assert.DoesNotContain("Excel Does Not Appear Ready", Host(h, a, "XL2CADTBE", "300 301", "Yes", "QUIT"))
             Assert.Equal("TAG", CStr(xl.ActiveSheet.Name))
             Assert.Equal("NUM | DESC", Row(xl, 2, 2, 2))
             Assert.Equal("1 | Upper", Row(xl, 3, 2, 2))
@@ -213,6 +216,13 @@ Public Class JobsExcelDataTests
         Finally
             h.StopExcel()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AttributeExportWithoutExcelSaysExcelIsNotReady()
+        Dim h As New Harness
+        Dim output As String = Host(h, h.WriteFile("a.dwg", Tags), "XL2CADTBE", "300 301", "Yes", "QUIT")
+        Assert.Contains("Excel Does Not Appear Ready", output)
     End Sub
 
     <Fact>
@@ -291,13 +301,15 @@ Public Class JobsExcelDataTests
         Dim a As String = h.WriteFile("a.dwg", Dwg("OBJECT LayerTableRecord|  Name = Pipes|  Color = 3|END"))
         Dim refused As String = Host(h, a, "XL2CADTLI", "!click OK", "!close", "QUIT")
         Assert.Contains("Microsoft Excel file does not appear to be running.", refused)
-        h.StartExcel(Book(h, "Name|On|Freeze|Lock|Color|Description", "Pipes|Y|N|L|red|water", "Cables|N|F|N|0,0,255|power"), "Sheet1!A1:F3")
+        h.StartExcel(Book(h, "Name|On|Freeze|Lock|Color|Description", "Pipes|Y|N|L|red|water", "Cables|N|F|N|0,0,255|power", "Gas|Y|N|L||gas"), "Sheet1!A1:F4")
         Try
             Dim output As String = Host(h, a, "XL2CADTLI", "!dump", "!click Accept", "QSAVE", "QUIT")
             Dim saved As String = File.ReadAllText(a)
             Assert.Contains("Name = Cables", saved)
             Assert.Contains("Description = water", saved)
             Assert.Contains("Description = power", saved)
+            ' A blank colour cell leaves the new layer's colour as it was.
+            Assert.Contains("Name = Gas" & vbLf & "  Color = 7", saved)
         Finally
             h.StopExcel()
         End Try

@@ -146,9 +146,12 @@ Public Class JobsLinkManageTests
         Dim stale As String = h.WriteFile("stale.dwg", Dwg(Linked("T1", "200", bk, "0")))
         Dim locked As String = h.WriteFile("locked.dwg", Dwg(Linked("T1", "200", bk, "1")))
         Dim fresh As String = h.WriteFile("fresh.dwg", Dwg(Linked("T1", "200", bk, "0")).Replace(OldTime, Date.Now.AddDays(1).ToString("yyyy-MM-dd HH:mm:ss")))
+        ' A file that is not a drawing is reported and the scan goes on.
+        Dim bad As String = h.WriteFile("bad.dwg", "not a drawing")
         Settings(h, True, False)
-        Dim output As String = h.RunHost(Nothing, "XL2CADUD", "!click AddFil", "!file " & stale, "!click AddFil", "!file " & locked, "!click AddFil", "!file " & fresh, "!click StaStp", "!dump", "!click UpdRes", "!close", "QUIT")
+        Dim output As String = h.RunHost(Nothing, "XL2CADUD", "!click AddFil", "!file " & bad, "!click AddFil", "!file " & stale, "!click AddFil", "!file " & locked, "!click AddFil", "!file " & fresh, "!click StaStp", "!dump", "!click UpdRes", "!close", "QUIT")
 
+        Assert.Contains("[bad.dwg] Unreadable Drawing!", output)
         Assert.Contains("item 0 [x] " & stale, output)
         Assert.DoesNotContain("item 1 [x]", output)
         Assert.Contains("[2] Saved " & stale, output)

@@ -86,6 +86,18 @@ Public Class JobsLinkTests
         Assert.Contains("Position = 100,50,0", saved)
         Assert.Contains("Color = 255,255,0", saved)
         Assert.Equal({"6.00", bk, "0", "PARTS"}, Link(dwg).Take(4))
+
+        ' A merged cell reaching past the range's last column is drawn clipped at that column.
+        Dim h2 As New Harness
+        Dim wide As String = Book(h2, 12)
+        Using wb As New XLWorkbook(wide)
+            wb.Worksheet("Sheet1").Range("B3:C3").Merge()
+            wb.Save()
+        End Using
+        Dim dwg2 As String = h2.WriteFile("a.dwg", Blank)
+        Mode(h2, True, False)
+        h2.RunHost(dwg2, "XL2CADCN", "!click DirSel", "!file " & wide, "!click Accept", "!click OK", "QSAVE", "QUIT")
+        Assert.Equal({"Item", "Qty", "Bolt", "12", "Nut", "30"}, Texts(dwg2))
     End Sub
 
     <Fact>
