@@ -173,18 +173,18 @@ Public Module SecAnnoLinkSupp
 
         If PrcFilLst.Count > 0 Then
             For Each fil As String In PrcFilLst
-                Dim DidIt As Boolean = False
+                Dim ExcStarted As Boolean = False
                 Dim ExcApp As Object
                 Try
                     ' Attach to a running Excel first so the user's session and open workbooks are
                     ' reused.
                     ExcApp = GetObject(, "Excel.Application")
                 Catch ex As System.Exception
-                    ' No Excel is running, so a hidden one is started. DidIt marks it as ours to
-                    ' quit afterwards.
+                    ' No Excel is running, so a hidden one is started. ExcStarted marks it as ours
+                    ' to quit afterwards.
                     ExcApp = CreateObject("Excel.Application")
                     ExcApp.Application.Visible = False
-                    DidIt = True
+                    ExcStarted = True
                 End Try
                 Try
                 Dim WkbNum As Integer = -1
@@ -255,7 +255,7 @@ Public Module SecAnnoLinkSupp
                     Call Redraw(ActEdt, Nothing, 1)
                     ' Only an instance started here is closed. Alerts are off so Quit does not
                     ' prompt to save.
-                    If DidIt Then
+                    If ExcStarted Then
                         ExcApp.DisplayAlerts = False
                         ExcApp.Quit()
                     End If
@@ -263,7 +263,7 @@ Public Module SecAnnoLinkSupp
                     tx.Commit()
                 End Using
                 Finally
-                    If DidIt AndAlso ExcApp IsNot Nothing Then
+                    If ExcStarted AndAlso ExcApp IsNot Nothing Then
                         ExcApp.DisplayAlerts = False
                         ExcApp.Quit()
                         ReleaseComObject(ExcApp)

@@ -145,15 +145,15 @@ Public Module SecAnnoLinkSupp
             '--------------------------------------------------
             Dim XlsApp As Object
             For Each XlsFil As String In UpdDwg
-                Dim AppAlready As Boolean = False
+                Dim XlsStarted As Boolean = False
                 Try
-                    ' Attaches to a running Excel. AppAlready is True only when Excel was started
+                    ' Attaches to a running Excel. XlsStarted is True only when Excel was started
                     ' here, and only that instance is quit afterwards.
                     XlsApp = GetObject(, "Excel.Application")
                 Catch ex As Exception
                     XlsApp = CreateObject("Excel.Application")
                     XlsApp.Application.Visible = False
-                    AppAlready = True
+                    XlsStarted = True
                 End Try
                 Try
                 Dim BkIdx As Integer = -1
@@ -224,7 +224,7 @@ Public Module SecAnnoLinkSupp
                         End If
                     Next
                     Redraw(ActEdt, Nothing, 1)
-                    If AppAlready = True Then
+                    If XlsStarted = True Then
                         ' Stops Excel from prompting to save when it quits.
                         XlsApp.DisplayAlerts = False
                         XlsApp.Quit()
@@ -234,7 +234,7 @@ Public Module SecAnnoLinkSupp
                 End Using
                 Finally
                     ' On an error, a hidden Excel started here is quit too.
-                    If AppAlready AndAlso XlsApp IsNot Nothing Then
+                    If XlsStarted AndAlso XlsApp IsNot Nothing Then
                         XlsApp.DisplayAlerts = False
                         XlsApp.Quit()
                         XlsApp = Nothing
