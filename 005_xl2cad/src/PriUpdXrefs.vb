@@ -54,8 +54,8 @@ Module PriUpdXrefs
         If colStr.Count > 0 Then
             ' A single hidden COM instance serves every path. It is created only when at least one
             ' path was found.
-            Dim xlApp As Object = CreateObject(SupExtEditor.ComAppString(SupExtEditor.ActEdt), "")
-            xlApp.Visible = False
+            Dim AcadApp As Object = CreateObject(SupExtEditor.ComAppString(SupExtEditor.ActEdt), "")
+            AcadApp.Visible = False
             Try
             For Each strPth As String In colStr
                 ' A missing file is reported and skipped, and the loop goes on to the next path.
@@ -63,18 +63,18 @@ Module PriUpdXrefs
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Xref [" & strPth & "] Updating.", True)
                     ' Lets the echoed message display before the blocking open call.
                     SupGenSystem.DoEvents()
-                    Dim xlBook As Object = xlApp.Documents.Open(strPth)
+                    Dim AcadDocm As Object = AcadApp.Documents.Open(strPth)
                     ' Closing with True saves the file, and that save is what refreshes the linked
                     ' content.
-                    xlBook.Close(True)
+                    AcadDocm.Close(True)
                 Else
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Xref [" & strPth & "] Not Found!", True)
                     SupGenSystem.DoEvents()
                 End If
             Next
             Finally
-            xlApp.Quit()
-            xlApp = Nothing
+            AcadApp.Quit()
+            AcadApp = Nothing
             End Try
         End If
 
