@@ -29,52 +29,52 @@ Public Class SecDwgCatalog
             End If
 
             ' Get The Excel Object
-            Dim oSht As Object = Nothing
+            Dim oApp As Object = Nothing
             Dim Prg As Boolean = False
             Dim Cal As Object = Nothing
             ' Any exception is echoed to the editor, the Excel object is still released in
             ' Finally, and the dialog closes either way.
             Try
                 ' Get The Excel Application
-                oSht = ExcelStart()
+                oApp = ExcelStart()
 
                 ' Get The Current Selection
-                x = CInt(oSht.Selection.Row)
+                x = CInt(oApp.Selection.Row)
                 ' Row and Column of a multi-cell selection give its top-left cell, so the catalog
                 ' starts there.
-                y = CInt(oSht.Selection.Column)
+                y = CInt(oApp.Selection.Column)
 
                 ' Got It So Start Modifying It Directly
-                Cal = oSht.Calculation
-                oSht.Calculation = -4135
+                Cal = oApp.Calculation
+                oApp.Calculation = -4135
                 ' With calculation set to manual (-4135, xlCalculationManual) and screen updating,
                 ' interaction and alerts off, the per-cell writes below run without recalculating
                 ' or redrawing. The calculation mode saved here comes back further down, on the
                 ' success path, and in the Catch block when an exception occurs.
-                oSht.ScreenUpdating = False
-                oSht.Interactive = False
-                oSht.DisplayAlerts = False
+                oApp.ScreenUpdating = False
+                oApp.Interactive = False
+                oApp.DisplayAlerts = False
 
                 ' Preview Column (If Not None)
                 If (PrvScl.Text <> "None") Then
 
                     ' Activate First Cell So We Start At
                     ' Row = Selected Row And Column = Selected Column + I
-                    oSht.Cells(x, y + i).Activate()
+                    oApp.Cells(x, y + i).Activate()
 
                     ' Make Sure Wrap Text Is Turned Off
                     ' And Pilot The Column For Text
-                    oSht.ActiveCell.WrapText = False
+                    oApp.ActiveCell.WrapText = False
                     ' -4108 is xlCenter; headings are centered.
-                    oSht.ActiveCell.HorizontalAlignment = -4108
+                    oApp.ActiveCell.HorizontalAlignment = -4108
                     ' "@" is Excel's Text format, so values are kept as written rather than
                     ' converted to numbers or dates.
-                    oSht.ActiveCell.NumberFormat = "@"
+                    oApp.ActiveCell.NumberFormat = "@"
 
                     ' Put In Our Heading Text
-                    oSht.ActiveCell.Font.Bold = True
-                    oSht.ActiveCell.Value = "Preview"
-                    oSht.ActiveCell.ColumnWidth = 18
+                    oApp.ActiveCell.Font.Bold = True
+                    oApp.ActiveCell.Value = "Preview"
+                    oApp.ActiveCell.ColumnWidth = 18
 
                     ' Bump The I Variable To The Next Column
                     i = i + 1
@@ -86,18 +86,18 @@ Public Class SecDwgCatalog
 
                     ' Activate First Cell So We Start At
                     ' Row = Selected Row And Column = Selected Column + I
-                    oSht.Cells(x, y + i).Activate()
+                    oApp.Cells(x, y + i).Activate()
 
                     ' Make Sure Wrap Text Is Turned Off
                     ' And Pilot The Column For Text
-                    oSht.ActiveCell.WrapText = False
-                    oSht.ActiveCell.HorizontalAlignment = -4108
-                    oSht.ActiveCell.NumberFormat = "@"
+                    oApp.ActiveCell.WrapText = False
+                    oApp.ActiveCell.HorizontalAlignment = -4108
+                    oApp.ActiveCell.NumberFormat = "@"
 
                     ' Put In Our Heading Text
-                    oSht.ActiveCell.Font.Bold = True
-                    oSht.ActiveCell.Value = "File Name"
-                    oSht.ActiveCell.ColumnWidth = 32
+                    oApp.ActiveCell.Font.Bold = True
+                    oApp.ActiveCell.Value = "File Name"
+                    oApp.ActiveCell.ColumnWidth = 32
 
                     ' Bump The I Variable To The Next Column
                     i = i + 1
@@ -109,18 +109,18 @@ Public Class SecDwgCatalog
 
                     ' Activate First Cell So We Start At
                     ' Row = Selected Row And Column = Selected Column + I
-                    oSht.Cells(x, y + i).Activate()
+                    oApp.Cells(x, y + i).Activate()
 
                     ' Make Sure Wrap Text Is Turned Off
                     ' And Pilot The Column For Text
-                    oSht.ActiveCell.WrapText = False
-                    oSht.ActiveCell.HorizontalAlignment = -4108
-                    oSht.ActiveCell.NumberFormat = "@"
+                    oApp.ActiveCell.WrapText = False
+                    oApp.ActiveCell.HorizontalAlignment = -4108
+                    oApp.ActiveCell.NumberFormat = "@"
 
                     ' Put In Our Heading Text
-                    oSht.ActiveCell.Font.Bold = True
-                    oSht.ActiveCell.Value = "Version"
-                    oSht.ActiveCell.ColumnWidth = 7
+                    oApp.ActiveCell.Font.Bold = True
+                    oApp.ActiveCell.Value = "Version"
+                    oApp.ActiveCell.ColumnWidth = 7
 
                     ' Bump The I Variable To The Next Column
                     i = i + 1
@@ -132,18 +132,18 @@ Public Class SecDwgCatalog
 
                     ' Activate First Cell So We Start At
                     ' Row = Selected Row And Column = Selected Column + I
-                    oSht.Cells(x, y + i).Activate()
+                    oApp.Cells(x, y + i).Activate()
 
                     ' Make Sure Wrap Text Is Turned Off
                     ' And Pilot The Column For Text
-                    oSht.ActiveCell.WrapText = False
-                    oSht.ActiveCell.HorizontalAlignment = -4108
-                    oSht.ActiveCell.NumberFormat = "@"
+                    oApp.ActiveCell.WrapText = False
+                    oApp.ActiveCell.HorizontalAlignment = -4108
+                    oApp.ActiveCell.NumberFormat = "@"
 
                     ' Put In Our Heading Text
-                    oSht.ActiveCell.Font.Bold = True
-                    oSht.ActiveCell.Value = "File Size"
-                    oSht.ActiveCell.ColumnWidth = 9
+                    oApp.ActiveCell.Font.Bold = True
+                    oApp.ActiveCell.Value = "File Size"
+                    oApp.ActiveCell.ColumnWidth = 9
 
                     ' Bump The I Variable To The Next Column
                     i = i + 1
@@ -155,18 +155,18 @@ Public Class SecDwgCatalog
 
                     ' Activate First Cell So We Start At
                     ' Row = Selected Row And Column = Selected Column + I
-                    oSht.Cells(x, y + i).Activate()
+                    oApp.Cells(x, y + i).Activate()
 
                     ' Make Sure Wrap Text Is Turned Off
                     ' And Pilot The Column For Text
-                    oSht.ActiveCell.WrapText = False
-                    oSht.ActiveCell.HorizontalAlignment = -4108
-                    oSht.ActiveCell.NumberFormat = "@"
+                    oApp.ActiveCell.WrapText = False
+                    oApp.ActiveCell.HorizontalAlignment = -4108
+                    oApp.ActiveCell.NumberFormat = "@"
 
                     ' Put In Our Heading Text
-                    oSht.ActiveCell.Font.Bold = True
-                    oSht.ActiveCell.Value = "Date/Time"
-                    oSht.ActiveCell.ColumnWidth = 12
+                    oApp.ActiveCell.Font.Bold = True
+                    oApp.ActiveCell.Value = "Date/Time"
+                    oApp.ActiveCell.ColumnWidth = 12
 
                     ' Bump The I Variable To The Next Column
                     i = i + 1
@@ -205,7 +205,7 @@ Public Class SecDwgCatalog
 
                         ' Activate First Cell So We Start At
                         '   Row = Selected Row + J And Column = Selected Column + I
-                        oSht.Cells(x + j, y + i).Activate()
+                        oApp.Cells(x + j, y + i).Activate()
 
                         Dim Wth As Short, Hit As Short
                         Dim Fln As String = System.IO.Path.GetTempPath() & "tempfile.png"
@@ -238,12 +238,12 @@ Public Class SecDwgCatalog
                                 End Using
 
                                 ' Add The Image To The Spreadsheet
-                                oSht.ActiveSheet.Shapes.AddPicture(Fln, False, True,
-                                    oSht.ActiveCell.Left + (oSht.ActiveCell.Width / 2) - (Wth * 0.75 / 2),
-                                    oSht.ActiveCell.Top + 2, (Wth * 0.75), (Hit * 0.75))
+                                oApp.ActiveSheet.Shapes.AddPicture(Fln, False, True,
+                                    oApp.ActiveCell.Left + (oApp.ActiveCell.Width / 2) - (Wth * 0.75 / 2),
+                                    oApp.ActiveCell.Top + 2, (Wth * 0.75), (Hit * 0.75))
 
                                 ' Size The Row To Fit The Image
-                                oSht.ActiveCell.RowHeight = Hit * 0.9
+                                oApp.ActiveCell.RowHeight = Hit * 0.9
 
                             End If
                         End Using
@@ -258,13 +258,13 @@ Public Class SecDwgCatalog
 
                         ' Activate First Cell so We Start At
                         '   Row = Selected Row + J and Column = Selected Column + I
-                        oSht.Cells(x + j, y + i).Activate()
+                        oApp.Cells(x + j, y + i).Activate()
 
                         ' Align The Cell And Format It As Text
-                        oSht.ActiveCell.HorizontalAlignment = -4131
+                        oApp.ActiveCell.HorizontalAlignment = -4131
                         ' -4131 is xlLeft.
-                        oSht.ActiveCell.NumberFormat = "@"
-                        oSht.ActiveCell.Value = Fil
+                        oApp.ActiveCell.NumberFormat = "@"
+                        oApp.ActiveCell.Value = Fil
 
                         ' Bump The I Variable To The Next Column
                         i = i + 1
@@ -276,13 +276,13 @@ Public Class SecDwgCatalog
 
                         ' Activate First Cell so We Start At
                         '   Row = Selected Row + J and Column = Selected Column + I
-                        oSht.Cells(x + j, y + i).Activate()
+                        oApp.Cells(x + j, y + i).Activate()
 
                         ' Align The Cell And Format It As Text
-                        oSht.ActiveCell.HorizontalAlignment = -4152
+                        oApp.ActiveCell.HorizontalAlignment = -4152
                         ' -4152 is xlRight.
-                        oSht.ActiveCell.NumberFormat = "@"
-                        oSht.ActiveCell.Value = DwgVersStr(Fil)
+                        oApp.ActiveCell.NumberFormat = "@"
+                        oApp.ActiveCell.Value = DwgVersStr(Fil)
 
                         ' Bump The I Variable To The Next Column
                         i = i + 1
@@ -294,15 +294,15 @@ Public Class SecDwgCatalog
 
                         ' Activate First Cell so We Start At
                         '   Row = Selected Row + J and Column = Selected Column + I
-                        oSht.Cells(x + j, y + i).Activate()
+                        oApp.Cells(x + j, y + i).Activate()
 
                         ' Align The Cell And Format It As Text
-                        oSht.ActiveCell.HorizontalAlignment = -4152
-                        oSht.ActiveCell.NumberFormat = "@"
+                        oApp.ActiveCell.HorizontalAlignment = -4152
+                        oApp.ActiveCell.NumberFormat = "@"
                         ' FileLen / 1024 is a Double that the format rounds to whole KB with group
                         ' separators: 1536000 bytes gives "1,500KB". A file under 512 bytes rounds
                         ' to 0, which "#" prints as nothing, leaving just "KB".
-                        oSht.ActiveCell.Value = Format(FileLen(Fil) / 1024, "###,###,###") & "KB"
+                        oApp.ActiveCell.Value = Format(FileLen(Fil) / 1024, "###,###,###") & "KB"
 
                         ' Bump The I Variable To The Next Column
                         i = i + 1
@@ -314,14 +314,14 @@ Public Class SecDwgCatalog
 
                         ' Activate First Cell so We Start At
                         '   Row = Selected Row + J and Column = Selected Column + I
-                        oSht.Cells(x + j, y + i).Activate()
+                        oApp.Cells(x + j, y + i).Activate()
 
                         ' Align The Cell And Format It As Text
-                        oSht.ActiveCell.HorizontalAlignment = -4131
-                        oSht.ActiveCell.NumberFormat = "@"
+                        oApp.ActiveCell.HorizontalAlignment = -4131
+                        oApp.ActiveCell.NumberFormat = "@"
                         ' Written as text in the current culture's date and time format, so Excel
                         ' does not treat it as a date value.
-                        oSht.ActiveCell.Value = System.IO.File.GetLastWriteTime(Fil).ToString
+                        oApp.ActiveCell.Value = System.IO.File.GetLastWriteTime(Fil).ToString
 
                         ' Bump The I Variable To The Next Column
                         i = i + 1
@@ -338,26 +338,26 @@ Public Class SecDwgCatalog
                 ProgressStop(ActEdt())
 
                 ' Unselect The Last Cell
-                oSht.Cells(x + j, 1).Activate()
+                oApp.Cells(x + j, 1).Activate()
 
                 ' Set Our Changes Back To Visible
-                oSht.DisplayAlerts = True
-                oSht.Interactive = True
-                oSht.Calculation = Cal
-                oSht.ScreenUpdating = True
+                oApp.DisplayAlerts = True
+                oApp.Interactive = True
+                oApp.Calculation = Cal
+                oApp.ScreenUpdating = True
 
             Catch ex As Exception
                 EchoString(ActEdt(), ex.ToString, True)
                 If (Prg) Then ProgressStop(ActEdt())
-                If Not (oSht Is Nothing) Then
-                    oSht.DisplayAlerts = True
-                    oSht.Interactive = True
-                    If Cal IsNot Nothing Then oSht.Calculation = Cal
-                    oSht.ScreenUpdating = True
+                If Not (oApp Is Nothing) Then
+                    oApp.DisplayAlerts = True
+                    oApp.Interactive = True
+                    If Cal IsNot Nothing Then oApp.Calculation = Cal
+                    oApp.ScreenUpdating = True
                 End If
             Finally
                 ' Discard The Object
-                ExcelStop(oSht)
+                ExcelStop(oApp)
             End Try
 
             ' Bye Bye...
