@@ -300,10 +300,9 @@ Public Module SupExtCircularArc
                 SumWgt += WgtLst(CirIdx)
                 RadLst.Add(CirObj.Radius)
             Next
-            Dim TmpSum As Double = SumWgt
-            Dim AveYPnt As Double = SumYPnt / TmpSum
-            Dim AveXPnt As Double = SumXPnt / TmpSum
-            Dim AveZPnt As Double = SumZPnt / TmpSum
+            Dim AveYPnt As Double = SumYPnt / SumWgt
+            Dim AveXPnt As Double = SumXPnt / SumWgt
+            Dim AveZPnt As Double = SumZPnt / SumWgt
             Dim AvePnt As New SrvGe.Point3d(AveXPnt, AveYPnt, AveZPnt)
             Dim AveRad As Double = SupGenDouble.Average(RadLst, WgtLst)
             Dim Pnt1 As New SrvGe.Point3d
