@@ -441,12 +441,12 @@ Module PriSupport
                         ' this drawing.
                         If Not CelObj.FilPat.ToUpper = "NONE" Then
 
-                            Dim FilCol As List(Of Point3d)
-                            FilCol = New List(Of Point3d)
-                            FilCol.Add(New Point3d(ColPos, RowPos - CelExtHgt, 0))
-                            FilCol.Add(New Point3d(ColPos, RowPos, 0))
-                            FilCol.Add(New Point3d(ColPos + CelExtWid, RowPos, 0))
-                            FilCol.Add(New Point3d(ColPos + CelExtWid, RowPos - CelExtHgt, 0))
+                            Dim FilPnt As List(Of Point3d)
+                            FilPnt = New List(Of Point3d)
+                            FilPnt.Add(New Point3d(ColPos, RowPos - CelExtHgt, 0))
+                            FilPnt.Add(New Point3d(ColPos, RowPos, 0))
+                            FilPnt.Add(New Point3d(ColPos + CelExtWid, RowPos, 0))
+                            FilPnt.Add(New Point3d(ColPos + CelExtWid, RowPos - CelExtHgt, 0))
 
                             Select Case CelObj.FilPat.ToUpper
 
@@ -459,7 +459,7 @@ Module PriSupport
                                         ' A SOLID joins its corners in the order 1-2-4-3. Passing
                                         ' the rectangle points as 0, 1, 3, 2 makes it fill the
                                         ' cell instead of drawing a bow-tie.
-                                        Dim TmpSol As Solid = New Solid(FilCol(0), FilCol(1), FilCol(3), FilCol(2))
+                                        Dim TmpSol As Solid = New Solid(FilPnt(0), FilPnt(1), FilPnt(3), FilPnt(2))
                                         TmpSol.SetDatabaseDefaults(SupExtDatabase.ActDbs)
                                         TmpSol.LayerId = SupExtDatabase.ActDbs.LayerZero
                                         TmpSol.Color = Value2Color(CelObj.FilCol)
@@ -551,7 +551,7 @@ Module PriSupport
                                     ' gets no fill at all.
                                     If HatPat.IsValid Then
 
-                                        Dim HatObj As Hatch = SupExtBlockRec.AddHatch(BlkTabRec, FilCol, HatPat, HatSca, SupGenMath.Deg2Rad(HatAng), HatAss, False)
+                                        Dim HatObj As Hatch = SupExtBlockRec.AddHatch(BlkTabRec, FilPnt, HatPat, HatSca, SupGenMath.Deg2Rad(HatAng), HatAss, False)
                                         BkgExt.AddExtents(HatObj.GeometricExtents)
 
                                         HatObj.EvaluateHatch(False)
@@ -1043,7 +1043,7 @@ Module PriSupport
                             End If
                         Next
 
-                        Dim SucFlg As Boolean = True
+                        Dim ErrFlg As Boolean = True
 
                         SupExtEditor.SetStatus(SupExtEditor.ActEdt, "Waiting for Excel Connection ... ")
                         ' DoEvents lets the status bar repaint before the Excel connection is
@@ -1065,9 +1065,9 @@ Module PriSupport
 
                                         For Each CurLnk As AppSupport.LinkDataType In PthNam.Value
 
-                                            ' SucFlg is inverted: False means the range was drawn.
+                                            ' ErrFlg stays True unless the range was drawn.
                                             ' It is reset for every link.
-                                            SucFlg = True
+                                            ErrFlg = True
 
                                             ' StySet is shared across links. If a link's style
                                             ' file is not found, the settings from the previous
@@ -1091,10 +1091,10 @@ Module PriSupport
                                                 ' file. The DrawToBlock overload that reads that
                                                 ' file deletes the images it names.
                                                 If ImpFil.IsValid AndAlso DrawToBlock(ImpFil, BTRRec.ObjectId) Then
-                                                    SucFlg = False
+                                                    ErrFlg = False
                                                 End If
 
-                                                If Not SucFlg Then
+                                                If Not ErrFlg Then
                                                     Dim AttMod(7) As Short
                                                     Dim AttVal(7) As Object
                                                     If SupExtEntity.XdataGet(XENRef, AppNam, AttMod, AttVal) Then
@@ -1160,19 +1160,19 @@ Module PriSupport
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Style File [" & AttVal(6) & "] Not Found, Using Previous Settings.", True)
                                     End If
 
-                                    Dim SucFlg As Boolean = True
+                                    Dim ErrFlg As Boolean = True
 
                                     Dim LnkDat As AppSupport.LinkDataType = AppSupport.LinkDataEval(AttVal)
                                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing (" & LnkDat.LnkNam & ") of (" & LnkDat.FilAct & ") ...", False)
 
                                     ' Only .XLSX sources are drawn. Any other extension falls
-                                    ' through with SucFlg still True and is reported as an error.
+                                    ' through with ErrFlg still True and is reported as an error.
                                     Select Case Path.GetExtension(LnkDat.FilAct).ToUpper
                                         Case ".XLSX"
                                             Dim TblDat As ExcelXmlDriver.TableData
                                             TblDat = ExcelXmlDriver.GetRangeCells(LnkDat.FilAct, LnkDat.LnkNam, SupExtEditor.DwgPath(SupExtEditor.ActEdt))
                                             If TblDat.ValRes Then
-                                                If DrawToBlock(TblDat, BTRRec.ObjectId) = True Then SucFlg = False
+                                                If DrawToBlock(TblDat, BTRRec.ObjectId) = True Then ErrFlg = False
                                             End If
                                     End Select
 
@@ -1183,7 +1183,7 @@ Module PriSupport
                                     AttVal(5) = File.GetLastWriteTime(LnkDat.FilAct).ToString
                                     SupExtEntity.XdataSet(CurIns, AttMod, AttVal)
 
-                                    If Not SucFlg Then
+                                    If Not ErrFlg Then
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing (" & AttVal(4) & ") of (" & AttVal(2) & ") ... Done.", True)
                                     Else
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing (" & AttVal(4) & ") of (" & AttVal(2) & ") ... Error!", True)
@@ -1324,12 +1324,12 @@ Module PriSupport
             ColNum = Math.Abs(ColNum)
             ' Bits above the third byte are dropped when the remaining value is reduced mod 256
             ' for the last component.
-            Dim BlrVal As Byte = ColNum Mod 256
+            Dim RedVal As Byte = ColNum Mod 256
             ColNum = ColNum \ 256
-            Dim GlrVal As Byte = ColNum Mod 256
+            Dim GrnVal As Byte = ColNum Mod 256
             ColNum = ColNum \ 256
-            Dim RlrVal As Byte = ColNum Mod 256
-            RetVal = Color.FromRgb(BlrVal, GlrVal, RlrVal)
+            Dim BluVal As Byte = ColNum Mod 256
+            RetVal = Color.FromRgb(RedVal, GrnVal, BluVal)
         End If
         Return RetVal
 
