@@ -104,17 +104,17 @@ Public Class AppDefaults
 
         If Me.Visible = True Then
 
-            Dim blnOut As Boolean = False
+            Dim blnOnScreen As Boolean = False
             For Each scrOpn As Screen In Screen.AllScreens
                 ' A form that is only partly inside one screen's working area, such as one
                 ' spanning two monitors, counts as outside and is recentred on its parent.
                 If scrOpn.WorkingArea.Contains(New Rectangle(Left, Top, Width, Height)) Then
-                    blnOut = True
+                    blnOnScreen = True
                     Exit For
                 End If
             Next
 
-            If blnOut = False Then
+            If blnOnScreen = False Then
                 Call Me.CenterToParent()
             End If
 

@@ -432,16 +432,16 @@ Public Class PriCreateNew
 
     Private Sub MainForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
         If Visible Then
-            Dim intBnd As Boolean = False
+            Dim blnOnScreen As Boolean = False
             For Each curScn As Screen In Screen.AllScreens
                 ' The dialog is recentered if any part of it lies outside every screen's working
                 ' area, for example after a monitor is removed.
                 If curScn.WorkingArea.Contains(New Drawing.Rectangle(Left, Top, Width, Height)) Then
-                    intBnd = True
+                    blnOnScreen = True
                     Exit For
                 End If
             Next
-            If Not intBnd Then Call Me.CenterToParent()
+            If Not blnOnScreen Then Call Me.CenterToParent()
         End If
     End Sub
 
@@ -472,7 +472,7 @@ Public Class PriCreateNew
     ''' </summary>
     Private Sub ActInitialize()
         'Initialize attributes as needed each session
-        Dim blnUpd As New List(Of String)
+        Dim lstVer As New List(Of String)
         'Assure current spreadsheet
         'formatted with correct attributes
         Dim datKey As String
@@ -486,14 +486,14 @@ Public Class PriCreateNew
             If regKey IsNot Nothing Then
                 tstVbo = regKey.GetValue("AccessVBOM")
                 If tstVbo Is Nothing Then
-                    blnUpd.Add(offDat)
+                    lstVer.Add(offDat)
                 ElseIf tstVbo = 0 Then
-                    blnUpd.Add(offDat)
+                    lstVer.Add(offDat)
                 End If
             End If
         Next
-        If blnUpd.Count > 0 Then
-            Dim voLoup As Boolean = False
+        If lstVer.Count > 0 Then
+            Dim blnExlRun As Boolean = False
             'Check and alert if Excel is running
             Dim intExl As Integer = Process.GetProcessesByName("EXCEL").Length
             ' If Excel is running, the user is asked to close it first. The values are written
@@ -508,17 +508,17 @@ Public Class PriCreateNew
                 alrMsg &= vbCrLf & "successful you should not see this message again."
                 Dim excAlr As MsgBoxResult = MsgBox(alrMsg,
                                                     MsgBoxStyle.Exclamation, "XL2CAD Configuration")
-                voLoup = True
+                blnExlRun = True
 
             End If
-            For Each offDat As String In blnUpd
+            For Each offDat As String In lstVer
                 datKey = "Software\Microsoft\Office\" & offDat & "\Excel\Security"
-                ' Opened writable. Each key in blnUpd was found to exist in the loop above.
+                ' Opened writable. Each key in lstVer was found to exist in the loop above.
                 Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey(datKey, True)
                 regKey.SetValue("AccessVBOM", 1, RegistryValueKind.DWord)
             Next
             'Close the dialog if Excel was running
-            If voLoup Then
+            If blnExlRun Then
                 ' The form is made invisible before closing so it does not flash on screen.
                 Me.Opacity = 0
                 Me.Close()

@@ -118,7 +118,7 @@ Public Class PriDwgUpdate
             Dim arrDwgs(SrcLst.Items.Count - 1) As String
             SrcLst.Items.CopyTo(arrDwgs, 0)
             For Each DwgName As String In arrDwgs
-                Dim Scanned As Boolean = False
+                Dim StlFnd As Boolean = False
                 ' Stop is only checked here, between drawings. A drawing that has started scanning
                 ' is always finished first.
                 If Not PrcAct Then Exit For
@@ -137,7 +137,7 @@ Public Class PriDwgUpdate
                                     ' One stale table is enough to list the drawing. The Exit For
                                     ' below only leaves the entity loop, so this check ends the
                                     ' layout loop.
-                                    If Scanned Then Exit For
+                                    If StlFnd Then Exit For
                                     Dim BlkRec As BlockTableRecord = DwgTrans.GetObject(BlkId, OpenMode.ForRead)
                                     If BlkRec.IsLayout Then
                                         For Each ObjIdNext As ObjectId In BlkRec
@@ -179,7 +179,7 @@ Public Class PriDwgUpdate
                                                                     ' Only tables whose status has the lowest bit clear
                                                                     ' are reported. For example, 2 is reported and 3 is
                                                                     ' not.
-                                                                    If (DefDataStat And 1) = 0 Then Scanned = True : Exit For
+                                                                    If (DefDataStat And 1) = 0 Then StlFnd = True : Exit For
                                                                 End If
                                                             End If
                                                         End If
@@ -198,7 +198,7 @@ Public Class PriDwgUpdate
                 Else
                     EchoString(ActEdt(), "[" & Path.GetFileName(DwgName) & "] Incompatible Drawing!", True)
                 End If
-                If Scanned Then
+                If StlFnd Then
                     ResLst.Items.Add(DwgName)
                     ResLst.SetItemChecked(ResLst.Items.Count - 1, True)
                 End If

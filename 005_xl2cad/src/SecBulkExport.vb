@@ -36,7 +36,7 @@ Public Class SecBulkExport
                 If Not File.Exists(Fle) Then
                     Msg = "Skipped, Drawing File Missing!"
                 ElseIf File.Exists(Path.ChangeExtension(Fle, ".dwl")) Then
-                    Msg = "Skipped, Drawing Lock Found!"
+                    Msg = "Skipped, Drawing Lock AddFlg!"
                 ElseIf (File.GetAttributes(Fle) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                     Msg = "Skipped, Drawing is Read Only!"
                 ElseIf DwgVersInt(Fle) > DwgVersMax() Then
@@ -282,17 +282,17 @@ Public Class SecBulkExport
     Private Sub Add2Grid(AddNam As String)
         ' Only .dwg paths pass, in any letter case; dropped folders and other files are ignored.
         If Path.GetExtension(AddNam).ToUpper = ".DWG" Then
-            Dim Found As Boolean = True
+            Dim AddFlg As Boolean = True
             If PrcGrd.Rows.Count > 0 Then
                 For I = 0 To PrcGrd.Rows.Count - 1
                     ' Paths are compared without regard to case, so a path already in the grid is
                     ' not added twice.
                     If UCase(AddNam) = UCase(PrcGrd.Rows(I).Cells(0).Value) Then
-                        Found = False : Exit For
+                        AddFlg = False : Exit For
                     End If
                 Next
             End If
-            If Found Then PrcGrd.Rows.Add(AddNam)
+            If AddFlg Then PrcGrd.Rows.Add(AddNam)
         End If
     End Sub
 

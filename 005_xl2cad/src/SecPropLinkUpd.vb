@@ -184,17 +184,17 @@ Public Class SecPropLinkUpd
     Private Sub MainForm_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
 
         If Me.Visible Then
-            Dim TmpBol As Boolean = False
+            Dim OnScreen As Boolean = False
             ' If the form is not wholly inside any screen's working area, it is centred on its
             ' parent.
             For Each TmpScn As Screen In Screen.AllScreens
                 Dim OwnBnd As New Rectangle(Left, Top, Width, Height)
                 If TmpScn.WorkingArea.Contains(OwnBnd) Then
-                    TmpBol = True
+                    OnScreen = True
                     Exit For
                 End If
             Next
-            If Not TmpBol Then CenterToParent()
+            If Not OnScreen Then CenterToParent()
         End If
 
     End Sub
