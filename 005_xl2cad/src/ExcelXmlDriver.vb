@@ -138,13 +138,13 @@ Module ExcelXmlDriver
 
 		'' anchor coordinates
 		Dim ColFrm As Integer
-		Dim RofFrm As Integer
-		Dim RowFrm As Integer
 		Dim CofFrm As Integer
+		Dim RowFrm As Integer
+		Dim RofFrm As Integer
 		Dim ColTo As Integer
-		Dim RofTo As Integer
-		Dim RowTo As Integer
 		Dim CofTo As Integer
+		Dim RowTo As Integer
+		Dim RofTo As Integer
 
 		'' open workbook with xml library
 		Using XlsWrk As XLWorkbook = New XLWorkbook(FilNam)
@@ -310,7 +310,7 @@ Module ExcelXmlDriver
 													If NewCel.BrdCol IsNot Nothing Then
 
 														'' check for last item
-														Dim AddLst As Boolean = False
+														Dim HasBrd As Boolean = False
 
 														'' check for border already added
 														For Each NewBrd As Border In NewCel.BrdCol
@@ -324,13 +324,13 @@ Module ExcelXmlDriver
 																' bottom row. The master list is created on first
 																' need, since Borders returns Nothing when the first
 																' cell has none.
-																AddLst = True
+																HasBrd = True
 
 															End If
 
 														Next
 
-														If Not AddLst Then NewCel.BrdCol.Add(item:=CurBrd)
+														If Not HasBrd Then NewCel.BrdCol.Add(item:=CurBrd)
 
 													End If
 
@@ -488,13 +488,13 @@ Module ExcelXmlDriver
 				Next
 
 				'' get sheet file name
-				Dim RelNam As String = Path.GetFileName(ShtIdx(key:=WrkBok(key:=RetVal.ShtNam.ToUpper)))
+				Dim ShtFil As String = Path.GetFileName(ShtIdx(key:=WrkBok(key:=RetVal.ShtNam.ToUpper)))
 
 				'' create sheet relationship name
-				Dim ShtRel As String = "xl/worksheets/_rels/" & RelNam & ".rels"
+				Dim ShtRel As String = "xl/worksheets/_rels/" & ShtFil & ".rels"
 
 				'' assume no drawing
-				Dim DrwTyp As String = ""
+				Dim DrwPth As String = ""
 
 				'' check for sheet relationships
 				If ArcFil.ContainsEntry(ShtRel) Then
@@ -512,7 +512,7 @@ Module ExcelXmlDriver
 						If FndNod.Attributes("Type").InnerText.EndsWith("/drawing") Then
 
 							'' create drawing name
-							DrwTyp = "xl/drawings/" & Path.GetFileName(FndNod.Attributes("Target").InnerText)
+							DrwPth = "xl/drawings/" & Path.GetFileName(FndNod.Attributes("Target").InnerText)
 
 						End If
 
@@ -521,7 +521,7 @@ Module ExcelXmlDriver
 				End If
 
 				'' check for file existence
-				If ArcFil.ContainsEntry(DrwTyp) Then
+				If ArcFil.ContainsEntry(DrwPth) Then
 
 					'' create entry dictionary
 					Dim EntIdx As New Dictionary(Of String, String)
@@ -534,7 +534,7 @@ Module ExcelXmlDriver
 					For Each TstEnt As ZipEntry In ArcFil.Entries
 
 						'' check for match
-						If String.Equals(TstEnt.FileName, "xl/drawings/_rels/" & Path.GetFileName(DrwTyp) & ".rels", StringComparison.OrdinalIgnoreCase) Then
+						If String.Equals(TstEnt.FileName, "xl/drawings/_rels/" & Path.GetFileName(DrwPth) & ".rels", StringComparison.OrdinalIgnoreCase) Then
 
 							'' get file name
 							RelPth = TstEnt.FileName
@@ -571,7 +571,7 @@ Module ExcelXmlDriver
 					End If
 
 					'' open file from zip
-					LoadXmlFile(CurZip:=ArcFil, SubFil:=DrwTyp)
+					LoadXmlFile(CurZip:=ArcFil, SubFil:=DrwPth)
 
 					'' create shape type list
 					Dim ShpTyp As New List(Of String) From {"DIAMOND", "ELLIPSE", "RTTRIANGLE", "TRIANGLE"}
@@ -618,20 +618,18 @@ Module ExcelXmlDriver
 									If RowVrt.ContainsKey(RowFrm + 1) AndAlso ColHrz.ContainsKey(ColFrm + 1) Then
 
 										'' get column offset
-										RofFrm = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
+										CofFrm = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
 
 										'' get row offset
-										CofFrm = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
+										RofFrm = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
 
 										'' adjust offset values
 										' Drawing offsets are in EMU, at 12700 per point, so
 										' the running point offset of the anchor cell is
 										' scaled up and added. The result is measured from the
 										' range's top-left corner rather than from the cell.
-										' RofFrm holds the horizontal value and CofFrm the
-										' vertical one.
-										RofFrm += (ColHrz(ColFrm + 1) * 12700)
-										CofFrm += (RowVrt(RowFrm + 1) * 12700)
+										CofFrm += (ColHrz(ColFrm + 1) * 12700)
+										RofFrm += (RowVrt(RowFrm + 1) * 12700)
 
 									End If
 
@@ -650,14 +648,14 @@ Module ExcelXmlDriver
 									If RowVrt.ContainsKey(RowTo + 1) AndAlso ColHrz.ContainsKey(ColTo + 1) Then
 
 										'' get column offset
-										RofTo = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
+										CofTo = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
 
 										'' get row offset
-										CofTo = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
+										RofTo = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
 
 										'' adjust offset values
-										RofTo += (ColHrz(ColTo + 1) * 12700)
-										CofTo += (RowVrt(RowTo + 1) * 12700)
+										CofTo += (ColHrz(ColTo + 1) * 12700)
+										RofTo += (RowVrt(RowTo + 1) * 12700)
 
 									End If
 
@@ -739,10 +737,10 @@ Module ExcelXmlDriver
 											'' create data structure
 											Dim NewPic As New ImageData With {
 												.FilNam = ImgTmp,
-												.InsHor = 0 + (RofFrm / 12700),
-												.InsVer = 0 - (CofFrm / 12700),
-												.HgtVal = (CofTo - CofFrm) / 12700,
-												.WidVal = (RofTo - RofFrm) / 12700
+												.InsHor = 0 + (CofFrm / 12700),
+												.InsVer = 0 - (RofFrm / 12700),
+												.HgtVal = (RofTo - RofFrm) / 12700,
+												.WidVal = (CofTo - CofFrm) / 12700
 											}
 
 											'' adjust for excel/autocad differences
@@ -765,11 +763,11 @@ Module ExcelXmlDriver
 									If RowVrt.ContainsKey(RowFrm + 1) AndAlso ColHrz.ContainsKey(ColFrm + 1) AndAlso RowVrt.ContainsKey(RowTo + 1) AndAlso ColHrz.ContainsKey(ColTo + 1) Then
 
 										'' shape type and line weight
-										Dim ShpCol As String = ""
+										Dim ShpGeo As String = ""
 										Dim LneWgt As String = ""
 										' Colour index "0" stays in place for preset shapes,
 										' because solidFill is only read in the connector branch.
-										Dim ShpStr As String = "0"
+										Dim ShpCol As String = "0"
 
 										'' arrow variables
 										Dim LneSty As String = ""
@@ -804,14 +802,14 @@ Module ExcelXmlDriver
 													' A flip swaps the stored from and to offsets, so
 													' the start and end points, and therefore the arrow
 													' direction, follow the flipped geometry.
-													SupGenShared.SwapWith(CofFrm, CofTo)
+													SupGenShared.SwapWith(RofFrm, RofTo)
 
 													FlpVrt = True
 
 													'' check for horizontal flip
 												ElseIf AttTrn.Name = "flipH" And AttTrn.InnerText = "1" Then
 
-													SupGenShared.SwapWith(RofFrm, RofTo)
+													SupGenShared.SwapWith(CofFrm, CofTo)
 
 													FlpHrz = True
 
@@ -843,10 +841,10 @@ Module ExcelXmlDriver
 										End If
 
 										'' get shape points
-										Dim SngFrm As New Point3d(0 + (RofFrm / 12700), 0 - (CofFrm / 12700), 0)
+										Dim SngFrm As New Point3d(0 + (CofFrm / 12700), 0 - (RofFrm / 12700), 0)
 
 										'' get shape points
-										Dim SngTo As New Point3d(0 + (RofTo / 12700), 0 - (CofTo / 12700), 0)
+										Dim SngTo As New Point3d(0 + (CofTo / 12700), 0 - (RofTo / 12700), 0)
 
 										'' get shape type
 										Dim PrsGem As Xml.XmlNode = ShpPrp("a:prstGeom")
@@ -855,7 +853,7 @@ Module ExcelXmlDriver
 										If PrsGem IsNot Nothing Then
 
 											'' get type name
-											ShpCol = PrsGem.Attributes("prst").InnerText
+											ShpGeo = PrsGem.Attributes("prst").InnerText
 
 										End If
 
@@ -921,7 +919,7 @@ Module ExcelXmlDriver
 										End If
 
 										'' check shape found
-										If SupExtStrings.IsValid(ShpCol) And ShpTyp.Contains(ShpCol.ToUpper) Then
+										If SupExtStrings.IsValid(ShpGeo) And ShpTyp.Contains(ShpGeo.ToUpper) Then
 
 											'' create shape bounds
 											Dim MyzExt As Extents3d = New Extents3d
@@ -932,7 +930,7 @@ Module ExcelXmlDriver
 											MyzExt.AddPoint(SngTo)
 
 											'' check shape type
-											Select Case ShpCol.ToUpper
+											Select Case ShpGeo.ToUpper
 
 												' Entry layout is "PL,colour,width,T" followed by
 												' x,y pairs. The width is the line weight converted
@@ -941,7 +939,7 @@ Module ExcelXmlDriver
 												Case "DIAMOND"
 
 													'' create polyline
-													Dim MyzPlr As String = "PL," & ShpStr & ","
+													Dim MyzPlr As String = "PL," & ShpCol & ","
 
 													'' add width
 													MyzPlr &= SupExtStrings.ToInteger(LneWgt) / 12700 & ",T,"
@@ -987,7 +985,7 @@ Module ExcelXmlDriver
 														Dim MyzDon As String = "DO,"
 
 														'' add color
-														MyzDon &= ShpStr & ","
+														MyzDon &= ShpCol & ","
 
 														'' add center
 														MyzDon &= SupExtPoint3d.ToStringXY(SupExtExtents3d.Center(MyzExt),
@@ -1010,7 +1008,7 @@ Module ExcelXmlDriver
 													Dim MyzSol As String = "SO,"
 
 													'' add color
-													MyzSol &= ShpStr & ","
+													MyzSol &= ShpCol & ","
 
 													'' test for flip
 													If Not FlpHrz Then
@@ -1051,7 +1049,7 @@ Module ExcelXmlDriver
 												Case "TRIANGLE"
 
 													'' create polyline
-													Dim MyzPlr As String = "PL," & ShpStr & ","
+													Dim MyzPlr As String = "PL," & ShpCol & ","
 
 													'' add width
 													MyzPlr &= SupExtStrings.ToInteger(LneWgt) / 12700 & ",T,"
@@ -1083,7 +1081,7 @@ Module ExcelXmlDriver
 											If SupExtStrings.IsValid(TxtLin) Then
 
 												'' create text entry
-												Dim MyzTxt As String = "TL," & ShpStr & ","
+												Dim MyzTxt As String = "TL," & ShpCol & ","
 
 												'' add height
 												MyzTxt &= "5,"
@@ -1154,11 +1152,11 @@ Module ExcelXmlDriver
 														Case "solidFill"
 
 															'' get color
-															ShpStr = ChlLne.FirstChild.Attributes("val").InnerText
+															ShpCol = ChlLne.FirstChild.Attributes("val").InnerText
 															' The hex sRGB value is mapped to the closest
 															' indexed colour. That index then replaces "0" for
 															' the arrowheads and the leader line.
-															ShpStr = SupExtColorAcd.ClosestACI(SupExtColorSys.Hex2Color(ShpStr)).ToString
+															ShpCol = SupExtColorAcd.ClosestACI(SupExtColorSys.Hex2Color(ShpCol)).ToString
 
 														Case "tailEnd"
 
@@ -1214,7 +1212,7 @@ Module ExcelXmlDriver
 												HedFrm = SupGenMath.PntPolar(HedFrm, SupGenMath.Azimuth(HedFrm, TalTxt), 1.5, Double.MinValue)
 
 												'' create symbol
-												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=LneSty, SymLen:=HedLen, SymWid:=HedWid, SymCol:=ShpStr, SymPnt:=SngFrm, BakPnt:=SngTo))
+												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=LneSty, SymLen:=HedLen, SymWid:=HedWid, SymCol:=ShpCol, SymPnt:=SngFrm, BakPnt:=SngTo))
 
 											End If
 
@@ -1225,7 +1223,7 @@ Module ExcelXmlDriver
 												TalTxt = SupGenMath.PntPolar(TalTxt, SupGenMath.Azimuth(TalTxt, HedFrm), 1.5, Double.MinValue)
 
 												'' create symbol
-												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=TalSty, SymLen:=TalLen, SymWid:=TalWid, SymCol:=ShpStr, SymPnt:=SngTo, BakPnt:=SngFrm))
+												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=TalSty, SymLen:=TalLen, SymWid:=TalWid, SymCol:=ShpCol, SymPnt:=SngTo, BakPnt:=SngFrm))
 
 											End If
 
@@ -1249,7 +1247,7 @@ Module ExcelXmlDriver
 											Else
 
 												'' create leader entry
-												Dim MyzLdr As String = "LL," & ShpStr & ","
+												Dim MyzLdr As String = "LL," & ShpCol & ","
 
 												'' add start point
 												MyzLdr &= SupExtPoint3d.ToStringXY(HedFrm, "0.00") & ","
