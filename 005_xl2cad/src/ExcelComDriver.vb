@@ -294,16 +294,16 @@ Public Class ExcelComDriver : Implements IDisposable
 
         ' The fixed temp file is deleted first so a file left by an earlier run is never returned.
         File.Delete(TmpFil)
-        Dim CadCad As String = My.Application.Info.DirectoryPath & "\xl2cad.xla"
-        If File.Exists(CadCad) Then
+        Dim XlaFil As String = My.Application.Info.DirectoryPath & "\xl2cad.xla"
+        If File.Exists(XlaFil) Then
 
             Try
-                Dim Coll As Object = _ExlApp.Workbooks
-                Dim NumCol As Integer = Coll.Count
-                Dim IndCol As Integer
+                Dim WrkBks As Object = _ExlApp.Workbooks
+                Dim NumBok As Integer = WrkBks.Count
+                Dim IndBok As Integer
                 Dim WrkNam As String
-                For IndCol = 1 To NumCol
-                    WrkNam = Coll(IndCol).FullName
+                For IndBok = 1 To NumBok
+                    WrkNam = WrkBks(IndBok).FullName
                     ' The add-in is opened only when no workbook with its name is already loaded.
                     If WrkNam.ToUpper.EndsWith("XL2CAD.XLA") Then
                         FndIns = True
@@ -311,7 +311,7 @@ Public Class ExcelComDriver : Implements IDisposable
                     End If
                 Next
                 If FndIns = False Then
-                    _ExlApp.Workbooks.Open(CadCad)
+                    _ExlApp.Workbooks.Open(XlaFil)
                 End If
 
                 If PriSupport.StySet IsNot Nothing Then AppSupport.DefaultsPut(PriSupport.StySet)

@@ -20,7 +20,7 @@ Public Class PriAuditLinks
         Try
             ' This counts the deleted names for the closing reminder. Deletions only persist once
             ' the workbook is saved in Excel.
-            Dim CadVal As Integer = 0
+            Dim DelCnt As Integer = 0
             'OPEN EXCEL
             Dim XlsApl As Object : XlsApl = GetObject(, "Excel.Application")
             'BUILD EXCEL RANGE NAME LIST
@@ -45,7 +45,7 @@ Public Class PriAuditLinks
                         'LOAD RANGE NAME
                         Dim RngNam As String = XlsGrd.Item(1, I).Value
                         'DELETE RANGE NAME IF VERIFIED
-                        If XlsLst.Contains(RngNam) Then XlsApl.ActiveWorkbook.Names(RngNam).Delete() : CadVal += 1
+                        If XlsLst.Contains(RngNam) Then XlsApl.ActiveWorkbook.Names(RngNam).Delete() : DelCnt += 1
                     End If
                 Next
             End If
@@ -53,7 +53,7 @@ Public Class PriAuditLinks
             XlsApl = Nothing
 
             'ECHO RESULTS
-            If CadVal > 0 Then EchoString(ActEdt, "DS> Save Excel Spreadsheet to Commit (" & CadVal.ToString & ") Deleted Ranges !!!", True)
+            If DelCnt > 0 Then EchoString(ActEdt, "DS> Save Excel Spreadsheet to Commit (" & DelCnt.ToString & ") Deleted Ranges !!!", True)
 
             ' The form closes only after a run that raised no error.
             Me.Close()

@@ -157,9 +157,9 @@ Public Module SecAnnoLinkSupp
                 End Try
                 Try
                 Dim BkIdx As Integer = -1
-                Dim XlsWks As Object = XlsApp.Workbooks
-                For I As Integer = 1 To XlsWks.Count
-                    Dim XfNam As String = XlsWks(I).FullName
+                Dim XlsBks As Object = XlsApp.Workbooks
+                For I As Integer = 1 To XlsBks.Count
+                    Dim XfNam As String = XlsBks(I).FullName
                     ' Matches full paths case-insensitively, so an open workbook is reused rather
                     ' than opened a second time.
                     If XfNam.ToUpper = XlsFil.ToUpper Then

@@ -9,8 +9,8 @@ Module SecBlockList
 
         Dim j As Integer = 0
         Dim Cnt As Integer = 0
-        Dim al As Integer
-        Dim Drow As Integer
+        Dim BegRow As Integer
+        Dim BegCol As Integer
 
         '****** Read from Dwg
         Dim BlockTmp As New Dictionary(Of String, String)
@@ -38,9 +38,9 @@ Module SecBlockList
         Dim savedCalc As Object = Nothing
         Try
             XlObj = ExcelStart()
-            ' Output starts at the selected cell: al holds its row and Drow its column.
-            al = CInt(XlObj.Selection.Row)
-            Drow = CInt(XlObj.Selection.Column)
+            ' Output starts at the selected cell: BegRow holds its row and BegCol its column.
+            BegRow = CInt(XlObj.Selection.Row)
+            BegCol = CInt(XlObj.Selection.Column)
             ' The current calculation mode is saved and set to manual here, and the Finally
             ' block restores the saved mode.
             savedCalc = XlObj.Calculation
@@ -48,7 +48,7 @@ Module SecBlockList
             XlObj.ScreenUpdating = False
             XlObj.Interactive = False
             XlObj.DisplayAlerts = False
-            XlObj.Cells(al, (Drow + j)).Activate()
+            XlObj.Cells(BegRow, (BegCol + j)).Activate()
 
             With XlObj.ActiveCell
                 .WrapText = False
@@ -61,7 +61,7 @@ Module SecBlockList
 
 
             j += 1
-            XlObj.Cells(al, (Drow + j)).Activate()
+            XlObj.Cells(BegRow, (BegCol + j)).Activate()
             With XlObj.ActiveCell
                 .WrapText = False
                 .HorizontalAlignment = -4108  'xlCenter   
@@ -75,7 +75,7 @@ Module SecBlockList
             End With
 
             j += 1
-            XlObj.Cells(al, (Drow + j)).Activate()
+            XlObj.Cells(BegRow, (BegCol + j)).Activate()
             With XlObj.ActiveCell
                 .WrapText = False
                 .HorizontalAlignment = -4108  'xlCenter   
@@ -99,26 +99,26 @@ Module SecBlockList
                 j = 0
 
                 If BlockTmp_preViewIcon.ContainsKey(kvp.Key) Then
-                    Dim template As Bitmap = BlockTmp_preViewIcon(kvp.Key)
-                    template.Save(fileName, Imaging.ImageFormat.Png)
+                    Dim BlkIcn As Bitmap = BlockTmp_preViewIcon(kvp.Key)
+                    BlkIcn.Save(fileName, Imaging.ImageFormat.Png)
 
-                    XlObj.Cells(al + Cnt, Drow + j).Activate()
+                    XlObj.Cells(BegRow + Cnt, BegCol + j).Activate()
 
                     ' Size is scaled by 0.75 to turn pixels into points, so a 32-pixel icon is
                     ' placed as 24 points. The picture is embedded rather than linked, so
                     ' overwriting the temp file for the next block does not change it.
-                    XlObj.ActiveSheet.Shapes.AddPicture(fileName, False, True, XlObj.ActiveCell.Left + XlObj.ActiveCell.Width / 2 - template.Width * 0.75 / 2, XlObj.ActiveCell.Top + 2, template.Width * 0.75, template.Height * 0.75)
+                    XlObj.ActiveSheet.Shapes.AddPicture(fileName, False, True, XlObj.ActiveCell.Left + XlObj.ActiveCell.Width / 2 - BlkIcn.Width * 0.75 / 2, XlObj.ActiveCell.Top + 2, BlkIcn.Width * 0.75, BlkIcn.Height * 0.75)
 
 
                     ' The row is set to 0.9 of the pixel height. A 32-pixel icon gives a
                     ' 28.8-point row, enough for the 24-point picture placed 2 points below the
                     ' top.
-                    XlObj.ActiveCell.RowHeight = template.Height * 0.9
+                    XlObj.ActiveCell.RowHeight = BlkIcn.Height * 0.9
                 End If
                 j += 1
 
 
-                XlObj.Cells(al + Cnt, Drow + j).Activate()
+                XlObj.Cells(BegRow + Cnt, BegCol + j).Activate()
                 With XlObj.ActiveCell
                     .HorizontalAlignment = -4131  'xlLeft   
                     .NumberFormat = "@"
@@ -126,7 +126,7 @@ Module SecBlockList
                 End With
 
                 j += 1
-                XlObj.Cells(al + Cnt, Drow + j).Activate()
+                XlObj.Cells(BegRow + Cnt, BegCol + j).Activate()
                 With XlObj.ActiveCell
                     .HorizontalAlignment = -4131  'xlLeft   
                     .NumberFormat = "@"
@@ -142,7 +142,7 @@ Module SecBlockList
                 Cnt += 1
             Next
 
-            XlObj.Cells(al + Cnt, 1).Activate()
+            XlObj.Cells(BegRow + Cnt, 1).Activate()
         Catch ex As System.Exception
             Call EchoString(ActEdt, ex.ToString, True)
         Finally

@@ -20,7 +20,7 @@ Public Class SecBlokCount
                 'DECLARE VARIABLES -------------------------------------------------------------------------------------
                 Dim ExcCur As Object = xls.Selection
                 Dim ExcRow As Integer = CInt(ExcCur.Row)
-                Dim ExcCel As Integer = CInt(ExcCur.Column)
+                Dim ExcCol As Integer = CInt(ExcCur.Column)
                 Dim Offset As Integer = 0
                 'SELECTED BLOCKS ---------------------------------------------------------------------------------------
                 Using Trans As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction
@@ -49,15 +49,15 @@ Public Class SecBlokCount
                             SecVal = BLN
                         End If
                         'ADD VALUES TO EXCEL ---------------------------------------------------------------------------------
-                        xls.Cells(ExcRow + Offset, ExcCel).Activate()
+                        xls.Cells(ExcRow + Offset, ExcCol).Activate()
                         xls.ActiveCell.Value = FirVal
-                        xls.Cells(ExcRow + Offset, ExcCel + 1).Activate()
+                        xls.Cells(ExcRow + Offset, ExcCol + 1).Activate()
                         xls.ActiveCell.Value = SecVal
                         '---------------------------------------------------------------------------------------------------
                         Offset += 1
                     Next
                     '-------------------------------------------------------------------------------------------------------
-                    xls.Cells(ExcRow, ExcCel).Activate()
+                    xls.Cells(ExcRow, ExcCol).Activate()
                     ' Nothing was opened for write, so committing changes nothing in the drawing.
                     Trans.Commit()
                 End Using
