@@ -252,11 +252,9 @@ Public Class SecPropLinkMgr
     ExpUpd.Enabled = True 'Enable button
 
     TmpRec = WrkCol.Item(ExpLst.SelectedIndex)
-    Dim TMP() As String 'Split string
     Dim DOT As Integer = TmpRec.ExpRul.LastIndexOf("."c) 'Property follows the last period
-    TMP = {TmpRec.ExpRul.Substring(0, DOT), TmpRec.ExpRul.Substring(DOT + 1)}
-    ObjTyp = TMP(0) 'Get type
-    ObjPrp = TMP(1) 'Get property
+    ObjTyp = TmpRec.ExpRul.Substring(0, DOT) 'Get type
+    ObjPrp = TmpRec.ExpRul.Substring(DOT + 1) 'Get property
     ObjKey = ""
     ' Example: "BLOCK(Door).COUNT" splits into "BLOCK(Door)" and "COUNT". Here STR = 6 and ENP =
     ' 11, so Mid takes 4 characters from position 7, giving "Door", and the type becomes "BLOCK".

@@ -38,16 +38,14 @@ Public Module SecPropLinkSupp
         Dim TmpStr As String
         Dim TmpTyp As String
         Dim TmpPrp As String
-        Dim TmpLst() As String
         Dim ParIni As Integer
         Dim ParFin As Integer
 
         EvalExpression = Nothing
 
         TmpRsp = SrcExp
-        TmpLst = {TmpRsp.Substring(0, TmpRsp.LastIndexOf("."c)), TmpRsp.Substring(TmpRsp.LastIndexOf("."c) + 1)}
-        TmpTyp = TmpLst(0)
-        TmpPrp = TmpLst(1)
+        TmpTyp = TmpRsp.Substring(0, TmpRsp.LastIndexOf("."c))
+        TmpPrp = TmpRsp.Substring(TmpRsp.LastIndexOf("."c) + 1)
 
         TmpStr = ""
 
