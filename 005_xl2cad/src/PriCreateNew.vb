@@ -138,9 +138,8 @@ Public Class PriCreateNew
                     If HasValidKey(StySet, "InsLayer") Then
                         brfIns.LayerId = LayerAdd(ActDbs, StySet("InsLayer"), -1)
                     End If
-                    ' Colour index 256 is ByLayer, so the reference takes its colour from the
-                    ' insertion layer.
-                    brfIns.ColorIndex = 256
+                    ' ByLayer, so the reference takes its colour from the insertion layer.
+                    brfIns.ColorIndex = SupExtColorAcd.ColorByLayer
                     Dim corPth As String = pthDwg
                     Dim datPth As String = pthDwg
                     ' A relative path needs a saved drawing to be relative to. If none can be

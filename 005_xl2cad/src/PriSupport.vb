@@ -1313,9 +1313,9 @@ Module PriSupport
         If ColNum = 0 Then
             RetVal = Color.FromColorIndex(ColorMethod.ByAci, 7)
         ElseIf ColNum = -257 Then
-            RetVal = Color.FromColorIndex(ColorMethod.ByAci, 0)
+            RetVal = Color.FromColorIndex(ColorMethod.ByAci, SupExtColorAcd.ColorByBlock)
         ElseIf ColNum = -256 Then
-            RetVal = Color.FromColorIndex(ColorMethod.ByAci, 256)
+            RetVal = Color.FromColorIndex(ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
         ElseIf ColNum > -256 AndAlso ColNum < 0 Then
             RetVal = Color.FromColorIndex(ColorMethod.ByAci, Math.Abs(ColNum))
         Else
