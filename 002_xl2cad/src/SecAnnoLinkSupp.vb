@@ -173,19 +173,20 @@ Public Module SecAnnoLinkSupp
 
         If PrcFilLst.Count > 0 Then
             For Each fil As String In PrcFilLst
-                Dim DidIt As Boolean = False
+                Dim ExcStarted As Boolean = False
                 Dim ExcApp As Object
                 Try
                     ' Attach to a running Excel first so the user's session and open workbooks are
                     ' reused.
                     ExcApp = GetObject(, "Excel.Application")
                 Catch ex As System.Exception
-                    ' No Excel is running, so a hidden one is started. DidIt marks it as ours to
-                    ' quit afterwards.
+                    ' No Excel is running, so a hidden one is started. ExcStarted marks it as ours
+                    ' to quit afterwards.
                     ExcApp = CreateObject("Excel.Application")
                     ExcApp.Application.Visible = False
-                    DidIt = True
+                    ExcStarted = True
                 End Try
+                Try
                 Dim WkbNum As Integer = -1
                 Dim ExcWkbs As Object = ExcApp.Workbooks
                 ' Workbooks is 1-based. Paths are compared case-insensitively, and a workbook that
@@ -210,6 +211,7 @@ Public Module SecAnnoLinkSupp
                         If XdataGet(ent, "DSTP_XLIMPORT", xtyp, xval) Then
                             If xval(2).ToString.ToUpper = fil.ToUpper Then
                                 Dim NamStr As String = CStr(xval(4))
+                                Dim RngSel As Boolean = False
                                 Try
                                     Dim RefVal As String = ExcApp.Names(NamStr).RefersTo
                                     ' RefersTo looks like =Sheet1!$B$3 or ='My Sheet'!$B$3. The
@@ -225,11 +227,13 @@ Public Module SecAnnoLinkSupp
                                             ' ActiveCell that is read below.
                                             ExcApp.Sheets(ShtNam).Activate
                                             ExcApp.Names(NamStr).RefersToRange.Select
+                                            RngSel = True
                                         End If
                                     End If
                                 Catch ex As System.Exception
                                     Call EchoString(ActEdt, "DS> Range Name (" & NamStr & ") Not Found !!!", True)
                                 End Try
+                                If Not RngSel Then Continue For
 
                                 ' Range.Text is the displayed, formatted text, not the raw value.
                                 Dim OrgVal As String = ExcApp.ActiveCell.Text
@@ -251,13 +255,21 @@ Public Module SecAnnoLinkSupp
                     Call Redraw(ActEdt, Nothing, 1)
                     ' Only an instance started here is closed. Alerts are off so Quit does not
                     ' prompt to save.
-                    If DidIt Then
+                    If ExcStarted Then
                         ExcApp.DisplayAlerts = False
                         ExcApp.Quit()
                     End If
                     ExcApp = Nothing
                     tx.Commit()
                 End Using
+                Finally
+                    If ExcStarted AndAlso ExcApp IsNot Nothing Then
+                        ExcApp.DisplayAlerts = False
+                        ExcApp.Quit()
+                        ReleaseComObject(ExcApp)
+                        ExcApp = Nothing
+                    End If
+                End Try
             Next
         End If
 

@@ -67,9 +67,16 @@ Public Module SecAttrExpImp
                     BlkTrs.Commit() ', not needed because we don't save down nothing change
                 End Using
                 If Not BlkVar Then
-                    Dim XL = GetObject(, "Excel.Application")
+                    Dim XL As Object
+                    Try
+                        XL = GetObject(, "Excel.Application")
+                    Catch Ex As Exception
+                        MsgBox("Excel Does Not Appear Ready", MsgBoxStyle.Exclamation, "XL2CAD Block Export")
+                        Return
+                    End Try
                     Dim XLS = XL.ActiveSheet
                     Dim XLC = XL.Selection
+                    Dim XLM = XL.Calculation
                     Dim IniRow As Integer
                     Dim IniCol As Integer
                     Try
@@ -80,7 +87,7 @@ Public Module SecAttrExpImp
                         IniCol = XLC.Column
                         ' Recalculation, redraw, input and alerts are switched off while cells are
                         ' written one by one. The Finally block always turns them back on, even
-                        ' after a failure.
+                        ' after a failure, with calculation in the mode Excel had before.
                         XL.Calculation = -4135 'xlCalculationManual
                         XL.ScreenUpdating = False
                         XL.Interactive = False
@@ -117,6 +124,7 @@ Public Module SecAttrExpImp
                                         XL.ActiveCell.Value = BlkAtt.Item(TagLst.Item(AttNum))
                                         ' The cell comment holds handle¦tag. Highlight and Recall
                                         ' split on "¦" and rely on this layout.
+                                        XL.ActiveCell.ClearComments()
                                         XL.ActiveCell.AddComment(HandleString(BlkLst.Item(BlkNod).NodOid) + "¦" + TagLst.Item(AttNum))
                                     End If
                                 Next AttNum
@@ -126,7 +134,7 @@ Public Module SecAttrExpImp
                         ' Columns are made wide before the row autofit, and then fitted to their
                         ' content.
                         For ColInd As Integer = 1 To XLS.UsedRange.Columns.Count
-                            XL.ActiveSheet.Columns(ColInd).ColumnWidth = 100
+                            XLS.UsedRange.Columns(ColInd).ColumnWidth = 100
                         Next
                         XL.ActiveSheet.UsedRange.Select
                         XL.ActiveSheet.UsedRange.Rows.AutoFit
@@ -136,7 +144,7 @@ Public Module SecAttrExpImp
                     Finally
                         XL.DisplayAlerts = True 'Leave excel down in a user friendly state
                         XL.Interactive = True
-                        XL.Calculation = -4105 'xlCalculationAutomatic
+                        XL.Calculation = XLM
                         XL.ScreenUpdating = True
                         XLC = Nothing
                         XLS = Nothing

@@ -263,10 +263,11 @@ Module PriSupport
                             Dim CurWid As Double = 0
                             ' Widths are summed from the zero-based ColWid starting at ColPos - 1.
                             ' With ColPos 2, ColSpn 3 and widths 1,2,3,4 this gives 2 + 3 + 4 = 9.
-                            ' There is no bound check here, so ColPos + ColSpn - 1 must not exceed
-                            ' the column count.
+                            ' Columns spanned past the last column add nothing, as rows do below.
                             For I As Integer = 1 To CelDat.ColSpn
-                                CurWid += TblDat.ColWid.Item(ColIdx + I - 2)
+                                If ColIdx + I - 2 < TblDat.ColWid.Count Then
+                                    CurWid += TblDat.ColWid.Item(ColIdx + I - 2)
+                                End If
                             Next
                             'rowspan calc
                             Dim CurHgt As Double = 0
@@ -385,7 +386,7 @@ Module PriSupport
                                         ' Hatches are appended to the block at once, so they sit
                                         ' below the solids, borders and text appended after the
                                         ' loop.
-                                        Dim TmpHtc As Hatch = SupExtBlockRec.AddHatch(BlkRec, PntLst, PatNam, PatScl, PatAng, PatFlg, False)
+                                        Dim TmpHtc As Hatch = SupExtBlockRec.AddHatch(BlkRec, PntLst, PatNam, PatScl, SupGenMath.Deg2Rad(PatAng), PatFlg, False)
                                         Dwgext.AddExtents(TmpHtc.GeometricExtents)
                                         TmpHtc.EvaluateHatch(False)
                                     End If
@@ -468,7 +469,7 @@ Module PriSupport
                                         TxtOfX = CurWid - BrdOfs
                                         TxtOfY = CurHgt * 0.5
                                     Case 7 'BottomLeft
-                                        TxtOfX = 0
+                                        TxtOfX = BrdOfs
                                         TxtOfY = CurHgt - BrdOfs
                                     Case 8 'BottomCenter
                                         TxtOfX = CurWid * 0.5
@@ -693,6 +694,7 @@ Module PriSupport
                                                             LnePly.SetPointAt(0, ChkPt0)
                                                             DupList.Add(IdxChk)
                                                         ElseIf PlyPt0.Equals(ChkPt0) Then
+                                                            If PlyPt0.GetDistanceTo(ChkPt1) > PlyPt0.GetDistanceTo(PlyPt1) Then LnePly.SetPointAt(1, ChkPt1)
                                                             DupList.Add(IdxChk)
                                                         End If
                                                     End If
@@ -824,6 +826,7 @@ Module PriSupport
                                                 Dim BlkOid As ObjectId = InsRef.BlockTableRecord
                                                 Dim BlkRec As BlockTableRecord = BlkOid.GetObject(OpenMode.ForWrite)
                                                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing Range (" & LnkDat.LnkNam & ") ...", False)
+                                                ExlOld = True
                                                 Dim TmpImg As String = ExcOle.RangeToFile(LnkDat.SclFac)
                                                 If SupExtStrings.IsValid(TmpImg) Then
                                                     If DrawToBlock(TmpImg, BlkRec.ObjectId) Then ExlOld = False

@@ -101,14 +101,21 @@ Public Module SecAttrExpImp
                 ' Sanity Check
                 If lBlkOnl = False Then
                     ' Attach To Running EXCEL
-                    Dim lApp = GetObject(, "Excel.Application")
+                    Dim lApp As Object
+                    Try
+                        lApp = GetObject(, "Excel.Application")
+                    Catch lEx As System.Exception
+                        MsgBox("Excel Does Not Appear Ready", MsgBoxStyle.Exclamation, "XL2CAD Block Export")
+                        Return
+                    End Try
                     ' Get The ActiveSheet
                     Dim lSht = lApp.ActiveSheet
                     ' Get The Selection
                     Dim lSel = lApp.Selection
+                    ' Get The Calculation Mode
+                    Dim lCal = lApp.Calculation
                     ' Any exception inside lands in the Catch, for example a sheet name Excel
-                    ' rejects or AddComment on a cell that already has a comment. Cells written
-                    ' before the failure stay in the sheet.
+                    ' rejects. Cells written before the failure stay in the sheet.
                     Try
                         ' Set The Name Of The Sheet To The Block Name
                         lSht.Name = lBlkNam
@@ -168,7 +175,9 @@ Public Module SecAttrExpImp
                                         lApp.Cells(lRow + lIdx + lInc, lCol + lPosIdx).Activate()
                                         ' Place The Value
                                         lApp.ActiveCell.Value = lTagTxt(lLis(lPosIdx))
-                                        ' Place A Note With The HandleID
+                                        ' Place A Note With The HandleID, replacing one left by an
+                                        ' earlier export
+                                        If lApp.ActiveCell.Comment IsNot Nothing Then lApp.ActiveCell.Comment.Delete()
                                         lApp.ActiveCell.AddComment( _
                                             SupExtObjectId.HandleString(lVecPnt.NodOid) & _
                                             "¦" & lLis(lPosIdx))
@@ -182,7 +191,7 @@ Public Module SecAttrExpImp
                         ' against wide columns. The column AutoFit afterwards narrows them to
                         ' their contents.
                         For lIdx As Integer = 1 To CInt(lSht.UsedRange.Columns.Count())
-                            lApp.ActiveSheet.Columns(lIdx).ColumnWidth = 100
+                            lSht.UsedRange.Columns(lIdx).ColumnWidth = 100
                         Next
                         ' This replaces the user's selection, and the column AutoFit below acts on
                         ' it.
@@ -198,9 +207,8 @@ Public Module SecAttrExpImp
                         ' Show UI
                         lApp.DisplayAlerts = True
                         lApp.Interactive = True
-                        ' Calculation always returns to automatic here, whatever mode Excel had
-                        ' before.
-                        lApp.Calculation = -4105
+                        ' Calculation returns to the mode Excel had before.
+                        lApp.Calculation = lCal
                         lApp.ScreenUpdating = True
                         ' Release COM Objects
                         lSel = Nothing
@@ -276,7 +284,7 @@ Public Module SecAttrExpImp
             Dim lRowCnt = CInt(lSel.Rows.Count())
             Dim lColCnt = CInt(lSel.Columns.Count())
             ' Start Counter
-            SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Retrieving Data", lRowCnt)
+            SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Retrieving Data", lRowCnt * lColCnt)
             ' Collect Values
             For lRow = 0 To lRowCnt - 1
                 ' Extract Each Column Value
@@ -309,7 +317,7 @@ Public Module SecAttrExpImp
                 ' Each entry runs in its own transaction, so entries already committed stay in the
                 ' drawing if a later one throws into the Catch.
                 For Each lLin In lList
-                    Dim lArr = lLin.Split("¦"c)
+                    Dim lArr = lLin.Split(New Char() {"¦"c}, 3)
                     Dim lTag = lArr(1)
                     Dim lVal = lArr(2)
                     ' A handle that does not resolve in this drawing is skipped without a message.

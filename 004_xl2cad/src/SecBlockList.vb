@@ -18,8 +18,9 @@ Module SecBlockList
                 ' from BlockList.
                 BlkDic.Add(BlkDef.Name, BlkDef.Comments)
                 ' Blocks without a preview get no entry, and their Preview cell is left empty.
-                If BlkDef.PreviewIcon IsNot Nothing Then
-                    PrvDic.Add(BlkDef.Name, BlkDef.PreviewIcon)
+                Dim BlkIcon As Bitmap = BlkDef.PreviewIcon
+                If BlkIcon IsNot Nothing Then
+                    PrvDic.Add(BlkDef.Name, BlkIcon)
                 End If
                 NamLen = Math.Max(NamLen, BlkDef.Name.Length)
                 CmtLen = Math.Max(CmtLen, BlkDef.Comments.Length)  ' find max comment length
@@ -30,6 +31,7 @@ Module SecBlockList
         '   Write to Excel
         '-----------------------------------
         Dim EXC = Nothing
+        Dim CalMod = Nothing
         Dim xlRow As Integer, xlCol As Integer
         Dim RowOff As Integer, ColOff As Integer
         Try
@@ -38,7 +40,9 @@ Module SecBlockList
             xlRow = EXC.Selection.Row
             xlCol = EXC.Selection.Column
             ' Recalculation, redraw, input and alerts are off while writing. The Finally block
-            ' always turns them back on, even after an error.
+            ' always turns them back on, even after an error; calculation goes back to the mode
+            ' saved here.
+            CalMod = EXC.Calculation
             EXC.Calculation = -4135  ' xlCalculationManual
             EXC.ScreenUpdating = False
             EXC.Interactive = False
@@ -72,7 +76,7 @@ Module SecBlockList
             EXC.ActiveCell.NumberFormat = "@"  ' Text
             EXC.ActiveCell.Font.Bold = True
             EXC.ActiveCell.Value = "Comment"
-            EXC.ActiveCell.ColumnWidth = CmtLen
+            EXC.ActiveCell.ColumnWidth = Math.Max(CmtLen, "Comment".Length)
             EXC.ActiveCell.VerticalAlignment = -4160  ' xlTop
             ColOff += 1
             RowOff += 1
@@ -93,7 +97,7 @@ Module SecBlockList
                     ' Centred horizontally in the Preview cell, 2 points below its top. Size
                     ' is scaled by 0.75, pixels to points at 96 DPI, so a 32 px icon becomes
                     ' 24 pt.
-                    EXC.ActiveSheet.Shapes.AddPicture(tmpImgFile, False, True, EXC.ActiveCell.Left + EXC.ActiveCell.Width / 2 - PrvImg.Width / 2, EXC.ActiveCell.Top + 2, PrvImg.Width * 0.75, PrvImg.Height * 0.75)
+                    EXC.ActiveSheet.Shapes.AddPicture(tmpImgFile, False, True, EXC.ActiveCell.Left + EXC.ActiveCell.Width / 2 - PrvImg.Width * 0.75 / 2, EXC.ActiveCell.Top + 2, PrvImg.Width * 0.75, PrvImg.Height * 0.75)
                     ' Row height is 0.9 × the pixel height, e.g. 28.8 pt for a 32 px icon.
                     ' That fits the 24 pt picture plus its 2 pt offset.
                     EXC.ActiveCell.RowHeight = PrvImg.Height * 0.9
@@ -127,10 +131,14 @@ Module SecBlockList
             If EXC IsNot Nothing Then
                 EXC.DisplayAlerts = True
                 EXC.Interactive = True
-                EXC.Calculation = -4105  ' xlCalculationAutomatic
+                If CalMod IsNot Nothing Then EXC.Calculation = CalMod
                 EXC.ScreenUpdating = True
                 ExcelStop(EXC)
             End If
+            For Each Icon As Bitmap In PrvDic.Values
+                Icon.Dispose()
+            Next
+            PrvDic.Clear()
         End Try
     End Sub
     '---------------------------

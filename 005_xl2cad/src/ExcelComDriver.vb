@@ -20,9 +20,11 @@ Public Class ExcelComDriver : Implements IDisposable
             Catch ex As Exception ' Launch a New Session 
                 _ExlApp = CreateObject("Excel.Application")
                 _ExlApp.Visible = ShoVis
+                _ExlOpn = True
             End Try
-            ' Mode 1 returns here and leaves _ExlOpn False, so Dispose never quits a session that
-            ' was reclaimed or launched this way.
+            ' Mode 1 returns here. Dispose quits a session launched this way unless ExcelOpened is
+            ' set False, and never one that was reclaimed.
+            _ExlVis = ShoVis
             Exit Sub ' !!!
         End If
         Try
@@ -124,7 +126,8 @@ Public Class ExcelComDriver : Implements IDisposable
         AppActivate(_ExlApp.Caption)
     End Sub
     Public Function FileClose() As Boolean
-        _ExlApp.Workbooks.Close(False)
+        _ExlApp.Workbooks.Close()
+        Return True
     End Function
     Public Function FileName() As String ' Active Workbook 
         Return _ExlApp.ActiveWorkbook.FullName
@@ -239,7 +242,7 @@ Public Class ExcelComDriver : Implements IDisposable
         ' Columns are widened first so row heights are fitted to unwrapped text, then columns are
         ' shrunk to fit.
         For ColInd = 1 To _ExlApp.ActiveSheet.UsedRange.Columns.Count
-            _ExlApp.ActiveSheet.Columns(ColInd).ColumnWidth = 100
+            _ExlApp.ActiveSheet.UsedRange.Columns(ColInd).ColumnWidth = 100
         Next
         _ExlApp.ActiveSheet.UsedRange.Select()
         _ExlApp.ActiveSheet.UsedRange.Rows.AutoFit()
@@ -280,6 +283,7 @@ Public Class ExcelComDriver : Implements IDisposable
             RowInd = RowInd + 1
         Next
         AutoFit()
+        Return True
     End Function
     Public Function RangeToFile(UseScl As Single) As String
 
@@ -290,16 +294,16 @@ Public Class ExcelComDriver : Implements IDisposable
 
         ' The fixed temp file is deleted first so a file left by an earlier run is never returned.
         File.Delete(TmpFil)
-        Dim CadCad As String = My.Application.Info.DirectoryPath & "\xl2cad.xla"
-        If File.Exists(CadCad) Then
+        Dim XlaFil As String = My.Application.Info.DirectoryPath & "\xl2cad.xla"
+        If File.Exists(XlaFil) Then
 
             Try
-                Dim Coll As Object = _ExlApp.Workbooks
-                Dim NumCol As Integer = Coll.Count
-                Dim IndCol As Integer
+                Dim WrkBks As Object = _ExlApp.Workbooks
+                Dim NumBok As Integer = WrkBks.Count
+                Dim IndBok As Integer
                 Dim WrkNam As String
-                For IndCol = 1 To NumCol
-                    WrkNam = Coll(IndCol).FullName
+                For IndBok = 1 To NumBok
+                    WrkNam = WrkBks(IndBok).FullName
                     ' The add-in is opened only when no workbook with its name is already loaded.
                     If WrkNam.ToUpper.EndsWith("XL2CAD.XLA") Then
                         FndIns = True
@@ -307,7 +311,7 @@ Public Class ExcelComDriver : Implements IDisposable
                     End If
                 Next
                 If FndIns = False Then
-                    _ExlApp.Workbooks.Open(CadCad)
+                    _ExlApp.Workbooks.Open(XlaFil)
                 End If
 
                 If PriSupport.StySet IsNot Nothing Then AppSupport.DefaultsPut(PriSupport.StySet)

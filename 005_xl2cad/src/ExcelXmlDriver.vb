@@ -138,13 +138,13 @@ Module ExcelXmlDriver
 
 		'' anchor coordinates
 		Dim ColFrm As Integer
-		Dim RofFrm As Integer
-		Dim RowFrm As Integer
 		Dim CofFrm As Integer
+		Dim RowFrm As Integer
+		Dim RofFrm As Integer
 		Dim ColTo As Integer
-		Dim RofTo As Integer
-		Dim RowTo As Integer
 		Dim CofTo As Integer
+		Dim RowTo As Integer
+		Dim RofTo As Integer
 
 		'' open workbook with xml library
 		Using XlsWrk As XLWorkbook = New XLWorkbook(FilNam)
@@ -300,6 +300,9 @@ Module ExcelXmlDriver
 											'' check if any found
 											If MrgBrd IsNot Nothing Then
 
+												'' create master list on first need
+												If NewCel.BrdCol Is Nothing Then NewCel.BrdCol = New List(Of Border)
+
 												'' cycle around
 												For Each CurBrd As Border In MrgBrd
 
@@ -307,7 +310,7 @@ Module ExcelXmlDriver
 													If NewCel.BrdCol IsNot Nothing Then
 
 														'' check for last item
-														Dim AddLst As Boolean = False
+														Dim HasBrd As Boolean = False
 
 														'' check for border already added
 														For Each NewBrd As Border In NewCel.BrdCol
@@ -318,16 +321,16 @@ Module ExcelXmlDriver
 																' A side already on the first cell keeps its own
 																' style. Member cells only add the missing sides,
 																' such as a bottom border stored on the merge's
-																' bottom row. This happens only when the first cell
-																' has a border of its own, since Borders returns
-																' Nothing when a cell has none.
-																AddLst = True
+																' bottom row. The master list is created on first
+																' need, since Borders returns Nothing when the first
+																' cell has none.
+																HasBrd = True
 
 															End If
 
 														Next
 
-														If Not AddLst Then NewCel.BrdCol.Add(item:=CurBrd)
+														If Not HasBrd Then NewCel.BrdCol.Add(item:=CurBrd)
 
 													End If
 
@@ -423,8 +426,8 @@ Module ExcelXmlDriver
 
 				' XmlDoc is one shared document and each load replaces it. Each node list must
 				' therefore be fully read before the next load. The three lookups chain: sheet
-				' name to relationship id, id to sheet target, and the target's digits to the
-				' drawing file name.
+				' name to relationship id, id to sheet target, and the sheet's own relationship
+				' part to the drawing file name.
 				LoadXmlFile(CurZip:=ArcFil, SubFil:="xl/_rels/workbook.xml.rels")
 
 				'' get list of sheet relationships
@@ -484,14 +487,41 @@ Module ExcelXmlDriver
 
 				Next
 
-				'' get sheet number
-				Dim RelNam As String = SupExtStrings.StripNonNumber(ShtIdx(key:=WrkBok(key:=RetVal.ShtNam.ToUpper)), False)
+				'' get sheet file name
+				Dim ShtFil As String = Path.GetFileName(ShtIdx(key:=WrkBok(key:=RetVal.ShtNam.ToUpper)))
 
-				'' create relationship name
-				Dim DrwTyp As String = "xl/drawings/drawing" & RelNam & ".xml"
+				'' create sheet relationship name
+				Dim ShtRel As String = "xl/worksheets/_rels/" & ShtFil & ".rels"
+
+				'' assume no drawing
+				Dim DrwPth As String = ""
+
+				'' check for sheet relationships
+				If ArcFil.ContainsEntry(ShtRel) Then
+
+					'' open sheet relationship file
+					LoadXmlFile(CurZip:=ArcFil, SubFil:=ShtRel)
+
+					'' get list of matching nodes
+					XmlLst = XmlDoc.DocumentElement.GetElementsByTagName("Relationship")
+
+					'' cycle round nodes
+					For Each FndNod As Xml.XmlNode In XmlLst
+
+						'' check for drawing type
+						If FndNod.Attributes("Type").InnerText.EndsWith("/drawing") Then
+
+							'' create drawing name
+							DrwPth = "xl/drawings/" & Path.GetFileName(FndNod.Attributes("Target").InnerText)
+
+						End If
+
+					Next
+
+				End If
 
 				'' check for file existence
-				If ArcFil.ContainsEntry(DrwTyp) Then
+				If ArcFil.ContainsEntry(DrwPth) Then
 
 					'' create entry dictionary
 					Dim EntIdx As New Dictionary(Of String, String)
@@ -499,12 +529,12 @@ Module ExcelXmlDriver
 					'' define rels path
 					Dim RelPth As String = ""
 
-					' Only the first entry found under the drawing relationship folder is used,
-					' whichever drawing it belongs to.
+					' Only the relationship entry named after this drawing is used, matched without
+					' regard to case.
 					For Each TstEnt As ZipEntry In ArcFil.Entries
 
 						'' check for match
-						If TstEnt.FileName.StartsWith("xl/drawings/_rels/") Then
+						If String.Equals(TstEnt.FileName, "xl/drawings/_rels/" & Path.GetFileName(DrwPth) & ".rels", StringComparison.OrdinalIgnoreCase) Then
 
 							'' get file name
 							RelPth = TstEnt.FileName
@@ -541,7 +571,7 @@ Module ExcelXmlDriver
 					End If
 
 					'' open file from zip
-					LoadXmlFile(CurZip:=ArcFil, SubFil:=DrwTyp)
+					LoadXmlFile(CurZip:=ArcFil, SubFil:=DrwPth)
 
 					'' create shape type list
 					Dim ShpTyp As New List(Of String) From {"DIAMOND", "ELLIPSE", "RTTRIANGLE", "TRIANGLE"}
@@ -588,24 +618,18 @@ Module ExcelXmlDriver
 									If RowVrt.ContainsKey(RowFrm + 1) AndAlso ColHrz.ContainsKey(ColFrm + 1) Then
 
 										'' get column offset
-										RofFrm = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
+										CofFrm = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
 
 										'' get row offset
-										CofFrm = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
+										RofFrm = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
 
 										'' adjust offset values
-										If ColFrm > 1 OrElse RowFrm > 1 Then
-
-											' Drawing offsets are in EMU, at 12700 per point, so
-											' the running point offset of the anchor cell is
-											' scaled up and added. The result is measured from the
-											' range's top-left corner rather than from the cell.
-											' RofFrm holds the horizontal value and CofFrm the
-											' vertical one.
-											RofFrm += (ColHrz(ColFrm + 1) * 12700)
-											CofFrm += (RowVrt(RowFrm + 1) * 12700)
-
-										End If
+										' Drawing offsets are in EMU, at 12700 per point, so
+										' the running point offset of the anchor cell is
+										' scaled up and added. The result is measured from the
+										' range's top-left corner rather than from the cell.
+										CofFrm += (ColHrz(ColFrm + 1) * 12700)
+										RofFrm += (RowVrt(RowFrm + 1) * 12700)
 
 									End If
 
@@ -624,18 +648,14 @@ Module ExcelXmlDriver
 									If RowVrt.ContainsKey(RowTo + 1) AndAlso ColHrz.ContainsKey(ColTo + 1) Then
 
 										'' get column offset
-										RofTo = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
+										CofTo = SupExtStrings.ToInteger(ChlNod("xdr:colOff").InnerText)
 
 										'' get row offset
-										CofTo = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
+										RofTo = SupExtStrings.ToInteger(ChlNod("xdr:rowOff").InnerText)
 
 										'' adjust offset values
-										If ColTo > 1 OrElse RowTo > 1 Then
-
-											RofTo += (ColHrz(ColTo + 1) * 12700)
-											CofTo += (RowVrt(RowTo + 1) * 12700)
-
-										End If
+										CofTo += (ColHrz(ColTo + 1) * 12700)
+										RofTo += (RowVrt(RowTo + 1) * 12700)
 
 									End If
 
@@ -688,13 +708,14 @@ Module ExcelXmlDriver
 											'' create bitmap in memory
 											Dim MemBmp As Bitmap = New Bitmap(MemStr)
 
-											' A failed save is ignored and the entry below is
-											' still added with this path. Dividing by 12700 turns
-											' EMU into points, and Y is negated because rows grow
-											' downward. For example, a top of 254000 and a bottom
-											' of 635000 give InsVer -20 and height 30. After
-											' subtracting the height, InsVer becomes -50, so the
-											' insertion point is the lower-left corner.
+											' A failed save skips this picture unless the file
+											' already exists, as an earlier copy may be locked and
+											' is then used. Dividing by 12700 turns EMU into points,
+											' and Y is negated because rows grow downward. For
+											' example, a top of 254000 and a bottom of 635000 give
+											' InsVer -20 and height 30. After subtracting the height,
+											' InsVer becomes -50, so the insertion point is the
+											' lower-left corner.
 											Try
 
 												'' save bitmap object to temp directory
@@ -702,15 +723,24 @@ Module ExcelXmlDriver
 
 											Catch ex As System.Exception
 
+												'' skip picture when no file exists
+												If Not File.Exists(ImgTmp) Then Continue For
+
+											Finally
+
+												'' release bitmap and stream
+												MemBmp.Dispose()
+												MemStr.Dispose()
+
 											End Try
 
 											'' create data structure
 											Dim NewPic As New ImageData With {
 												.FilNam = ImgTmp,
-												.InsHor = 0 + (RofFrm / 12700),
-												.InsVer = 0 - (CofFrm / 12700),
-												.HgtVal = (CofTo - CofFrm) / 12700,
-												.WidVal = (RofTo - RofFrm) / 12700
+												.InsHor = 0 + (CofFrm / 12700),
+												.InsVer = 0 - (RofFrm / 12700),
+												.HgtVal = (RofTo - RofFrm) / 12700,
+												.WidVal = (CofTo - CofFrm) / 12700
 											}
 
 											'' adjust for excel/autocad differences
@@ -733,11 +763,11 @@ Module ExcelXmlDriver
 									If RowVrt.ContainsKey(RowFrm + 1) AndAlso ColHrz.ContainsKey(ColFrm + 1) AndAlso RowVrt.ContainsKey(RowTo + 1) AndAlso ColHrz.ContainsKey(ColTo + 1) Then
 
 										'' shape type and line weight
-										Dim ShpCol As String = ""
+										Dim ShpGeo As String = ""
 										Dim LneWgt As String = ""
 										' Colour index "0" stays in place for preset shapes,
 										' because solidFill is only read in the connector branch.
-										Dim ShpStr As String = "0"
+										Dim ShpCol As String = "0"
 
 										'' arrow variables
 										Dim LneSty As String = ""
@@ -772,14 +802,14 @@ Module ExcelXmlDriver
 													' A flip swaps the stored from and to offsets, so
 													' the start and end points, and therefore the arrow
 													' direction, follow the flipped geometry.
-													SupGenShared.SwapWith(CofFrm, CofTo)
+													SupGenShared.SwapWith(RofFrm, RofTo)
 
 													FlpVrt = True
 
 													'' check for horizontal flip
 												ElseIf AttTrn.Name = "flipH" And AttTrn.InnerText = "1" Then
 
-													SupGenShared.SwapWith(RofFrm, RofTo)
+													SupGenShared.SwapWith(CofFrm, CofTo)
 
 													FlpHrz = True
 
@@ -811,10 +841,10 @@ Module ExcelXmlDriver
 										End If
 
 										'' get shape points
-										Dim SngFrm As New Point3d(0 + (RofFrm / 12700), 0 - (CofFrm / 12700), 0)
+										Dim SngFrm As New Point3d(0 + (CofFrm / 12700), 0 - (RofFrm / 12700), 0)
 
 										'' get shape points
-										Dim SngTo As New Point3d(0 + (RofTo / 12700), 0 - (CofTo / 12700), 0)
+										Dim SngTo As New Point3d(0 + (CofTo / 12700), 0 - (RofTo / 12700), 0)
 
 										'' get shape type
 										Dim PrsGem As Xml.XmlNode = ShpPrp("a:prstGeom")
@@ -823,7 +853,7 @@ Module ExcelXmlDriver
 										If PrsGem IsNot Nothing Then
 
 											'' get type name
-											ShpCol = PrsGem.Attributes("prst").InnerText
+											ShpGeo = PrsGem.Attributes("prst").InnerText
 
 										End If
 
@@ -837,14 +867,14 @@ Module ExcelXmlDriver
 											Dim TxtPar As Xml.XmlNode = TxtPrp("a:p")
 
 											'' interrogate nodes
-											For Each NodPar As Xml.XmlNode In TxtPar
+											For Each NodPar As Xml.XmlNode In TxtPrp
 
 												'' check type
 												Select Case NodPar.Name
 
-													' TxtStr only collects children named a:p found
-													' inside the first paragraph. TxtLin separately
-													' takes the text of that paragraph's first run.
+													' TxtStr collects the text of each a:p paragraph
+													' of the text body. TxtLin separately takes the
+													' text of the first paragraph's first run.
 													Case "a:bodyPr"
 
 														'' ignore
@@ -889,7 +919,7 @@ Module ExcelXmlDriver
 										End If
 
 										'' check shape found
-										If SupExtStrings.IsValid(ShpCol) And ShpTyp.Contains(ShpCol.ToUpper) Then
+										If SupExtStrings.IsValid(ShpGeo) And ShpTyp.Contains(ShpGeo.ToUpper) Then
 
 											'' create shape bounds
 											Dim MyzExt As Extents3d = New Extents3d
@@ -900,7 +930,7 @@ Module ExcelXmlDriver
 											MyzExt.AddPoint(SngTo)
 
 											'' check shape type
-											Select Case ShpCol.ToUpper
+											Select Case ShpGeo.ToUpper
 
 												' Entry layout is "PL,colour,width,T" followed by
 												' x,y pairs. The width is the line weight converted
@@ -909,7 +939,7 @@ Module ExcelXmlDriver
 												Case "DIAMOND"
 
 													'' create polyline
-													Dim MyzPlr As String = "PL," & ShpStr & ","
+													Dim MyzPlr As String = "PL," & ShpCol & ","
 
 													'' add width
 													MyzPlr &= SupExtStrings.ToInteger(LneWgt) / 12700 & ",T,"
@@ -955,7 +985,7 @@ Module ExcelXmlDriver
 														Dim MyzDon As String = "DO,"
 
 														'' add color
-														MyzDon &= ShpStr & ","
+														MyzDon &= ShpCol & ","
 
 														'' add center
 														MyzDon &= SupExtPoint3d.ToStringXY(SupExtExtents3d.Center(MyzExt),
@@ -978,7 +1008,7 @@ Module ExcelXmlDriver
 													Dim MyzSol As String = "SO,"
 
 													'' add color
-													MyzSol &= ShpStr & ","
+													MyzSol &= ShpCol & ","
 
 													'' test for flip
 													If Not FlpHrz Then
@@ -1019,7 +1049,7 @@ Module ExcelXmlDriver
 												Case "TRIANGLE"
 
 													'' create polyline
-													Dim MyzPlr As String = "PL," & ShpStr & ","
+													Dim MyzPlr As String = "PL," & ShpCol & ","
 
 													'' add width
 													MyzPlr &= SupExtStrings.ToInteger(LneWgt) / 12700 & ",T,"
@@ -1051,7 +1081,7 @@ Module ExcelXmlDriver
 											If SupExtStrings.IsValid(TxtLin) Then
 
 												'' create text entry
-												Dim MyzTxt As String = "TL," & ShpStr & ","
+												Dim MyzTxt As String = "TL," & ShpCol & ","
 
 												'' add height
 												MyzTxt &= "5,"
@@ -1122,11 +1152,11 @@ Module ExcelXmlDriver
 														Case "solidFill"
 
 															'' get color
-															ShpStr = ChlLne.FirstChild.Attributes("val").InnerText
+															ShpCol = ChlLne.FirstChild.Attributes("val").InnerText
 															' The hex sRGB value is mapped to the closest
 															' indexed colour. That index then replaces "0" for
 															' the arrowheads and the leader line.
-															ShpStr = SupExtColorAcd.ClosestACI(SupExtColorSys.Hex2Color(ShpStr)).ToString
+															ShpCol = SupExtColorAcd.ClosestACI(SupExtColorSys.Hex2Color(ShpCol)).ToString
 
 														Case "tailEnd"
 
@@ -1182,7 +1212,7 @@ Module ExcelXmlDriver
 												HedFrm = SupGenMath.PntPolar(HedFrm, SupGenMath.Azimuth(HedFrm, TalTxt), 1.5, Double.MinValue)
 
 												'' create symbol
-												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=LneSty, SymLen:=HedLen, SymWid:=HedWid, SymCol:=ShpStr, SymPnt:=SngFrm, BakPnt:=SngTo))
+												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=LneSty, SymLen:=HedLen, SymWid:=HedWid, SymCol:=ShpCol, SymPnt:=SngFrm, BakPnt:=SngTo))
 
 											End If
 
@@ -1193,7 +1223,7 @@ Module ExcelXmlDriver
 												TalTxt = SupGenMath.PntPolar(TalTxt, SupGenMath.Azimuth(TalTxt, HedFrm), 1.5, Double.MinValue)
 
 												'' create symbol
-												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=TalSty, SymLen:=TalLen, SymWid:=TalWid, SymCol:=ShpStr, SymPnt:=SngTo, BakPnt:=SngFrm))
+												RetVal.VecLst.Add(item:=SymbolGen(SymNam:=TalSty, SymLen:=TalLen, SymWid:=TalWid, SymCol:=ShpCol, SymPnt:=SngTo, BakPnt:=SngFrm))
 
 											End If
 
@@ -1217,7 +1247,7 @@ Module ExcelXmlDriver
 											Else
 
 												'' create leader entry
-												Dim MyzLdr As String = "LL," & ShpStr & ","
+												Dim MyzLdr As String = "LL," & ShpCol & ","
 
 												'' add start point
 												MyzLdr &= SupExtPoint3d.ToStringXY(HedFrm, "0.00") & ","
@@ -1765,8 +1795,8 @@ Module ExcelXmlDriver
 
 					Case 38
 
-						'#,##0 ;[Red](#,##0) =  #,##0 ;[Red](#,##0)
-						Formatted = DblTmp.ToString("#,##0 ;[Red](#,##0)")
+						'#,##0 ;[Red](#,##0) =  #,##0 ;(#,##0)
+						Formatted = DblTmp.ToString("#,##0 ;(#,##0)")
 						Return Formatted
 
 					Case 39
@@ -1777,8 +1807,8 @@ Module ExcelXmlDriver
 
 					Case 40
 
-						'#,##0.00;[Red](#,##0.00)  =  #,##0.00;[Red](#,##0.00)
-						Formatted = DblTmp.ToString("#,##0.00;[Red](#,##0.00)")
+						'#,##0.00;[Red](#,##0.00)  =  #,##0.00;(#,##0.00)
+						Formatted = DblTmp.ToString("#,##0.00;(#,##0.00)")
 						Return Formatted
 
 					Case 45
@@ -1809,8 +1839,8 @@ Module ExcelXmlDriver
 					' set.
 					Case 49
 
-						'@
-						Formatted = DblTmp.ToString("@")
+						'@ =  No specific format
+						Formatted = DblTmp.ToString()
 
 				End Select
 
@@ -2010,6 +2040,9 @@ Module ExcelXmlDriver
 
 			'' save and dispose of workbook
 			WrkXls.SaveAs(XlsFil)
+
+			'' set result
+			ExportTable = True
 
 		End Using
 

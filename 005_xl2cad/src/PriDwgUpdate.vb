@@ -34,7 +34,9 @@ Public Class PriDwgUpdate
             If Not IncSub.Checked Then
                 arrFiles = Directory.GetFiles(strSlctPath, "*.dwg", SearchOption.TopDirectoryOnly)
             Else
-                arrFiles = Directory.GetFiles(strSlctPath, "*.dwg", SearchOption.AllDirectories)
+                Dim lstFiles As New List(Of String)
+                AddDwgFiles(strSlctPath, lstFiles)
+                arrFiles = lstFiles.ToArray()
             End If
             For Each Dwg As String In arrFiles
                 If Not SrcLst.Items.Contains(Dwg) Then
@@ -42,6 +44,15 @@ Public Class PriDwgUpdate
                 End If
             Next
         End If
+    End Sub
+    Private Sub AddDwgFiles(ByVal strPath As String, ByVal lstFiles As List(Of String))
+        Try
+            lstFiles.AddRange(Directory.GetFiles(strPath, "*.dwg", SearchOption.TopDirectoryOnly))
+            For Each strDir As String In Directory.GetDirectories(strPath)
+                AddDwgFiles(strDir, lstFiles)
+            Next
+        Catch ex As UnauthorizedAccessException
+        End Try
     End Sub
     Private Sub AddSavList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SavLst.Click
         Dim Dailog As New SaveFileDialog()
@@ -104,8 +115,10 @@ Public Class PriDwgUpdate
             DoEvents()
             Dim intCount1, intCount2 As Integer
             intCount1 = 0
-            For Each DwgName As String In SrcLst.Items
-                Dim Scanned As Boolean = False
+            Dim arrDwgs(SrcLst.Items.Count - 1) As String
+            SrcLst.Items.CopyTo(arrDwgs, 0)
+            For Each DwgName As String In arrDwgs
+                Dim StlFnd As Boolean = False
                 ' Stop is only checked here, between drawings. A drawing that has started scanning
                 ' is always finished first.
                 If Not PrcAct Then Exit For
@@ -113,6 +126,7 @@ Public Class PriDwgUpdate
                 ' Drawings newer than the highest version this host can read are not opened. They
                 ' are only reported as incompatible.
                 If DwgVersInt(DwgName) <= DwgVersMax() Then
+                    Try
                     Using DwgObj As New Database(False, True)
                         Using DwgTrans As Transaction = DwgObj.TransactionManager.StartTransaction
                             ' FileShare.ReadWrite lets the file be read while another program
@@ -123,7 +137,7 @@ Public Class PriDwgUpdate
                                     ' One stale table is enough to list the drawing. The Exit For
                                     ' below only leaves the entity loop, so this check ends the
                                     ' layout loop.
-                                    If Scanned Then Exit For
+                                    If StlFnd Then Exit For
                                     Dim BlkRec As BlockTableRecord = DwgTrans.GetObject(BlkId, OpenMode.ForRead)
                                     If BlkRec.IsLayout Then
                                         For Each ObjIdNext As ObjectId In BlkRec
@@ -165,7 +179,7 @@ Public Class PriDwgUpdate
                                                                     ' Only tables whose status has the lowest bit clear
                                                                     ' are reported. For example, 2 is reported and 3 is
                                                                     ' not.
-                                                                    If (DefDataStat And 1) = 0 Then Scanned = True : Exit For
+                                                                    If (DefDataStat And 1) = 0 Then StlFnd = True : Exit For
                                                                 End If
                                                             End If
                                                         End If
@@ -178,17 +192,20 @@ Public Class PriDwgUpdate
                             End Using
                         End Using
                     End Using
+                    Catch
+                        EchoString(ActEdt(), "[" & Path.GetFileName(DwgName) & "] Unreadable Drawing!", True)
+                    End Try
                 Else
                     EchoString(ActEdt(), "[" & Path.GetFileName(DwgName) & "] Incompatible Drawing!", True)
                 End If
-                If Scanned Then
+                If StlFnd Then
                     ResLst.Items.Add(DwgName)
                     ResLst.SetItemChecked(ResLst.Items.Count - 1, True)
                 End If
                 intCount1 += 1
                 ' The division is done in floating point, then rounded into an Integer. For
                 ' example, 1 of 3 gives 33 and 2 of 3 gives 67.
-                intCount2 = (intCount1 / SrcLst.Items.Count) * 100
+                intCount2 = (intCount1 / arrDwgs.Length) * 100
                 ProBar.Value = intCount2
                 ProLbl.Text = intCount2.ToString & "%"
                 DoEvents()
@@ -265,8 +282,12 @@ Public Class PriDwgUpdate
                 If ResLst.GetItemChecked(IrtCnt) Then
                     Dim strPath As String = ResLst.Items(IrtCnt)
                     PrcFrm.Text = "Processing [" & strPath & "]"
-                    Dim AcadDocm As Object = AcadApp.Documents.Open(strPath)
-                    AcadDocm.Close(True)
+                    Try
+                        Dim AcadDocm As Object = AcadApp.Documents.Open(strPath)
+                        AcadDocm.Close(True)
+                    Catch
+                        EchoString(ActEdt(), "[" & Path.GetFileName(strPath) & "] Update Failed!", True)
+                    End Try
                 End If
                 ' Unchecked rows also advance the progress, so the bar reaches 100 at the last
                 ' row.

@@ -417,8 +417,11 @@ Module PriSupport
                         For ColSpn As Integer = 1 To CelObj.ColSpn
                             ' RowPos and ColPos in the cells are 1-based, while ColWid and RowHgt
                             ' are zero-based lists, hence the -2. For example, a cell in column 3
-                            ' spanning 2 columns sums ColWid(2) + ColWid(3).
-                            CelExtWid = CelExtWid + TblDat.ColWid.Item(ColCnt + ColSpn - 2)
+                            ' spanning 2 columns sums ColWid(2) + ColWid(3). Columns spanned beyond
+                            ' the last column of the range add no width, as rows do below.
+                            If (ColCnt + ColSpn - 2) < TblDat.ColWid.Count Then
+                                CelExtWid = CelExtWid + TblDat.ColWid.Item(ColCnt + ColSpn - 2)
+                            End If
                         Next
 
                         Dim CelExtHgt As Double = 0
@@ -438,12 +441,12 @@ Module PriSupport
                         ' this drawing.
                         If Not CelObj.FilPat.ToUpper = "NONE" Then
 
-                            Dim FilCol As List(Of Point3d)
-                            FilCol = New List(Of Point3d)
-                            FilCol.Add(New Point3d(ColPos, RowPos - CelExtHgt, 0))
-                            FilCol.Add(New Point3d(ColPos, RowPos, 0))
-                            FilCol.Add(New Point3d(ColPos + CelExtWid, RowPos, 0))
-                            FilCol.Add(New Point3d(ColPos + CelExtWid, RowPos - CelExtHgt, 0))
+                            Dim FilPnt As List(Of Point3d)
+                            FilPnt = New List(Of Point3d)
+                            FilPnt.Add(New Point3d(ColPos, RowPos - CelExtHgt, 0))
+                            FilPnt.Add(New Point3d(ColPos, RowPos, 0))
+                            FilPnt.Add(New Point3d(ColPos + CelExtWid, RowPos, 0))
+                            FilPnt.Add(New Point3d(ColPos + CelExtWid, RowPos - CelExtHgt, 0))
 
                             Select Case CelObj.FilPat.ToUpper
 
@@ -456,7 +459,7 @@ Module PriSupport
                                         ' A SOLID joins its corners in the order 1-2-4-3. Passing
                                         ' the rectangle points as 0, 1, 3, 2 makes it fill the
                                         ' cell instead of drawing a bow-tie.
-                                        Dim TmpSol As Solid = New Solid(FilCol(0), FilCol(1), FilCol(3), FilCol(2))
+                                        Dim TmpSol As Solid = New Solid(FilPnt(0), FilPnt(1), FilPnt(3), FilPnt(2))
                                         TmpSol.SetDatabaseDefaults(SupExtDatabase.ActDbs)
                                         TmpSol.LayerId = SupExtDatabase.ActDbs.LayerZero
                                         TmpSol.Color = Value2Color(CelObj.FilCol)
@@ -548,7 +551,7 @@ Module PriSupport
                                     ' gets no fill at all.
                                     If HatPat.IsValid Then
 
-                                        Dim HatObj As Hatch = SupExtBlockRec.AddHatch(BlkTabRec, FilCol, HatPat, HatSca, HatAng, HatAss, False)
+                                        Dim HatObj As Hatch = SupExtBlockRec.AddHatch(BlkTabRec, FilPnt, HatPat, HatSca, SupGenMath.Deg2Rad(HatAng), HatAss, False)
                                         BkgExt.AddExtents(HatObj.GeometricExtents)
 
                                         HatObj.EvaluateHatch(False)
@@ -673,7 +676,7 @@ Module PriSupport
                                     TxtWid = CelExtWid - ValBak
                                     TxtHgt = CelExtHgt * 0.5
                                 Case 7
-                                    TxtWid = 0
+                                    TxtWid = ValBak
                                     TxtHgt = CelExtHgt - ValBak
                                 Case 8
                                     TxtWid = CelExtWid * 0.5
@@ -915,6 +918,7 @@ Module PriSupport
                                                         PliObj1.SetPointAt(0, p10)
                                                         PliDel.Add(PliCnt2)
                                                     ElseIf p00.Equals(p10) Then
+                                                        If p00.GetDistanceTo(p11) > p00.GetDistanceTo(p01) Then PliObj1.SetPointAt(1, p11)
                                                         PliDel.Add(PliCnt2)
                                                     End If
                                                 End If
@@ -1039,7 +1043,7 @@ Module PriSupport
                             End If
                         Next
 
-                        Dim SucFlg As Boolean = True
+                        Dim ErrFlg As Boolean = True
 
                         SupExtEditor.SetStatus(SupExtEditor.ActEdt, "Waiting for Excel Connection ... ")
                         ' DoEvents lets the status bar repaint before the Excel connection is
@@ -1061,9 +1065,9 @@ Module PriSupport
 
                                         For Each CurLnk As AppSupport.LinkDataType In PthNam.Value
 
-                                            ' SucFlg is inverted: False means the range was drawn.
+                                            ' ErrFlg stays True unless the range was drawn.
                                             ' It is reset for every link.
-                                            SucFlg = True
+                                            ErrFlg = True
 
                                             ' StySet is shared across links. If a link's style
                                             ' file is not found, the settings from the previous
@@ -1087,10 +1091,10 @@ Module PriSupport
                                                 ' file. The DrawToBlock overload that reads that
                                                 ' file deletes the images it names.
                                                 If ImpFil.IsValid AndAlso DrawToBlock(ImpFil, BTRRec.ObjectId) Then
-                                                    SucFlg = False
+                                                    ErrFlg = False
                                                 End If
 
-                                                If Not SucFlg Then
+                                                If Not ErrFlg Then
                                                     Dim AttMod(7) As Short
                                                     Dim AttVal(7) As Object
                                                     If SupExtEntity.XdataGet(XENRef, AppNam, AttMod, AttVal) Then
@@ -1156,19 +1160,19 @@ Module PriSupport
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Style File [" & AttVal(6) & "] Not Found, Using Previous Settings.", True)
                                     End If
 
-                                    Dim SucFlg As Boolean = True
+                                    Dim ErrFlg As Boolean = True
 
                                     Dim LnkDat As AppSupport.LinkDataType = AppSupport.LinkDataEval(AttVal)
                                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing (" & LnkDat.LnkNam & ") of (" & LnkDat.FilAct & ") ...", False)
 
                                     ' Only .XLSX sources are drawn. Any other extension falls
-                                    ' through with SucFlg still True and is reported as an error.
+                                    ' through with ErrFlg still True and is reported as an error.
                                     Select Case Path.GetExtension(LnkDat.FilAct).ToUpper
                                         Case ".XLSX"
                                             Dim TblDat As ExcelXmlDriver.TableData
                                             TblDat = ExcelXmlDriver.GetRangeCells(LnkDat.FilAct, LnkDat.LnkNam, SupExtEditor.DwgPath(SupExtEditor.ActEdt))
                                             If TblDat.ValRes Then
-                                                If DrawToBlock(TblDat, BTRRec.ObjectId) = True Then SucFlg = False
+                                                If DrawToBlock(TblDat, BTRRec.ObjectId) = True Then ErrFlg = False
                                             End If
                                     End Select
 
@@ -1179,7 +1183,7 @@ Module PriSupport
                                     AttVal(5) = File.GetLastWriteTime(LnkDat.FilAct).ToString
                                     SupExtEntity.XdataSet(CurIns, AttMod, AttVal)
 
-                                    If Not SucFlg Then
+                                    If Not ErrFlg Then
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing (" & AttVal(4) & ") of (" & AttVal(2) & ") ... Done.", True)
                                     Else
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing (" & AttVal(4) & ") of (" & AttVal(2) & ") ... Error!", True)
@@ -1309,9 +1313,9 @@ Module PriSupport
         If ColNum = 0 Then
             RetVal = Color.FromColorIndex(ColorMethod.ByAci, 7)
         ElseIf ColNum = -257 Then
-            RetVal = Color.FromColorIndex(ColorMethod.ByAci, 0)
+            RetVal = Color.FromColorIndex(ColorMethod.ByAci, SupExtColorAcd.ColorByBlock)
         ElseIf ColNum = -256 Then
-            RetVal = Color.FromColorIndex(ColorMethod.ByAci, 256)
+            RetVal = Color.FromColorIndex(ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
         ElseIf ColNum > -256 AndAlso ColNum < 0 Then
             RetVal = Color.FromColorIndex(ColorMethod.ByAci, Math.Abs(ColNum))
         Else
@@ -1320,12 +1324,12 @@ Module PriSupport
             ColNum = Math.Abs(ColNum)
             ' Bits above the third byte are dropped when the remaining value is reduced mod 256
             ' for the last component.
-            Dim BlrVal As Byte = ColNum Mod 256
+            Dim RedVal As Byte = ColNum Mod 256
             ColNum = ColNum \ 256
-            Dim GlrVal As Byte = ColNum Mod 256
+            Dim GrnVal As Byte = ColNum Mod 256
             ColNum = ColNum \ 256
-            Dim RlrVal As Byte = ColNum Mod 256
-            RetVal = Color.FromRgb(BlrVal, GlrVal, RlrVal)
+            Dim BluVal As Byte = ColNum Mod 256
+            RetVal = Color.FromRgb(RedVal, GrnVal, BluVal)
         End If
         Return RetVal
 

@@ -145,20 +145,21 @@ Public Module SecAnnoLinkSupp
             '--------------------------------------------------
             Dim XlsApp As Object
             For Each XlsFil As String In UpdDwg
-                Dim AppAlready As Boolean = False
+                Dim XlsStarted As Boolean = False
                 Try
-                    ' Attaches to a running Excel. AppAlready is True only when Excel was started
+                    ' Attaches to a running Excel. XlsStarted is True only when Excel was started
                     ' here, and only that instance is quit afterwards.
                     XlsApp = GetObject(, "Excel.Application")
                 Catch ex As Exception
                     XlsApp = CreateObject("Excel.Application")
                     XlsApp.Application.Visible = False
-                    AppAlready = True
+                    XlsStarted = True
                 End Try
+                Try
                 Dim BkIdx As Integer = -1
-                Dim XlsWks As Object = XlsApp.Workbooks
-                For I As Integer = 1 To XlsWks.Count
-                    Dim XfNam As String = XlsWks(I).FullName
+                Dim XlsBks As Object = XlsApp.Workbooks
+                For I As Integer = 1 To XlsBks.Count
+                    Dim XfNam As String = XlsBks(I).FullName
                     ' Matches full paths case-insensitively, so an open workbook is reused rather
                     ' than opened a second time.
                     If XfNam.ToUpper = XlsFil.ToUpper Then
@@ -183,6 +184,7 @@ Public Module SecAnnoLinkSupp
                         If XdataGet(Ent, "DSTP_XLIMPORT", Xvi, Xvo) Then
                             If Not Xvo(2).ToString.ToUpper = XlsFil.ToUpper Then Continue For
                             XfRng = Xvo(4)
+                            Dim RngSel As Boolean = False
                             Try
                                 Dim RefTo As String = XlsApp.Names(XfRng).RefersTo
                                 ' RefersTo looks like "='Sheet 1'!$B$4". Drop the "=", split at
@@ -195,10 +197,13 @@ Public Module SecAnnoLinkSupp
                                     ' Selecting the range makes its top-left cell the ActiveCell
                                     ' read below.
                                     XlsApp.Names(XfRng).RefersToRange.Select()
+                                    RngSel = True
                                 End If
                             Catch ex As Exception
                                 EchoString(ActEdt, "DS> Range Name (" & XfRng & ") Not Found !!!", True)
                             End Try
+                            ' Without the range selected, ActiveCell is unrelated; leave the entity.
+                            If Not RngSel Then Continue For
                             ' Text returns the cell as displayed, with its number format, rather
                             ' than the raw value.
                             Dim Val As String = XlsApp.ActiveCell.Text
@@ -219,7 +224,7 @@ Public Module SecAnnoLinkSupp
                         End If
                     Next
                     Redraw(ActEdt, Nothing, 1)
-                    If AppAlready = True Then
+                    If XlsStarted = True Then
                         ' Stops Excel from prompting to save when it quits.
                         XlsApp.DisplayAlerts = False
                         XlsApp.Quit()
@@ -227,6 +232,14 @@ Public Module SecAnnoLinkSupp
                     XlsApp = Nothing
                     Trn.Commit()
                 End Using
+                Finally
+                    ' On an error, a hidden Excel started here is quit too.
+                    If XlsStarted AndAlso XlsApp IsNot Nothing Then
+                        XlsApp.DisplayAlerts = False
+                        XlsApp.Quit()
+                        XlsApp = Nothing
+                    End If
+                End Try
             Next
         End If
 

@@ -9,8 +9,8 @@ Module SecBlockList
 
         Dim j As Integer = 0
         Dim Cnt As Integer = 0
-        Dim al As Integer
-        Dim Drow As Integer
+        Dim BegRow As Integer
+        Dim BegCol As Integer
 
         '****** Read from Dwg
         Dim BlockTmp As New Dictionary(Of String, String)
@@ -24,7 +24,8 @@ Module SecBlockList
                 Dim tmpBtr As BlockTableRecord = BlockRecByName(ActDbs, BlockName, OpenMode.ForRead)
                 ' Add throws on a repeated name, and this loop runs outside the Try.
                 BlockTmp.Add(tmpBtr.Name, tmpBtr.Comments)
-                If tmpBtr.PreviewIcon IsNot Nothing Then BlockTmp_preViewIcon.Add(tmpBtr.Name, tmpBtr.PreviewIcon)
+                Dim tmpIcon As Bitmap = tmpBtr.PreviewIcon
+                If tmpIcon IsNot Nothing Then BlockTmp_preViewIcon.Add(tmpBtr.Name, tmpIcon)
                 maxLength = Math.Max(maxLength, tmpBtr.Name.Length)
                 maxLength_s = Math.Max(maxLength_s, tmpBtr.Comments.Length)
             Next
@@ -34,18 +35,20 @@ Module SecBlockList
 
         '******* Write to Excel
         Dim XlObj As Object = Nothing
+        Dim savedCalc As Object = Nothing
         Try
             XlObj = ExcelStart()
-            ' Output starts at the selected cell: al holds its row and Drow its column.
-            al = CInt(XlObj.Selection.Row)
-            Drow = CInt(XlObj.Selection.Column)
-            ' Calculation is set to manual here, and the Finally block always sets it back to
-            ' automatic, whatever the mode was before.
+            ' Output starts at the selected cell: BegRow holds its row and BegCol its column.
+            BegRow = CInt(XlObj.Selection.Row)
+            BegCol = CInt(XlObj.Selection.Column)
+            ' The current calculation mode is saved and set to manual here, and the Finally
+            ' block restores the saved mode.
+            savedCalc = XlObj.Calculation
             XlObj.Calculation = -4135
             XlObj.ScreenUpdating = False
             XlObj.Interactive = False
             XlObj.DisplayAlerts = False
-            XlObj.Cells(al, (Drow + j)).Activate()
+            XlObj.Cells(BegRow, (BegCol + j)).Activate()
 
             With XlObj.ActiveCell
                 .WrapText = False
@@ -58,7 +61,7 @@ Module SecBlockList
 
 
             j += 1
-            XlObj.Cells(al, (Drow + j)).Activate()
+            XlObj.Cells(BegRow, (BegCol + j)).Activate()
             With XlObj.ActiveCell
                 .WrapText = False
                 .HorizontalAlignment = -4108  'xlCenter   
@@ -72,15 +75,16 @@ Module SecBlockList
             End With
 
             j += 1
-            XlObj.Cells(al, (Drow + j)).Activate()
+            XlObj.Cells(BegRow, (BegCol + j)).Activate()
             With XlObj.ActiveCell
                 .WrapText = False
                 .HorizontalAlignment = -4108  'xlCenter   
                 .NumberFormat = "@"
                 .Font.Bold = True
                 .Value = "Comment"
-                ' If every comment is empty, the width is 0 and the column is hidden.
-                .ColumnWidth = maxLength_s
+                ' The width is at least the header length, so the column stays visible when every
+                ' comment is empty.
+                .ColumnWidth = Math.Max(maxLength_s, "Comment".Length)
                 .VerticalAlignment = -4160
             End With
 
@@ -95,26 +99,26 @@ Module SecBlockList
                 j = 0
 
                 If BlockTmp_preViewIcon.ContainsKey(kvp.Key) Then
-                    Dim template As Bitmap = BlockTmp_preViewIcon(kvp.Key)
-                    template.Save(fileName, Imaging.ImageFormat.Png)
+                    Dim BlkIcn As Bitmap = BlockTmp_preViewIcon(kvp.Key)
+                    BlkIcn.Save(fileName, Imaging.ImageFormat.Png)
 
-                    XlObj.Cells(al + Cnt, Drow + j).Activate()
+                    XlObj.Cells(BegRow + Cnt, BegCol + j).Activate()
 
                     ' Size is scaled by 0.75 to turn pixels into points, so a 32-pixel icon is
                     ' placed as 24 points. The picture is embedded rather than linked, so
                     ' overwriting the temp file for the next block does not change it.
-                    XlObj.ActiveSheet.Shapes.AddPicture(fileName, False, True, XlObj.ActiveCell.Left + XlObj.ActiveCell.Width / 2 - template.Width / 2, XlObj.ActiveCell.Top + 2, template.Width * 0.75, template.Height * 0.75)
+                    XlObj.ActiveSheet.Shapes.AddPicture(fileName, False, True, XlObj.ActiveCell.Left + XlObj.ActiveCell.Width / 2 - BlkIcn.Width * 0.75 / 2, XlObj.ActiveCell.Top + 2, BlkIcn.Width * 0.75, BlkIcn.Height * 0.75)
 
 
                     ' The row is set to 0.9 of the pixel height. A 32-pixel icon gives a
                     ' 28.8-point row, enough for the 24-point picture placed 2 points below the
                     ' top.
-                    XlObj.ActiveCell.RowHeight = template.Height * 0.9
+                    XlObj.ActiveCell.RowHeight = BlkIcn.Height * 0.9
                 End If
                 j += 1
 
 
-                XlObj.Cells(al + Cnt, Drow + j).Activate()
+                XlObj.Cells(BegRow + Cnt, BegCol + j).Activate()
                 With XlObj.ActiveCell
                     .HorizontalAlignment = -4131  'xlLeft   
                     .NumberFormat = "@"
@@ -122,7 +126,7 @@ Module SecBlockList
                 End With
 
                 j += 1
-                XlObj.Cells(al + Cnt, Drow + j).Activate()
+                XlObj.Cells(BegRow + Cnt, BegCol + j).Activate()
                 With XlObj.ActiveCell
                     .HorizontalAlignment = -4131  'xlLeft   
                     .NumberFormat = "@"
@@ -138,15 +142,20 @@ Module SecBlockList
                 Cnt += 1
             Next
 
-            XlObj.Cells(al + Cnt, 1).Activate()
+            XlObj.Cells(BegRow + Cnt, 1).Activate()
         Catch ex As System.Exception
             Call EchoString(ActEdt, ex.ToString, True)
         Finally
-            XlObj.DisplayAlerts = True
-            XlObj.Interactive = True
-            XlObj.Calculation = -4105
-            XlObj.ScreenUpdating = True
-            ExcelStop(XlObj)
+            If XlObj IsNot Nothing Then
+                XlObj.DisplayAlerts = True
+                XlObj.Interactive = True
+                If savedCalc IsNot Nothing Then XlObj.Calculation = savedCalc
+                XlObj.ScreenUpdating = True
+                ExcelStop(XlObj)
+            End If
+            For Each bmp As Bitmap In BlockTmp_preViewIcon.Values
+                bmp.Dispose()
+            Next
 
         End Try
 

@@ -20,7 +20,7 @@ Public Class SecBlokCount
                 'DECLARE VARIABLES -------------------------------------------------------------------------------------
                 Dim ExcCur As Object = xls.Selection
                 Dim ExcRow As Integer = CInt(ExcCur.Row)
-                Dim ExcCel As Integer = CInt(ExcCur.Column)
+                Dim ExcCol As Integer = CInt(ExcCur.Column)
                 Dim Offset As Integer = 0
                 'SELECTED BLOCKS ---------------------------------------------------------------------------------------
                 Using Trans As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction
@@ -49,15 +49,15 @@ Public Class SecBlokCount
                             SecVal = BLN
                         End If
                         'ADD VALUES TO EXCEL ---------------------------------------------------------------------------------
-                        xls.Cells(ExcRow + Offset, ExcCel).Activate()
+                        xls.Cells(ExcRow + Offset, ExcCol).Activate()
                         xls.ActiveCell.Value = FirVal
-                        xls.Cells(ExcRow + Offset, ExcCel + 1).Activate()
+                        xls.Cells(ExcRow + Offset, ExcCol + 1).Activate()
                         xls.ActiveCell.Value = SecVal
                         '---------------------------------------------------------------------------------------------------
                         Offset += 1
                     Next
                     '-------------------------------------------------------------------------------------------------------
-                    xls.Cells(ExcRow, ExcCel).Activate()
+                    xls.Cells(ExcRow, ExcCol).Activate()
                     ' Nothing was opened for write, so committing changes nothing in the drawing.
                     Trans.Commit()
                 End Using
@@ -148,9 +148,9 @@ Public Class SecBlokCount
         Dim SelFil As New SelectionFilter(TvList.ToArray)
         Dim ErgPmt As PromptSelectionResult = SupExtEditor.ActEdt().GetSelection(SelFil)
         If ErgPmt.Status = PromptStatus.OK Then
-            ' Replaces the previous pick, while names already in the list are kept and match only
-            ' inserts from this pick.
+            ' Replaces the previous pick, and the block list is rebuilt from this pick.
             Me.OidLst = New List(Of ObjectId)(ErgPmt.Value.GetObjectIds)
+            Me.BlkLst.Items.Clear()
             'REPORT ENTITY COUNT
             Me.ObjRes.Text = "(" & OidLst.Count.ToString & ") Objects Selected"
             'ITERATE SELECTION SET TO POPULATE BLOCKS

@@ -19,6 +19,8 @@ Public Class SecBulkExport
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
         If PrcGrd.Rows.Count > 0 Then
             Me.Cursor = Cursors.WaitCursor : DoEvents() : ProgressInit(ActEdt, "Processing:", PrcGrd.Rows.Count)
+            ' The rows must stay as they are while DoEvents runs, and the dialog closes at the end.
+            Accept.Enabled = False : AddClr.Enabled = False
             For D As Integer = 0 To PrcGrd.Rows.Count - 1
                 '
                 Dim Msg As String = ""
@@ -34,13 +36,14 @@ Public Class SecBulkExport
                 If Not File.Exists(Fle) Then
                     Msg = "Skipped, Drawing File Missing!"
                 ElseIf File.Exists(Path.ChangeExtension(Fle, ".dwl")) Then
-                    Msg = "Skipped, Drawing Lock Found!"
+                    Msg = "Skipped, Drawing Lock AddFlg!"
                 ElseIf (File.GetAttributes(Fle) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                     Msg = "Skipped, Drawing is Read Only!"
                 ElseIf DwgVersInt(Fle) > DwgVersMax() Then
                     Msg = "Skipped, Drawing Version Higher!"
                 End If
                 '
+                Try
                 If Msg.Length = 0 Then
                     Dim CntAll As Integer = 0
                     Dim CntBlk As Integer = 0
@@ -85,14 +88,13 @@ Public Class SecBulkExport
                                             CntBlk += 1
                                             For Each Oid As ObjectId In Bid
                                                 Dim Bre As BlockReference = Oid.GetObject(OpenMode.ForWrite)
-                                                Wks.Cell(CntBlk, 1).Value = Bre.Position.X
-                                                Wks.Cell(CntBlk, 2).Value = Bre.Position.Y
-                                                Wks.Cell(CntBlk, 3).Value = Bre.Position.Z
                                                 CntAtt = 4
                                                 Dim Dic As Dictionary(Of String, String) = GetAttributes(Bre)
-                                                ' Only inserts that carry attributes move on to the
-                                                ' next row.
+                                                ' Only inserts that carry attributes get a row.
                                                 If Bre.AttributeCollection.Count > 0 Then
+                                                    Wks.Cell(CntBlk, 1).Value = Bre.Position.X
+                                                    Wks.Cell(CntBlk, 2).Value = Bre.Position.Y
+                                                    Wks.Cell(CntBlk, 3).Value = Bre.Position.Z
                                                     For Each Att As String In Col
                                                         Dim Val As String = ""
                                                         ' A tag missing from this insert leaves an empty
@@ -118,6 +120,9 @@ Public Class SecBulkExport
                         End Using
                     End Using
                 End If
+                Catch Ex As System.Exception
+                    Msg = "Error, " & Ex.Message
+                End Try
                 '
                 PrcGrd.Rows(D).Cells(1).Value = Msg
                 ' This runs for skipped rows too, so the count reaches the total set in
@@ -162,6 +167,7 @@ Public Class SecBulkExport
             Else
                 Me.Cursor = Cursors.WaitCursor : DoEvents()
                 Dim Dir As New DirectoryInfo(BFS)
+                FLS = IO.Directory.GetFiles(BFS, "*.dwg", SearchOption.TopDirectoryOnly)
                 ' These are exact FileAttributes sums: 16 Directory, 17 plus ReadOnly, 48 plus
                 ' Archive, and 8192 NotContentIndexed combined with Directory, Hidden (2) or
                 ' Archive (32).
@@ -276,17 +282,17 @@ Public Class SecBulkExport
     Private Sub Add2Grid(AddNam As String)
         ' Only .dwg paths pass, in any letter case; dropped folders and other files are ignored.
         If Path.GetExtension(AddNam).ToUpper = ".DWG" Then
-            Dim Found As Boolean = True
+            Dim AddFlg As Boolean = True
             If PrcGrd.Rows.Count > 0 Then
                 For I = 0 To PrcGrd.Rows.Count - 1
                     ' Paths are compared without regard to case, so a path already in the grid is
                     ' not added twice.
                     If UCase(AddNam) = UCase(PrcGrd.Rows(I).Cells(0).Value) Then
-                        Found = False : Exit For
+                        AddFlg = False : Exit For
                     End If
                 Next
             End If
-            If Found Then PrcGrd.Rows.Add(AddNam)
+            If AddFlg Then PrcGrd.Rows.Add(AddNam)
         End If
     End Sub
 
