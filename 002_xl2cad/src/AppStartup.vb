@@ -30,7 +30,7 @@ Public Class AppStartup
          AcdReg.SetValue("LOADCTRLS", 2, RegistryValueKind.DWord)
          AcdReg.SetValue("MANAGED", 1, RegistryValueKind.DWord)
          Dim RegMsg As String = vbCr & "*** XL2CAD Registered for Autoloading ***" & vbCrLf
-         Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(RegMsg)
+         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(RegMsg)
       Else
          Dim AcdReg As RegistryKey = Nothing
          AcdReg = Registry.CurrentUser.CreateSubKey(RegApp)
@@ -38,7 +38,7 @@ Public Class AppStartup
          If AsmLod <> AsmNam.ToUpper Then
             AcdReg.SetValue("LOADER", AsmNam, RegistryValueKind.String)
             Dim RegMsg As String = vbCr & "*** XL2CAD Autoloading Registration Updated ***" & vbCrLf
-            Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(RegMsg)
+            If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(RegMsg)
          End If
       End If
 
@@ -86,7 +86,7 @@ Public Class AppStartup
    Public Sub Terminate() Implements IExtensionApplication.Terminate
    End Sub
    Private Sub CheckUpdate()
-      If Application.DocumentManager.MdiActiveDocument.Database IsNot Nothing Then
+      If Application.DocumentManager.MdiActiveDocument IsNot Nothing AndAlso Application.DocumentManager.MdiActiveDocument.Database IsNot Nothing Then
          '--Typical Drawing Open / Imported Drawing / XRef Opened
          Dim UpdOpn As Boolean = SupExtRegistry.RegGetValue(AppKey, "Defaults", "UpdOpn", True)
          If UpdOpn Then PriSupport.UpdateDrawing(True)
