@@ -112,7 +112,7 @@ Public Module AppSupport
    Public Function HasValidKey(ByVal PrcDic As Dictionary(Of String, String), ByVal KeyNam As String) As Boolean
       HasValidKey = False
       If PrcDic.ContainsKey(KeyNam) Then
-         If SupExtStrings.IsValid(PriSupport.StySet.Item(KeyNam)) Then
+         If SupExtStrings.IsValid(PrcDic.Item(KeyNam)) Then
             HasValidKey = True
          End If
       End If
