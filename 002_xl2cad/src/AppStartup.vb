@@ -30,7 +30,7 @@ Public Class AppStartup
          AcdReg.SetValue("LOADCTRLS", 2, RegistryValueKind.DWord)
          AcdReg.SetValue("MANAGED", 1, RegistryValueKind.DWord)
          Dim RegMsg As String = vbCr & "*** XL2CAD Registered for Autoloading ***" & vbCrLf
-         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(RegMsg)
+         SupExtEditor.EchoString(SupExtEditor.ActEdt, RegMsg, False)
       Else
          Dim AcdReg As RegistryKey = Nothing
          AcdReg = Registry.CurrentUser.CreateSubKey(RegApp)
@@ -38,7 +38,7 @@ Public Class AppStartup
          If AsmLod <> AsmNam.ToUpper Then
             AcdReg.SetValue("LOADER", AsmNam, RegistryValueKind.String)
             Dim RegMsg As String = vbCr & "*** XL2CAD Autoloading Registration Updated ***" & vbCrLf
-            If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(RegMsg)
+            SupExtEditor.EchoString(SupExtEditor.ActEdt, RegMsg, False)
          End If
       End If
 

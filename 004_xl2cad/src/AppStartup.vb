@@ -36,7 +36,7 @@ Public Class AppStartup
             objUsrReg.SetValue("MANAGED", 1, RegistryValueKind.DWord)
             objUsrReg.Close()
             strDscStr = vbCr & "*** " & AppKey & " Registered for Autoloading ***" & vbCrLf
-            If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(strDscStr)
+            EchoString(ActEdt, strDscStr, False)
         Else
             Dim objUsrReg As RegistryKey = Nothing
             objUsrReg = Registry.CurrentUser.CreateSubKey(strUsrKey)
@@ -45,7 +45,7 @@ Public Class AppStartup
             If objUsrReg.GetValue("LOADER").ToString().ToUpper() <> strVstAss.ToUpper Then
                 objUsrReg.SetValue("LOADER", strVstAss, RegistryValueKind.String)
                 Dim strRegStr = vbCr & "*** " & AppKey & " Autoloading Registration Updated ***" & vbCrLf
-                If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(strRegStr)
+                EchoString(ActEdt, strRegStr, False)
             End If
             objUsrReg.Close()
         End If

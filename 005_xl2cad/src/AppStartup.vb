@@ -36,7 +36,7 @@ Public Class AppStartup
             ' Inform the User
 
             Dim AutMsg As String = vbCr & "*** XL2CAD Registered for Autoloading ***" & vbNewLine
-            If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AutMsg)
+            SupExtEditor.EchoString(SupExtEditor.ActEdt, AutMsg, False)
 
         Else
 
@@ -51,7 +51,7 @@ Public Class AppStartup
                 AutReg.SetValue("LOADER", AutStr & My.Application.Info.AssemblyName & ".dll", Microsoft.Win32.RegistryValueKind.String)
 
                 Dim AutMsg As String = vbCr & "*** XL2CAD Autoloading Registration Updated ***" & vbNewLine
-                If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument IsNot Nothing Then Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AutMsg)
+                SupExtEditor.EchoString(SupExtEditor.ActEdt, AutMsg, False)
 
             End If
             AutReg.Close()
